@@ -1,0 +1,12 @@
+using System;
+
+namespace Relativity.Kepler.Services
+{
+	/// <summary>
+	/// Marker with no data that binds a method to HTTP PATCH.
+	/// </summary>
+	[AttributeUsage(AttributeTargets.Method)]
+	public class HttpPatchAttribute : Attribute
+	{
+	}
+}

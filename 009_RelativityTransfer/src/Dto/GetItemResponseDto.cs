@@ -1,0 +1,7 @@
+namespace Relativity.Transfer.Dto
+{
+    public class GetItemResponseDto : FileShareResponseBaseDto
+    {
+        public FileShareItem Item { get; set; }
+    }
+}

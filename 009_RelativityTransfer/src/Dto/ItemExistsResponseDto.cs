@@ -1,0 +1,7 @@
+namespace Relativity.Transfer.Dto
+{
+    public class ItemExistsResponseDto : FileShareResponseBaseDto
+    {
+        public bool Exist { get; set; }
+    }
+}

@@ -1,0 +1,10 @@
+namespace Relativity.Services.Field
+{
+	/// <summary>
+	/// Field reference that also carries the field type.
+	/// </summary>
+	public class FieldMetadata: FieldRef
+	{
+		public Relativity.Services.FieldType FieldType { get; set; }
+	}
+}

@@ -1,0 +1,58 @@
+namespace Relativity.Services.Interfaces.ResourceServer
+{
+	using System;
+	using System.Threading.Tasks;
+
+	using Relativity.Kepler.Services;
+	using Relativity.Services.Interfaces.ResourceServer.Models;
+
+	/// <summary>
+	/// This interface represents the Web Distributed Forms Authentication Server Manager object
+	/// </summary>
+	[WebService("Web Distributed Forms Authentication Server Manager")]
+	[ServiceAudience(Audience.Private)]
+	[RoutePrefix("workspace/-1/web-distributed-forms-auth-servers")]
+	public interface IWebDistributedFormsAuthServerManager : IDisposable
+	{
+		/// <summary>
+		/// Retrieves an existing Web Distributed Forms Authentication Server
+		/// </summary>
+		/// <param name="serverID">Identifier for the Instance</param>
+		/// <returns>Web Distributed Forms Authentication Server Response object for given its identifier</returns>
+		[HttpGet]
+		[Route("{serverID:int}")]
+		Task<WebDistributedFormsAuthServerResponse> ReadAsync(int serverID);
+
+		/// <summary>
+		/// Retrieves an existing Web Distributed Forms Authentication Server with optional metadata and actions
+		/// </summary>
+		/// <param name="serverID">Identifier for the Server</param>
+		/// <param name="includeMetadata">Determines whether to include instance metadata in the response.</param>
+		/// <param name="includeActions">Determines whether to include available list of actions in the response.</param>
+		/// <returns>Web Distributed Forms Authentication Server Response object, including optional metadata and actions, given its identifier</returns>
+		[HttpGet]
+		[Route("{serverID:int}/{includeMetadata:bool}/{includeActions:bool}")]
+		Task<WebDistributedFormsAuthServerResponse> ReadAsync(int serverID, bool includeMetadata, bool includeActions);
+
+		/// <summary>
+		/// Updates an existing Web Distributed Forms Authentication Server
+		/// </summary>
+		/// <param name="serverID">Identifier for the Web Distributed Forms Authentication Server</param>
+		/// <param name="request">Web Distributed Forms Authentication Server Request object containing the updated field value pairs</param>
+		/// <returns>The updated Web Distributed Forms Authentication Server Response</returns>
+		[HttpPut]
+		[Route("{serverID:int}")]
+		Task<WebDistributedFormsAuthServerResponse> UpdateAsync(int serverID, WebDistributedFormsAuthServerRequest request);
+
+		/// <summary>
+		/// Updates an existing Web Distributed Forms Authentication Server
+		/// </summary>
+		/// <param name="serverID">The identifier for the Web Distributed Forms Authentication Server</param>
+		/// <param name="request">The Web Distributed Forms Authentication Server Request object containing the updated field value pairs</param>
+		/// <param name="lastModifiedOn">The timestamp of the previous update operation</param>
+		/// <returns>The updated Web Distributed Forms Authentication Server Response</returns>
+		[HttpPut]
+		[Route("{serverID:int}")]
+		Task<WebDistributedFormsAuthServerResponse> UpdateAsync(int serverID, WebDistributedFormsAuthServerRequest request, DateTime lastModifiedOn);
+	}
+}

@@ -1,0 +1,44 @@
+using System;
+using Relativity.Services.Interfaces.Shared.Models;
+using Relativity.Services.ResourceServer.Models.Interfaces;
+
+namespace Relativity.Services.Interfaces.ResourceServer.Models
+{
+	/// <summary>
+	/// Edit body for a Web API server: only status, keywords and notes can change.
+	/// </summary>
+	public class WebApiServerRequest : IHaveStatus, IHaveKeywordsAndNotes
+	{
+		public ObjectIdentifier Status { get; set; }
+
+		public string Keywords { get; set; }
+
+		public string Notes { get; set; }
+
+		public WebApiServerRequest()
+		{
+		}
+
+		/// <summary>Initializes a new instance of the <see cref="WebApiServerRequest" /> class by copying the properties of response.</summary>
+		/// <param name="response">Web API to copy properties of.</param>
+		public WebApiServerRequest(WebApiServerResponse response)
+		{
+			// A null response is rejected here instead of failing on member access.
+			if (response == null)
+			{
+				throw new ArgumentNullException(nameof(response));
+			}
+			// Narrowed to a plain identifier; the display name is not sent back.
+			Status = new ObjectIdentifier(response.Status);
+			Keywords = response.Keywords;
+			Notes = response.Notes;
+		}
+
+		/// <summary>Allow implicit conversion of <see cref="WebApiServerResponse" /> object to <see cref="WebApiServerRequest" /> by using <see cref="WebApiServerRequest" /> copy constructor.</summary>
+		/// <param name="response">Web API Server to copy properties of.</param>
+		public static implicit operator WebApiServerRequest(WebApiServerResponse response)
+		{
+			return new WebApiServerRequest(response);
+		}
+	}
+}

@@ -1,0 +1,46 @@
+namespace Relativity.Services.Interfaces.ResourceServer.Models
+{
+	using System;
+	using Relativity.Services.Interfaces.Shared.Models;
+	using Relativity.Services.ResourceServer.Models.Interfaces;
+
+	/// <summary>
+	/// Update payload for a distributed server. Only status, keywords and notes can be changed.
+	/// </summary>
+	public class WebDistributedServerRequest : IHaveStatus, IHaveKeywordsAndNotes
+	{
+		public ObjectIdentifier Status { get; set; }
+
+		public string Keywords { get; set; }
+
+		public string Notes { get; set; }
+		
+		public WebDistributedServerRequest()
+		{
+		}
+
+		/// <summary>
+		/// Copies the editable fields from the response. A null response throws
+		/// ArgumentNullException.
+		/// </summary>
+		public WebDistributedServerRequest(WebDistributedServerResponse response)
+		{
+			if (response == null)
+			{
+				throw new ArgumentNullException("response");
+			}
+
+			this.Status = new ObjectIdentifier(response.Status);
+			this.Keywords = response.Keywords;
+			this.Notes = response.Notes;
+		}
+
+		/// <summary>
+		/// Implicit conversion through the copying constructor, so a null response throws.
+		/// </summary>
+		public static implicit operator WebDistributedServerRequest(WebDistributedServerResponse response)
+		{
+			return new WebDistributedServerRequest(response);
+		}
+	}
+}

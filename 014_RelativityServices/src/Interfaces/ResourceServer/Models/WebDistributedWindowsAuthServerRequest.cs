@@ -1,0 +1,48 @@
+namespace Relativity.Services.Interfaces.ResourceServer.Models
+{
+	using System;
+
+	using Relativity.Services.Interfaces.Shared.Models;
+	using Relativity.Services.ResourceServer.Models.Interfaces;
+
+	/// <summary>
+	/// Update payload for a distributed server using Windows authentication. Only status, keywords
+	/// and notes can be changed.
+	/// </summary>
+	public class WebDistributedWindowsAuthServerRequest : IHaveStatus, IHaveKeywordsAndNotes
+	{
+		public ObjectIdentifier Status { get; set; }
+
+		public string Keywords { get; set; }
+
+		public string Notes { get; set; }
+
+		public WebDistributedWindowsAuthServerRequest()
+		{
+		}
+
+		/// <summary>
+		/// Copies the editable fields from the response. A null response throws
+		/// ArgumentNullException.
+		/// </summary>
+		public WebDistributedWindowsAuthServerRequest(WebDistributedWindowsAuthServerResponse response)
+		{
+			if (response == null)
+			{
+				throw new ArgumentNullException("response");
+			}
+
+			this.Status = new ObjectIdentifier(response.Status);
+			this.Keywords = response.Keywords;
+			this.Notes = response.Notes;
+		}
+
+		/// <summary>
+		/// Implicit conversion through the copying constructor, so a null response throws.
+		/// </summary>
+		public static implicit operator WebDistributedWindowsAuthServerRequest(WebDistributedWindowsAuthServerResponse response)
+		{
+			return new WebDistributedWindowsAuthServerRequest(response);
+		}
+	}
+}

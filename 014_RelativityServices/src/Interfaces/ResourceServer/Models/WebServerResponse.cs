@@ -1,0 +1,51 @@
+namespace Relativity.Services.Interfaces.ResourceServer.Models
+{
+	using System;
+	using System.Collections.Generic;
+
+	using Relativity.Services.Interfaces.Shared.Models;
+	using Relativity.Services.ResourceServer.Models.Interfaces;
+	using Action = Relativity.Services.Interfaces.Shared.Models.Action;
+
+	/// <summary>
+	/// Response model for a web server. The redirect-failure and user-count fields are read-only,
+	/// and WebServerRequest does not carry them.
+	/// </summary>
+	public class WebServerResponse : DisplayableObjectIdentifier, IHaveType, IHaveDisplayableStatus, IHaveVersion, IHaveUrl, IHaveIsUserLoadBalancingEnabled, IHaveFailedRedirectionAttemptCount, IHaveLastRedirectFailedOn, IHaveCurrentUserCount, IHaveKeywordsAndNotes, IHaveMetaAndActions, IHaveCreatedAndModified
+	{
+		public DisplayableObjectIdentifier Type { get; set; }
+
+		public DisplayableObjectIdentifier Status { get; set; }
+
+		public string Url { get; set; }
+
+		public bool IsUserLoadBalancingEnabled { get; set; }
+
+		public int FailedRedirectionAttemptCount { get; set; }
+
+		/// <summary>
+		/// Nullable, so null can mean no redirect failure has been recorded.
+		/// </summary>
+		public DateTime? LastRedirectFailedOn { get; set; }
+
+		public int CurrentUserCount { get; set; }
+
+		public string Version { get; set; }
+
+		public string Keywords { get; set; }
+
+		public string Notes { get; set; }
+
+		public DateTime CreatedOn { get; set; }
+
+		public DisplayableObjectIdentifier CreatedBy { get; set; }
+
+		public DisplayableObjectIdentifier LastModifiedBy { get; set; }
+
+		public DateTime LastModifiedOn { get; set; }
+
+		public Meta Meta { get; set; }
+
+		public List<Action> Actions { get; set; }
+	}
+}

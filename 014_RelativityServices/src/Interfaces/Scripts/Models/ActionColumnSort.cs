@@ -1,0 +1,12 @@
+namespace Relativity.Services.Interfaces.Scripts.Models
+{
+    /// <summary>
+    /// Sort order for one result column, named by ColumnName.
+    /// </summary>
+    public class ActionColumnSort
+    {
+        public ActionColumnSort() { }
+        public string ColumnName { get; set; }
+        public SortEnum Direction { get; set; }
+    }
+}

@@ -1,0 +1,11 @@
+namespace Relativity.Services.Interfaces.Scripts.Models
+{
+    /// <summary>
+    /// Names a result field and its field type.
+    /// </summary>
+    public class ScriptResultField
+    {
+        public string Name { get; set; }
+        public FieldType FieldType { get; set; }
+    }
+}

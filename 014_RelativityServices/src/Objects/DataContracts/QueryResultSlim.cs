@@ -1,0 +1,67 @@
+namespace Relativity.Services.Objects.DataContracts
+{
+	using System.Collections.Generic;
+	using System.Diagnostics.CodeAnalysis;
+
+	/// <summary>
+	/// Represents the result rows returned of a single Object query request for Slim endpoint.
+	/// </summary>
+	public class QueryResultSlim
+	{
+		/// <summary>
+		/// Gets or sets the Query total result count. Returned always if the 'IncludeIDWindow' property on the Request is set to 'true' (default is false). Otherwise it will be equal to -1 and the Query will return only the results size of 'QueryMaximumResults'.
+		/// </summary>
+		[SuppressMessage(
+			"Microsoft.Naming",
+			"CA1720:IdentifiersShouldNotContainTypeNames",
+			MessageId = "int",
+			Justification = "Modifying the name would introduce a breaking change.")]
+		public int TotalCount { get; set; }
+
+		/// <summary>
+		/// Gets or sets the offsetting is actually performed in a post-processing step taking place after the FIRST QUERY PHASE (finding rows for search) and SECOND QUERY PHASE (populating the results).
+		/// </summary>
+		public int CurrentStartIndex { get; set; }
+
+		/// <summary>
+		/// Gets or sets count of Objects returned by the query.
+		/// </summary>
+		public int ResultCount { get; set; }
+
+		/// <summary>
+		/// The type information for every row in Objects. Each row's Values list follows the order
+		/// of the requested fields, and Fields below describes those fields in the same order.
+		/// </summary>
+		public ObjectType ObjectType { get; set; }
+
+		/// <summary>
+		/// Gets or sets the rows returned by the query.
+		/// </summary>
+		public List<RelativityObjectSlim> Objects { get; set; } = new List<RelativityObjectSlim>();
+
+		/// <summary>
+		/// Gets or sets the IDS OF THE ARTIFACTS BEING RETURNED - THIS IS optional BASED ON "PARAMETERS.INCLUDEIDWINDOW". AND ALWAYS RETURNED IF SPECIFIED THIS WILL SPIKE SEARCH SPEED BY RE-USING THE EXACT SAME PRIMARY KEY DTSEARCH RESULTS INSTEAD OF HAVING DTSEARCH RE-SEARCH THE ENTIRE INDEX FOR THE SAME EXACT SEARCH QUERY - IT DOESN'T HURT TO SPECIFY THIS ON THE FIRST CALL TO GET OBJECTS IN CASE YOU NEED TO PAGE UNLESS YOU GET TOO MANY OBJECTS AND YOU'RE CONCERNED ABOUT PERFORMANCE.
+		/// </summary>
+		public List<int> IDWindow { get; set; } = new List<int>();
+
+		/// <summary>
+		/// Gets or sets list of rank of the Artifascts in the Idwindow list ordered by the same way this series is ordered.
+		/// </summary>
+		public List<double?> RankWindow { get; set; } = new List<double?>();
+
+		/// <summary>
+		/// Gets or sets the sample details in response of SampleParameters in Query request.
+		/// </summary>
+		public SampleDetails SampleDetails { get; set; }
+
+		/// <summary>
+		/// Gets or sets all the identifying and type information for the fields being returned by the object query.
+		/// </summary>
+		public List<Field> Fields { get; set; }
+
+		/// <summary>
+		/// Gets or sets field that is returned when traversing over many-to-many field boundaries from one object type to something else.
+		/// </summary>
+		public Field RelationalField { get; set; }
+	}
+}

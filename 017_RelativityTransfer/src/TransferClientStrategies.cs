@@ -1,0 +1,16 @@
+namespace Relativity.Transfer
+{
+	/// <summary>
+	/// Well known transfer client strategies.
+	/// </summary>
+	public static class TransferClientStrategies
+	{
+		/// <summary>
+		/// Default well known Transfer client strategy:
+		/// 1st preference: Aspera,
+		/// 2nd preference: Native,
+		/// 3rd preference: Acceleration
+		/// </summary>
+		public static ITransferClientStrategy DefaultStrategy => new TransferClientStrategy(); // use default preference
+	}
+}

@@ -1,0 +1,28 @@
+Namespace Utility
+''' <summary>
+''' Serializable, with the serialization constructor, so the exception can be serialized and
+''' rebuilt.
+''' </summary>
+<Serializable()> _
+Public Class CacheItemValueInitializationException
+  Inherits Exception
+
+  Public Sub New()
+    MyBase.New()
+  End Sub
+
+  Public Sub New(ByVal message As String)
+    MyBase.New(message)
+  End Sub
+
+  Public Sub New(ByVal message As String, ByVal innerException As Exception)
+    MyBase.New(message, innerException)
+  End Sub
+
+  Public Sub New(ByVal info As Runtime.Serialization.SerializationInfo, ByVal context As Runtime.Serialization.StreamingContext)
+    MyBase.New(info, context)
+  End Sub
+
+End Class
+
+End Namespace

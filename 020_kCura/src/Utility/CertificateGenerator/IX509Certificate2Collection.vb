@@ -1,0 +1,16 @@
+Imports System.Security.Cryptography.X509Certificates
+
+Namespace Utility.CertificateGenerator
+
+    Public Interface IX509Certificate2Collection
+
+        ''' <summary>
+        ''' Matches on certificate hash bytes, pairing with IX509Certificate2.GetCertHash.
+        ''' </summary>
+        Function Contains(ByVal certHash As Byte()) As Boolean
+        Function Find(ByVal findType As X509FindType, ByVal findValue As Object, ByVal validOnly As Boolean) As IX509Certificate2Collection
+        Function GetList() As List(Of IX509Certificate2)
+        ReadOnly Property Count() As Integer
+
+    End Interface
+	End Namespace

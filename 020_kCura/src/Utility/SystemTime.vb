@@ -1,0 +1,56 @@
+Namespace Utility
+	''' <summary>
+	''' Process-wide clock. While an override is set, Now and UtcNow both return that exact value,
+	''' whatever its Kind. OverrideTime(Nothing) restores the real clock. One lock guards both
+	''' creation and reads.
+	''' </summary>
+	Public Class SystemTime
+
+		Private Shared _instance As SystemTime
+		Private Shared _lockObject As New Object()
+		Private Shared _overrideTime As DateTime?
+
+		Public Shared ReadOnly Property Instance() As SystemTime
+
+			Get
+				SyncLock _lockObject
+					If _instance Is Nothing Then
+						_instance = New SystemTime
+					End If
+				End SyncLock
+				Return _instance
+			End Get
+		End Property
+
+
+		Private Sub New()
+		End Sub
+
+		Public Function Now() As DateTime
+			SyncLock _lockObject
+				Dim systemTime As DateTime = DateTime.Now
+				If _overrideTime.HasValue Then
+					systemTime = _overrideTime.Value
+				End If
+				Return systemTime
+			End SyncLock
+		End Function
+
+		Public Function UtcNow() As DateTime
+			SyncLock _lockObject
+				Dim systemTime As DateTime = DateTime.UtcNow
+				If _overrideTime.HasValue Then
+					systemTime = _overrideTime.Value
+				End If
+				Return systemTime
+			End SyncLock
+		End Function
+
+		Public Sub OverrideTime(ByVal setTime As DateTime?)
+			SyncLock _lockObject
+				_overrideTime = setTime
+			End SyncLock
+		End Sub
+
+	End Class
+End Namespace
