@@ -1,6 +1,6 @@
 using System;
 
-namespace Relativity.Kepler.Logging
+namespace Relativity.Logging
 {
     /// <summary>
     /// Logging interface.

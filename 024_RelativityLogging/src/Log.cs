@@ -1,4 +1,4 @@
-namespace Relativity.Kepler.Logging
+namespace Relativity.Logging
 {
 	public static class Log
 	{
