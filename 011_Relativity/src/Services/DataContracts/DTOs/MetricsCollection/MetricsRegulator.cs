@@ -29,6 +29,9 @@ namespace Relativity.Services.DataContracts.DTOs.MetricsCollection
         /// </summary>
         private static readonly Regex _unescapedWildcardRegex = new Regex(_UNESCAPED_WILDCARD_REGEX, RegexOptions.Compiled);
 
+        // An escaped backslash followed by an escaped "*" or "\" in Regex.Escape output.
+        private static readonly Regex _patternEscapeRegex = new Regex(@"\\\\(\\[\\*])", RegexOptions.Compiled);
+
         private List<string> _patterns;
 
         /// <summary>
@@ -121,6 +124,8 @@ namespace Relativity.Services.DataContracts.DTOs.MetricsCollection
         {
             var escapedPattern = Regex.Escape(pattern);
             var replaceWildcards = _unescapedWildcardRegex.Replace(escapedPattern, ".*");
+            // The pattern's own escapes "\*" and "\\" become a literal star and a literal backslash.
+            replaceWildcards = _patternEscapeRegex.Replace(replaceWildcards, "$1");
             // Anchored at both ends, so a pattern must match the whole bucket. For example,
             // "App.*" matches "app.Load" through IgnoreCase, but "X.App.Load" does not match.
             var finalPattern = $"^{replaceWildcards}$";
