@@ -363,7 +363,7 @@ namespace ConvertToNli
             string fullFilePath = ZlpPathHelper.GetFullPath(filePath);
             // Adding a trailing separator stops "C:\data" from matching a file under
             // "C:\database". The comparison ignores case, as Windows paths do.
-            string fullFolderPath = ZlpPathHelper.GetFullPath(folderPath).TrimEnd('\\') + "\\";
+            string fullFolderPath = ZlpPathHelper.GetFullPath(folderPath).TrimEnd('\\', '/') + Path.DirectorySeparatorChar;
             return fullFilePath.StartsWith(fullFolderPath, StringComparison.OrdinalIgnoreCase);
         }
 

@@ -22,7 +22,8 @@ namespace ZetaLongPaths
         {
             get
             {
-                string parent = Path.GetDirectoryName(Path.GetFullPath(FullName).TrimEnd('/', '\\'));
+                string full = Path.GetFullPath(FullName);
+                string parent = full == Path.GetPathRoot(full) ? null : Path.GetDirectoryName(full.TrimEnd('/', '\\'));
                 return string.IsNullOrEmpty(parent) ? null : new ZlpDirectoryInfo(parent);
             }
         }
