@@ -610,7 +610,9 @@ namespace Fentaza.Relativity.Client
 			{
 				try
 				{
-					int lineNumber = 0;
+					// an image load file has no header line: its first line is record 1
+					bool hasHeader = action == Action.Import;
+					int lineNumber = hasHeader ? 0 : 1;
 					using (StreamWriter sw = new StreamWriter(loadfileErrorLinesFileInfo.OpenCreate()))
 					{
 						using (StreamReader sr = new StreamReader(loadfileFileInfo.OpenRead()))
@@ -618,7 +620,7 @@ namespace Fentaza.Relativity.Client
 							while (!sr.EndOfStream)
 							{
 								string line = sr.ReadLine();
-								if (lineNumber == 0 || loadfileLineIdsWithErrors.Contains(lineNumber))
+								if ((hasHeader && lineNumber == 0) || loadfileLineIdsWithErrors.Contains(lineNumber))
 								{
 									sw.WriteLine(line);
 								}
