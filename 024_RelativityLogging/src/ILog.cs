@@ -131,5 +131,25 @@ namespace Relativity.Logging
         /// <param name="obj">The value of the property to push.</param>
         /// <returns>A handle that removes the property when disposed.</returns>
         IDisposable LogContextPushProperty(string propertyName, object obj);
+
+        /// <summary>
+        /// If the channel is enabled.
+        /// </summary>
+        bool IsEnabled { get; }
+
+        /// <summary>
+        /// Application of the logger.
+        /// </summary>
+        string Application { get; }
+
+        /// <summary>
+        /// The sub system of the logger.
+        /// </summary>
+        string SubSystem { get; }
+
+        /// <summary>
+        /// The system of the logger.
+        /// </summary>
+        string System { get; }
     }
 }
