@@ -49,7 +49,7 @@ Namespace Data
 			End Function
 
 			Private Function Sort(ByVal newDatasource As DataTable, ByVal oldDataSource As DataTable, ByVal parentId As Int32, ByVal level As Int32, ByVal levelColumnName As String) As DataView
-				For Each row As DataRow In oldDataSource.Rows
+				For Each row As System.Data.DataRow In oldDataSource.Rows
 					' Every call scans all rows, so cost grows with rows times nodes, and
 					' recursion depth equals tree depth.
 					If CType(row.Item(_parentColumnName), Int32) = parentId Then
@@ -91,7 +91,7 @@ Namespace Data
 			Dim returnTable As New DataTable
 			' Each source row becomes a string column named from its pivot cell; a duplicate pivot
 			' value, or one equal to newColumnName, makes Columns.Add throw.
-			For Each currentRow As DataRow In toInvert.Rows
+			For Each currentRow As System.Data.DataRow In toInvert.Rows
 				returnTable.Columns.Add(currentRow.Item(pivotColumnIndex).ToString)
 			Next
 			returnTable.Columns.Add(newColumnName)
@@ -101,7 +101,7 @@ Namespace Data
 			For Each column As DataColumn In toInvert.Columns
 				If column.Ordinal <> pivotColumnIndex Then
 					Dim newRow As New ArrayList
-					For Each currentRow As DataRow In toInvert.Rows
+					For Each currentRow As System.Data.DataRow In toInvert.Rows
 						newRow.Add(currentRow.Item(column.ColumnName))
 					Next
 					newRow.Add(column.ColumnName)

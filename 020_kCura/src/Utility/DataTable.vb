@@ -81,7 +81,7 @@ Public Class DataTable
 	''' <param name="stream">Stream to convert.</param>
 	''' <returns>Converted datatable.</returns>
 	''' <remarks>Requires that all rows have the same number of columns</remarks>
-	Public Shared Function CsvToDataTable(ByVal stream As Stream) As System.Data.DataTable
+	Public Shared Function CsvToDataTable(ByVal stream As System.IO.Stream) As System.Data.DataTable
 		Dim dt As New System.Data.DataTable
 		' Disposing the reader also closes the caller's stream.
 		Using sr As New StreamReader(stream)

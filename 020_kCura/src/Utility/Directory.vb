@@ -162,7 +162,7 @@ Public Class Directory
     If exceptOnAccessError = False Then
       result = System.IO.Directory.Exists(directory)
     Else
-      result = Not System.IO.Directory.GetCreationTimeUtc(directory).CompareTo(New DateTime(1601, 1, 1)) = 0
+      result = Not System.IO.Directory.GetCreationTimeUtc(directory).CompareTo(New System.DateTime(1601, 1, 1)) = 0
     End If
     Return result
   End Function

@@ -129,7 +129,7 @@ Namespace Utility
 		''' <summary>
 		''' Append is False, so any existing file is overwritten.
 		''' </summary>
-		Public Overridable Sub CreateTextFile(ByVal path As String, ByVal bodyText As String, ByVal encoding As Text.Encoding)
+		Public Overridable Sub CreateTextFile(ByVal path As String, ByVal bodyText As String, ByVal encoding As System.Text.Encoding)
 			Using Writer As New StreamWriter(path, False, encoding)
 				Writer.Write(bodyText)
 			End Using
@@ -227,7 +227,7 @@ Namespace Utility
 			''' Without args every Lf is counted. With args, quoted fields are parsed so that line
 			''' breaks inside the bound characters do not count.
 			''' </summary>
-			Public Sub CountLines(ByVal encoding As Text.Encoding, Optional ByVal args As LineCounterArgs = Nothing)
+			Public Sub CountLines(ByVal encoding As System.Text.Encoding, Optional ByVal args As LineCounterArgs = Nothing)
 				If (args Is Nothing) Then
 					CountLinesSimple(encoding)
 				Else
@@ -269,7 +269,7 @@ Namespace Utility
 			End Function
 
 			Private Function GetSimpleDelimitedValue(ByRef hasHitEndOfLine As Boolean) As String
-				Dim s As New Text.StringBuilder
+				Dim s As New System.Text.StringBuilder
 				While Reader.Peek <> -1
 					Dim e As Integer = Reader.Read()
 					If (e = AscW(_delimiter(0))) Then
@@ -343,7 +343,7 @@ Namespace Utility
 			''' bytes counts characters returned by the reader. It equals the file length only when
 			''' every character is one byte.
 			''' </summary>
-			Private Sub CountLinesSimple(ByVal encoding As Text.Encoding)
+			Private Sub CountLinesSimple(ByVal encoding As System.Text.Encoding)
 				Dim newlines As Long = 0
 				Dim bytes As Long = 0
 
@@ -398,7 +398,7 @@ Namespace Utility
 			''' Each GetLine call counts as one record. Progress fires by elapsed time rather than
 			''' by step, and Complete always reports total as the bytes read.
 			''' </summary>
-			Private Sub CountLinesBounded(ByVal args As LineCounterArgs, ByVal encoding As Text.Encoding)
+			Private Sub CountLinesBounded(ByVal args As LineCounterArgs, ByVal encoding As System.Text.Encoding)
 				Dim newlines As Long = 0
 				Dim bytes As Long = 0
 
@@ -570,7 +570,7 @@ Namespace Utility
 				Dim numBytesRead As Int32 = fs.Read(data, 0, chunkSize)     ' always (It returns 0 if at end of file.)
 				fs.Close()
 
-				Array.Resize(data, numBytesRead)  ' only keep initialized portion of array
+				System.Array.Resize(data, numBytesRead)  ' only keep initialized portion of array
 				Return data
 			End Function
 
@@ -685,7 +685,7 @@ Namespace Utility
 		''' UnicodeEncoding. Example: index 10 in UTF-16 seeks to byte 20. Near the end of the file
 		''' the result can be shorter than count.
 		''' </summary>
-		Public Function ReadStringChunkFromFile(ByVal path As String, ByVal index As Integer, ByVal count As Integer, ByVal encoding As Text.Encoding) As String
+		Public Function ReadStringChunkFromFile(ByVal path As String, ByVal index As Integer, ByVal count As Integer, ByVal encoding As System.Text.Encoding) As String
 			Dim reader As New StreamReader(path, encoding, True)
 			Dim result(count - 1) As Char
 			Dim step_size As Integer = 1

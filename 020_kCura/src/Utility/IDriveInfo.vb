@@ -25,7 +25,7 @@ Public Interface IDriveInfo
 	''' Gets the type of the current instance.
 	''' </summary>
 	''' <returns>The runtime type of the current instance.</returns>
-	Function [GetType]() As Type
+	Function [GetType]() As System.Type
 	''' <summary>
 	''' Returns a System.String representing the name of this drive.
 	''' </summary>

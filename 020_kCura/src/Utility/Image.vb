@@ -123,7 +123,9 @@ Namespace Utility
 
 
 							'Create the image instance for this page
-							img = iTextSharp.text.Image.GetInstance(bmp, System.Drawing.Imaging.ImageFormat.Bmp)
+							Dim frame As New MemoryStream()
+							bmp.Save(frame, System.Drawing.Imaging.ImageFormat.Bmp)
+							img = iTextSharp.text.Image.GetInstance(frame.ToArray())
 							img.ScaleToFit(pdfDoc.PageSize.Width, pdfDoc.PageSize.Height)
 							'use half of the difference between the document page and the image dim to center on page
 							xPosition = (pdfDoc.PageSize.Width - img.ScaledWidth) / 2

@@ -239,7 +239,7 @@ Public Class LazyMemoryCache
 					' The deadline counts from when the policy is built, before the factory runs.
 					' With a 10-minute span and a 30-second factory, the value stays cached for
 					' about 9.5 minutes.
-					GetCacheItemPolicy.AbsoluteExpiration = DateTime.UtcNow.Add(expirationTimespan)
+					GetCacheItemPolicy.AbsoluteExpiration = System.DateTime.UtcNow.Add(expirationTimespan)
 				Case Else
 					GetCacheItemPolicy.SlidingExpiration = expirationTimespan
 			End Select

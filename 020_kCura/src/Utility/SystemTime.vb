@@ -8,7 +8,7 @@ Namespace Utility
 
 		Private Shared _instance As SystemTime
 		Private Shared _lockObject As New Object()
-		Private Shared _overrideTime As DateTime?
+		Private Shared _overrideTime As System.DateTime?
 
 		Public Shared ReadOnly Property Instance() As SystemTime
 
@@ -26,9 +26,9 @@ Namespace Utility
 		Private Sub New()
 		End Sub
 
-		Public Function Now() As DateTime
+		Public Function Now() As System.DateTime
 			SyncLock _lockObject
-				Dim systemTime As DateTime = DateTime.Now
+				Dim systemTime As System.DateTime = System.DateTime.Now
 				If _overrideTime.HasValue Then
 					systemTime = _overrideTime.Value
 				End If
@@ -36,9 +36,9 @@ Namespace Utility
 			End SyncLock
 		End Function
 
-		Public Function UtcNow() As DateTime
+		Public Function UtcNow() As System.DateTime
 			SyncLock _lockObject
-				Dim systemTime As DateTime = DateTime.UtcNow
+				Dim systemTime As System.DateTime = System.DateTime.UtcNow
 				If _overrideTime.HasValue Then
 					systemTime = _overrideTime.Value
 				End If
@@ -46,7 +46,7 @@ Namespace Utility
 			End SyncLock
 		End Function
 
-		Public Sub OverrideTime(ByVal setTime As DateTime?)
+		Public Sub OverrideTime(ByVal setTime As System.DateTime?)
 			SyncLock _lockObject
 				_overrideTime = setTime
 			End SyncLock

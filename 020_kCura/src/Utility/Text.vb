@@ -158,7 +158,7 @@ Namespace Utility
 					' DirectCast requires. A plain Object array would fail the cast.
 					_allEncodings = DirectCast(tempList.ToArray(GetType(Encoding)), Encoding())
 					' The result is ordered by display name, not by code page id.
-					Array.Sort(_allEncodings, New EncodingComparer)
+					System.Array.Sort(_allEncodings, New EncodingComparer)
 				End If
 
 				Return _allEncodings

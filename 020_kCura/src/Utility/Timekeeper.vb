@@ -30,7 +30,7 @@ Namespace Utility
 
 			Dim a() As String = New String(_dict.Keys.Count - 1) {}
 			_dict.Keys.CopyTo(a, 0)
-			Array.Sort(a)
+			System.Array.Sort(a)
 
 			Dim count As Int32
 			Dim length As Long
@@ -55,7 +55,7 @@ Namespace Utility
 
 			Dim a() As String = New String(_dict.Keys.Count - 1) {}
 			_dict.Keys.CopyTo(a, 0)
-			Array.Sort(a)
+			System.Array.Sort(a)
 
 			' The first call fixes the file name and writes the header, and later calls append one
 			' row to that file. Rows line up with the header only while the set of keys stays the
@@ -120,7 +120,7 @@ Namespace Utility
 			If (_dict.ContainsKey(key)) Then
 				Dim dict As ConcurrentDictionary(Of Int32, Entry) = _dict(key)
 				If (dict.ContainsKey(thread)) Then
-					dict(thread).StartTime = DateTime.Now().Ticks
+					dict(thread).StartTime = System.DateTime.Now().Ticks
 				Else
 					dict(thread) = New Entry
 				End If
@@ -141,8 +141,8 @@ Namespace Utility
 			' the start is reset, a second MarkEnd counts the time since the previous one.
 			Dim dict As ConcurrentDictionary(Of Int32, Entry) = _dict(key)
 			dict(thread).Count += 1
-			dict(thread).Length += CType((DateTime.Now().Ticks() - dict(thread).StartTime) / TimeSpan.TicksPerMillisecond, Long)
-			dict(thread).StartTime = DateTime.Now.Ticks
+			dict(thread).Length += CType((System.DateTime.Now().Ticks() - dict(thread).StartTime) / TimeSpan.TicksPerMillisecond, Long)
+			dict(thread).StartTime = System.DateTime.Now.Ticks
 		End Sub
 
 		Public Class Entry
@@ -151,7 +151,7 @@ Namespace Utility
 			Public Count As Integer = 0
 
 			Public Sub New()
-				StartTime = DateTime.Now.Ticks
+				StartTime = System.DateTime.Now.Ticks
 			End Sub
 		End Class
 

@@ -66,6 +66,13 @@ Namespace Data.RowDataGateway
 			Me.New(connectionData.Server, connectionData.Database, connectionData.Username, connectionData.Password)
 		End Sub
 
+		''' <summary>
+		''' Connects with the provider's full connection string, initial catalog included.
+		''' </summary>
+		Public Sub New(ByVal connectionProvider As ISqlConnectionProvider)
+			Me.New(connectionProvider.GetConnection(True).ConnectionString)
+		End Sub
+
 		Public Sub New(ByVal connectionString As String)
 			_logGateway = If(_logProvider IsNot Nothing, _logProvider.Invoke(), Nothing)
 			_connString = kCura.Config.Config.EnsureAppNameInConnectionString(connectionString)
@@ -164,7 +171,7 @@ Namespace Data.RowDataGateway
 		''' Opens a new connection on every call, separate from the shared one. It is not enlisted
 		''' in the current transaction and Cancel does not reach it, and the caller must dispose it.
 		''' </summary>
-		Public Async Function GetConnectionAsync() As Task(Of SqlConnection)
+		Public Overrides Async Function GetConnectionAsync() As Task(Of SqlConnection)
 			Dim connection = New SqlConnection(_connString)
 			Await connection.OpenAsync()
 			Return connection
@@ -269,7 +276,7 @@ Namespace Data.RowDataGateway
 		Private Sub LogUnknownFailureEvent(ex As Exception, logger As SqlExecutionLogger, statement As String, parameters As IEnumerable(Of IDbDataParameter), timeout As Integer)
 			Dim database As String = Me.Database
 			Dim server As String = Me.ServerName
-			logger.LogUnknownFailureEvent(ex, database, server, statement, parameters, timeout)
+			logger.LogUnknownFailureEvent(ex, database, server, statement, parameters, timeout, TypeOf ex Is InvalidOperationException)
 		End Sub
 
 		Public Overrides Function ExecuteNonQuerySQLStatement(ByVal sqlStatement As String) As Integer
@@ -1188,6 +1195,116 @@ Namespace Data.RowDataGateway
 			Next
 
 			Return bcopy
+		End Function
+
+#End Region
+
+#Region " Async "
+
+		' The QueryInformation overloads run through the statement methods above, so they share
+		' their retries, logging, connection handling and transaction.
+
+		Private Shared Function GetSqlParameters(ByVal query As QueryInformation) As IEnumerable(Of SqlParameter)
+			Return query.Cast(Of SqlParameter)().ToArray()
+		End Function
+
+		Public Overrides Async Function GetConnectionAsync(ByVal cancellationToken As Threading.CancellationToken) As Task(Of SqlConnection)
+			Dim connection = New SqlConnection(_connString)
+			Await connection.OpenAsync(cancellationToken)
+			Return connection
+		End Function
+
+		Public Overrides Function BeginTransactionAsync() As Task
+			Return BeginTransactionAsync(Threading.CancellationToken.None)
+		End Function
+
+		Public Overrides Async Function BeginTransactionAsync(ByVal cancelToken As Threading.CancellationToken) As Task
+			Await _connection.OpenAsync(cancelToken)
+			_transaction = _connection.BeginTransaction()
+		End Function
+
+		Public Overrides Function ExecuteNonQueryAsync(ByVal query As QueryInformation) As Task(Of Integer)
+			If query.ExecuteAsStroedProcedure Then Return Task.FromResult(ExecuteProcedureNonQuery(query.Statement, GetSqlParameters(query), query.TimeOut))
+			Return Task.FromResult(ExecuteNonQuerySQLStatement(query.Statement, GetSqlParameters(query), query.TimeOut))
+		End Function
+
+		Public Overrides Function ExecuteQueryAsReaderAsync(ByVal query As QueryInformation) As Task(Of SqlDataReader)
+			If query.ExecuteAsStroedProcedure Then Return Task.FromResult(ExecuteProcedureAsReader(query.Statement, GetSqlParameters(query), query.TimeOut))
+			Return Task.FromResult(ExecuteSQLStatementAsReader(query.Statement, GetSqlParameters(query), query.TimeOut))
+		End Function
+
+		Public Overrides Async Function ExecuteQueryAsDataTableAsync(ByVal query As QueryInformation) As Task(Of DataTable)
+			If Not query.ExecuteAsStroedProcedure Then Return ExecuteSqlStatementAsDataTable(query.Statement, GetSqlParameters(query), query.TimeOut, query.RetryWithoutHashJoin)
+			Dim table As New DataTable()
+			Try
+				Using reader As SqlDataReader = Await ExecuteQueryAsReaderAsync(query)
+					If reader IsNot Nothing Then table.Load(reader)
+				End Using
+			Finally
+				ReleaseConnection()
+			End Try
+			Return table
+		End Function
+
+		Public Overrides Function ExecuteQueryAsScalarAsync(Of T)(ByVal query As QueryInformation) As Task(Of T)
+			Return Task.FromResult(ExecuteSqlStatementAsScalar(Of T)(query.Statement, GetSqlParameters(query), query.TimeOut))
+		End Function
+
+		Public Overrides Function ExecuteQueryAsObjectAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Task(Of T))) As Task(Of T)
+			Return ExecuteQueryAsObjectAsync(query, Function(reader As IDataReader, token As Threading.CancellationToken) converter(reader))
+		End Function
+
+		''' <summary>
+		''' Only the first row is converted, as in ExecuteSqlStatementAsObject.
+		''' </summary>
+		Public Overrides Async Function ExecuteQueryAsObjectAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Threading.CancellationToken, Task(Of T))) As Task(Of T)
+			Dim list As List(Of T) = Await ExecuteQueryAsListAsync(query, converter, 1)
+			Return list.FirstOrDefault()
+		End Function
+
+		Public Overrides Function ExecuteQueryAsListAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Task(Of T))) As Task(Of List(Of T))
+			Return ExecuteQueryAsListAsync(query, Function(reader As IDataReader, token As Threading.CancellationToken) converter(reader))
+		End Function
+
+		Public Overrides Function ExecuteQueryAsListAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Threading.CancellationToken, Task(Of T))) As Task(Of List(Of T))
+			Return ExecuteQueryAsListAsync(query, converter, Integer.MaxValue)
+		End Function
+
+		Private Overloads Async Function ExecuteQueryAsListAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Threading.CancellationToken, Task(Of T)), ByVal maxRows As Integer) As Task(Of List(Of T))
+			Dim result As New List(Of T)
+			Try
+				Using reader As SqlDataReader = Await ExecuteQueryAsReaderAsync(query)
+					Do While reader IsNot Nothing AndAlso result.Count < maxRows AndAlso Await reader.ReadAsync(query.CancellationToken)
+						result.Add(Await converter(reader, query.CancellationToken))
+					Loop
+				End Using
+			Catch ex As Exception
+				Throw New ExecuteSQLStatementFailedException("SQL Statement Failed:" & Environment.NewLine & query.Statement, ex)
+			Finally
+				ReleaseConnection()
+			End Try
+			Return result
+		End Function
+
+		Public Overrides Async Function ExecuteBulkCopyAsync(ByVal dataTable As DataTable, ByVal bulkCopyParameters As SqlBulkCopyParameters, ByVal cancelToken As Threading.CancellationToken) As Task
+			Using bcopy As SqlBulkCopy = GetSqlBulkCopyObjectFromParameters(bulkCopyParameters)
+				Try
+					Await bcopy.WriteToServerAsync(dataTable, cancelToken)
+				Finally
+					ReleaseConnection()
+				End Try
+			End Using
+		End Function
+
+		Public Overrides Async Function ExecuteBulkCopyAsync(ByVal dataReader As IDataReader, ByVal bulkCopyParameters As SqlBulkCopyParameters, ByVal cancelToken As Threading.CancellationToken) As Task
+			Using bcopy As SqlBulkCopy = GetSqlBulkCopyObjectFromParameters(bulkCopyParameters)
+				Try
+					Await bcopy.WriteToServerAsync(dataReader, cancelToken)
+				Finally
+					dataReader.Close()
+					ReleaseConnection()
+				End Try
+			End Using
 		End Function
 
 #End Region

@@ -66,7 +66,7 @@ END"
 		Call CloseDataReader(reader)
 	End Sub
 
-	Public Sub FillDataAdapterWaitForDeadlocks(dataAdapter As SqlDataAdapter, dataTable As DataTable)
+	Public Sub FillDataAdapterWaitForDeadlocks(dataAdapter As SqlDataAdapter, dataTable As System.Data.DataTable)
 		' Fill is wrapped in a function so the retry policy can run it again after a deadlock.
 		Dim query As Func(Of Integer) = Function()
 										  Return dataAdapter.Fill(dataTable)
@@ -75,7 +75,7 @@ END"
 		ExecuteQueryWithRetryOnDeadlock(query, Nothing)
 	End Sub
 
-	Friend Sub FillDataAdapterWaitForDeadlocks(dataAdapter As SqlDataAdapter, dataTable As DataTable, logger As SqlExecutionLogger)
+	Friend Sub FillDataAdapterWaitForDeadlocks(dataAdapter As SqlDataAdapter, dataTable As System.Data.DataTable, logger As SqlExecutionLogger)
 		Dim query As Func(Of Integer) = Function()
 										  Return dataAdapter.Fill(dataTable)
 									  End Function
@@ -218,7 +218,7 @@ END"
 			Return finalException
 		End If
 
-		Dim builder As New Text.StringBuilder()
+		Dim builder As New System.Text.StringBuilder()
 		builder.AppendLine("Final exception:")
 		builder.AppendLine(finalException.ToString())
 		' Other exceptions are written last to first. With three, the order is "Exception 3",
@@ -488,8 +488,8 @@ END"
 			' A non-Nothing collection must hold at least one parameter, because removing the
 			' trailing comma needs a character to remove.
 			If parameters IsNot Nothing Then
-				Dim paramDefinitionsList As New Text.StringBuilder
-				Dim paramConstructionList As New Text.StringBuilder
+				Dim paramDefinitionsList As New System.Text.StringBuilder
+				Dim paramConstructionList As New System.Text.StringBuilder
 				For Each param As SqlParameter In parameters
 					paramDefinitionsList.Append(String.Format(" {0} {1},", param.ParameterName, GetSqlDBTypeString(param)))
 					' Each outer parameter is passed through under its own name, for example "@A =

@@ -27,6 +27,13 @@ Namespace Data.RowDataGateway
 			Return Function() random.NextDouble()
 		End Function
 
+		''' <summary>
+		''' Tries and waits come from Config, read each time a failure is classified.
+		''' </summary>
+		Public Sub New(queryLogic As Func(Of T), logger As Logging.SqlExecutionLogger)
+			Me.New(queryLogic, logger, Function() Config.NumberOfTriesOnDeadlock, Function() Config.DeadlockWaitDurationMilliseconds, Function() Config.NumberOfTriesOnTimeout, Function() Config.TimeoutBaseWaitDurationMilliseconds, Function() Config.NumberOfTriesOnAzureSqlTransientError, Function() Config.AzureSqlTransientErrorWaitDurationMilliseconds)
+		End Sub
+
 		Public Sub New(queryLogic As Func(Of T), logger As Logging.SqlExecutionLogger, deadlockRetries As Func(Of Int32), deadlockWaitMillis As Func(Of Int32), timeoutRetries As Func(Of Int32), timeoutBaseWaitMillis As Func(Of Int32), transientRetries As Func(Of Int32), transientWaitMillis As Func(Of Int32))
 			Me.New(queryLogic, logger, deadlockRetries, deadlockWaitMillis, timeoutRetries, timeoutBaseWaitMillis, transientRetries, transientWaitMillis, GetRandomnessSource())
 		End Sub

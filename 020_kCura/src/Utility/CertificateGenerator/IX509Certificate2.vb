@@ -1,6 +1,6 @@
 Imports System.Security.Cryptography.X509Certificates
 
-Namespace Utility.CertificateGenerator
+Namespace Utility.CertificateGenerator.Interfaces
 
     Public Interface IX509Certificate2
 

@@ -1,6 +1,6 @@
 Imports System.Security.Cryptography.X509Certificates
 
-Namespace Utility.CertificateGenerator
+Namespace Utility.CertificateGenerator.Interfaces
 
     Public Interface IX509Certificate2Collection
 
@@ -11,6 +11,7 @@ Namespace Utility.CertificateGenerator
         Function Find(ByVal findType As X509FindType, ByVal findValue As Object, ByVal validOnly As Boolean) As IX509Certificate2Collection
         Function GetList() As List(Of IX509Certificate2)
         ReadOnly Property Count() As Integer
+        ReadOnly Property Item(ByVal index As Integer) As IX509Certificate2
 
     End Interface
 	End Namespace

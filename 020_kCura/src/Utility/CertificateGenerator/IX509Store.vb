@@ -1,5 +1,5 @@
 Imports System.Security.Cryptography.X509Certificates
-Namespace Utility.CertificateGenerator
+Namespace Utility.CertificateGenerator.Interfaces
 
 	Public Interface IX509Store
 

@@ -109,7 +109,7 @@ Namespace Utility.CertificateGenerator
 			Dim allUsersAppDataRoot As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
 
 			Dim privateKeyDirectory As String = String.Format("{0}\Microsoft\Crypto\RSA\MachineKeys", allUsersAppDataRoot)
-			Dim allFilesInDirectory As String() = Directory.GetFiles(privateKeyDirectory)
+			Dim allFilesInDirectory As String() = System.IO.Directory.GetFiles(privateKeyDirectory)
 			' Only the first Length - 1 characters of the name are matched, so its last character
 			' never takes part. SingleOrDefault throws if two files share the suffix, and
 			' FindFullPrivateKeyFileName then returns Nothing.
@@ -122,10 +122,10 @@ Namespace Utility.CertificateGenerator
 			Dim userAppDataRoot As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
 
 			' GetDirectories throws if this per-user folder does not exist.
-			Dim allUserDirectories As String() = Directory.GetDirectories(String.Format("{0}\Microsoft\Crypto\RSA\", userAppDataRoot))
+			Dim allUserDirectories As String() = System.IO.Directory.GetDirectories(String.Format("{0}\Microsoft\Crypto\RSA\", userAppDataRoot))
 			If (allUserDirectories.Length > 0) Then
 				For Each userDirectory As String In allUserDirectories
-					allFilesInDirectory = Directory.GetFiles(userDirectory)
+					allFilesInDirectory = System.IO.Directory.GetFiles(userDirectory)
 					desiredFile = allFilesInDirectory.SingleOrDefault(Function(file As String) file.EndsWith(keyFileName.Substring(0, keyFileName.Length - 1)))
 					If (Not String.IsNullOrWhiteSpace(desiredFile)) Then
 						Return userDirectory
@@ -298,7 +298,7 @@ Namespace Utility.CertificateGenerator
 				Return _originalInstance.Count
 			End Get
 		End Property
-		Public ReadOnly Property Item(index As Integer) As IX509Certificate2
+		Public ReadOnly Property Item(index As Integer) As IX509Certificate2 Implements IX509Certificate2Collection.Item
 			Get
 				Dim x509 As X509Certificate2 = _originalInstance(index)
 				' Each access creates a new proxy, so two reads of the same index are not the same

@@ -230,7 +230,7 @@ Namespace Utility.CertificateGenerator
                 ' bounds are inclusive. A certificate that is not yet valid counts as expired,
                 ' just like one past NotAfter. The check uses the local clock, matching the local
                 ' times returned by NotBefore and NotAfter.
-                Dim expirationDate As DateTime = DateTime.Now
+                Dim expirationDate As System.DateTime = System.DateTime.Now
                 If expirationDate >= NotBefore And expirationDate <= NotAfter Then
                     _isExpired = False
                 Else

@@ -209,7 +209,7 @@ Namespace Data.RowDataGateway.Async
         Private Sub LogUnknownFailureEvent(ex As System.Exception, logger As SqlExecutionLogger, query As QueryInformation)
             Dim databaseName As String = Me.Database
             Dim serverName As String = Me.ServerName
-            logger.LogUnknownFailureEvent(ex, databaseName, serverName, query.Statement, query, query.TimeOut)
+            logger.LogUnknownFailureEvent(ex, databaseName, serverName, query.Statement, query, query.TimeOut, TypeOf ex Is InvalidOperationException)
         End Sub
 
         Private Function FillDataTable(dataAdapter As SqlDataAdapter) As DataTable
@@ -256,7 +256,11 @@ Namespace Data.RowDataGateway.Async
         ''' based on the value of the OpenConnectionIfClosed property.
         ''' </summary>
         ''' <returns>A task with the state of the underlying connection object.</returns>
-        Public Async Function GetConnectionAsync() As Task(Of SqlConnection)
+        Public Function GetConnectionAsync() As Task(Of SqlConnection) Implements IAsyncContext.GetConnectionAsync
+            Return GetConnectionAsync(CancellationToken.None)
+        End Function
+
+        Public Async Function GetConnectionAsync(cancellationToken As CancellationToken) As Task(Of SqlConnection) Implements IAsyncContext.GetConnectionAsync
             ' When this is False, the connection is returned in whatever state it is in, even
             ' closed or broken.
             If OpenConnectionIfClosed Then
@@ -267,7 +271,7 @@ Namespace Data.RowDataGateway.Async
                 End If
 
                 If _connection.State = ConnectionState.Closed Then
-                    Await _connection.OpenAsync()
+                    Await _connection.OpenAsync(cancellationToken)
                 End If
             End If
 
@@ -283,7 +287,7 @@ Namespace Data.RowDataGateway.Async
         ''' <returns>A task with the state of the underlying connection object.</returns>
         Private Async Function GetConnectionWithRetriesAsync(logger As SqlExecutionLogger, cancellationToken As CancellationToken) As Task(Of SqlConnection)
             ' Opening is retried only on connect timeouts and Azure SQL transient errors.
-            Dim policy As New AsyncQueryRetryPolicy(Of SqlConnection)(Async Function() Await GetConnectionAsync(), cancellationToken, logger)
+            Dim policy As New AsyncQueryRetryPolicy(Of SqlConnection)(Async Function() Await GetConnectionAsync(cancellationToken), cancellationToken, logger)
             policy.RetryOnConnectTimeout()
             policy.RetryOnAzureSqlTransientError()
             Dim connection As SqlConnection = Await policy.RunQuery
@@ -299,8 +303,12 @@ Namespace Data.RowDataGateway.Async
         ''' This opens the connection regardless of OpenConnectionIfClosed, so it requires a closed
         ''' connection. That connection then stays open until commit or rollback.
         ''' </summary>
-        Public Async Function BeginTransactionAsync() As Task
-            Await _connection.OpenAsync()
+        Public Function BeginTransactionAsync() As Task Implements IAsyncContext.BeginTransactionAsync
+            Return BeginTransactionAsync(CancellationToken.None)
+        End Function
+
+        Public Async Function BeginTransactionAsync(cancelToken As CancellationToken) As Task Implements IAsyncContext.BeginTransactionAsync
+            Await _connection.OpenAsync(cancelToken)
             _transaction = _connection.BeginTransaction
         End Function
 
@@ -308,7 +316,7 @@ Namespace Data.RowDataGateway.Async
 
 #Region "ExecuteNonQuery"
 
-        Public Async Function ExecuteNonQueryAsync(query As QueryInformation) As Task(Of Integer)
+        Public Async Function ExecuteNonQueryAsync(query As QueryInformation) As Task(Of Integer) Implements IAsyncContext.ExecuteNonQueryAsync
             Using logger As SqlExecutionLogger = LogQueryStart(query)
 
                 Try
@@ -362,7 +370,7 @@ Namespace Data.RowDataGateway.Async
 
 #Region "ExecuteQuery"
 
-        Public Async Function ExecuteQueryAsDataTableAsync(query As QueryInformation) As Task(Of DataTable)
+        Public Async Function ExecuteQueryAsDataTableAsync(query As QueryInformation) As Task(Of DataTable) Implements IAsyncContext.ExecuteQueryAsDataTableAsync
             Using logger As SqlExecutionLogger = LogQueryStart(query)
                 Try
 
@@ -466,7 +474,7 @@ Namespace Data.RowDataGateway.Async
 
         End Function
 
-        Public Async Function ExecuteQueryAsScalarAsync(Of T)(query As QueryInformation) As Task(Of T)
+        Public Async Function ExecuteQueryAsScalarAsync(Of T)(query As QueryInformation) As Task(Of T) Implements IAsyncContext.ExecuteQueryAsScalarAsync
 
             Dim o As Object
 
@@ -546,11 +554,47 @@ Namespace Data.RowDataGateway.Async
 
         End Function
 
+        Public Function ExecuteQueryAsObjectAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, Task(Of T))) As Task(Of T) Implements IAsyncContext.ExecuteQueryAsObjectAsync
+            Return ExecuteQueryAsObjectAsync(query, Function(reader As IDataReader, token As CancellationToken) converter(reader))
+        End Function
+
+        ''' <summary>
+        ''' Only the first row is converted; with no rows the result is the default of T.
+        ''' </summary>
+        Public Async Function ExecuteQueryAsObjectAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, CancellationToken, Task(Of T))) As Task(Of T) Implements IAsyncContext.ExecuteQueryAsObjectAsync
+            Dim list As List(Of T) = Await ExecuteQueryAsListAsync(query, converter, 1)
+            Return list.FirstOrDefault()
+        End Function
+
+        Public Function ExecuteQueryAsListAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, Task(Of T))) As Task(Of List(Of T)) Implements IAsyncContext.ExecuteQueryAsListAsync
+            Return ExecuteQueryAsListAsync(query, Function(reader As IDataReader, token As CancellationToken) converter(reader))
+        End Function
+
+        Public Function ExecuteQueryAsListAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, CancellationToken, Task(Of T))) As Task(Of List(Of T)) Implements IAsyncContext.ExecuteQueryAsListAsync
+            Return ExecuteQueryAsListAsync(query, converter, Integer.MaxValue)
+        End Function
+
+        Private Async Function ExecuteQueryAsListAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, CancellationToken, Task(Of T)), maxRows As Integer) As Task(Of List(Of T))
+            Dim result As New List(Of T)
+            Try
+                Using reader As SqlDataReader = Await ExecuteQueryAsReaderAsync(query)
+                    Do While reader IsNot Nothing AndAlso result.Count < maxRows AndAlso Await reader.ReadAsync(query.CancellationToken)
+                        result.Add(Await converter(reader, query.CancellationToken))
+                    Loop
+                End Using
+            Catch ex As System.Exception
+                Throw New ExecuteSQLStatementFailedException("SQL Statement Failed:" & Environment.NewLine & query.Statement, ex)
+            Finally
+                ReleaseConnection()
+            End Try
+            Return result
+        End Function
+
 #End Region
 
 #Region "SqlBulkCopy"
 
-        Public Async Function ExecuteBulkCopyAsync(dataTable As DataTable, bulkCopyParameters As SqlBulkCopyParameters, cancelToken As CancellationToken) As Task
+        Public Async Function ExecuteBulkCopyAsync(dataTable As DataTable, bulkCopyParameters As SqlBulkCopyParameters, cancelToken As CancellationToken) As Task Implements IAsyncContext.ExecuteBulkCopyAsync
 
             ' The connection for a bulk copy is obtained without the retry policy.
             Using bulkcopy As SqlBulkCopy = Await GetSqlBulkCopyObjectFromParameters(bulkCopyParameters)
@@ -563,7 +607,7 @@ Namespace Data.RowDataGateway.Async
 
         End Function
 
-        Public Async Function ExecuteBulkCopyAsync(dataReader As IDataReader, bulkCopyParameters As SqlBulkCopyParameters, cancelToken As CancellationToken) As Task
+        Public Async Function ExecuteBulkCopyAsync(dataReader As IDataReader, bulkCopyParameters As SqlBulkCopyParameters, cancelToken As CancellationToken) As Task Implements IAsyncContext.ExecuteBulkCopyAsync
 
             Using bulkcopy As SqlBulkCopy = Await GetSqlBulkCopyObjectFromParameters(bulkCopyParameters)
                 Try

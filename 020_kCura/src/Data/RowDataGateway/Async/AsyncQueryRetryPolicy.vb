@@ -23,7 +23,7 @@ Namespace Data.RowDataGateway.Async
 		End Sub
 
 		Public Sub New(ByVal queryLogic As Func(Of Task(Of T)), ByVal cancellationToken As CancellationToken, ByVal logger As SqlExecutionLogger, ByVal deadlockRetries As Integer, ByVal deadlockWaitMillis As Integer, ByVal timeoutRetries As Integer, ByVal timeoutBaseWaitMillis As Integer, ByVal transientRetries As Integer, ByVal transientWaitMillis As Integer)
-			MyBase.New(queryLogic, logger, deadlockRetries, deadlockWaitMillis, timeoutRetries, timeoutBaseWaitMillis, transientRetries, transientWaitMillis)
+			MyBase.New(queryLogic, logger, Function() deadlockRetries, Function() deadlockWaitMillis, Function() timeoutRetries, Function() timeoutBaseWaitMillis, Function() transientRetries, Function() transientWaitMillis)
 			_cancellationToken = cancellationToken
 		End Sub
 

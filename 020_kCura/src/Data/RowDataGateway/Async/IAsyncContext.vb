@@ -12,6 +12,10 @@ Public Interface IAsyncContext
 
 	ReadOnly Property ServerName As String
 
+	Property OpenConnectionIfClosed As Boolean
+
+	Function GetConnectionState() As ConnectionState
+
 	Function Clone() As IAsyncContext
 
 	Function GetConnectionAsync() As Task(Of SqlConnection)
