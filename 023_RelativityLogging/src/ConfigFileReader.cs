@@ -1,6 +1,5 @@
 using Relativity.Logging.Configuration;
 using Relativity.Logging.Configuration.Sinks;
-using Relativity.Logging.Extensions;
 using Relativity.Logging.Tools;
 using Relativity.Logging.Tools.Extensions;
 using Relativity.Logging.Tools.FileLock;

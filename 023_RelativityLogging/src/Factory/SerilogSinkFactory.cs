@@ -4,6 +4,7 @@ namespace Relativity.Logging.Factory
     using Sinks;
     using Sinks.Factory;
     using Serilog.Core;
+    using NullSink = Relativity.Logging.Sinks.NullSink;
 
     /// <summary>
     /// This class handles the creation of the various sinks contained by the log.

@@ -1,7 +1,6 @@
 using System;
 using Newtonsoft.Json;
 using Relativity.AmbientData;
-using Relativity.Logging.Interfaces;
 using Relativity.Logging.Tools;
 
 namespace Relativity.Logging.Configuration.EDDS

@@ -51,7 +51,8 @@ namespace Relativity.Logging.Tools.FileLock
 			MutexAccessRule rule = new MutexAccessRule(new SecurityIdentifier(WellKnownSidType.WorldSid, null), MutexRights.FullControl, AccessControlType.Allow);
 			mutexsecurity.AddAccessRule(rule);
 			_fileLock = new Mutex(false, mutexName, out bool mutexwasCreated);
-			_fileLock.SetAccessControl(mutexsecurity);
+			// Mono has no mutex ACLs (PlatformNotSupportedException); there the mutex locks without one.
+			try { _fileLock.SetAccessControl(mutexsecurity); } catch (PlatformNotSupportedException) { }
 		}
 		public void Dispose(bool disposing)
 		{

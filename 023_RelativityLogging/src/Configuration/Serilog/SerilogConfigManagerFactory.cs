@@ -1,0 +1,11 @@
+namespace Relativity.Logging.Configuration.Serilog
+{
+	/// <inheritdoc />
+	internal class SerilogConfigManagerFactory : ICreateSerilogConfigurationManager
+	{
+		public SerilogConfigManager GetManager(LoggerOptions options, LogConfiguration configuration)
+		{
+			return new SerilogConfigManager(options, configuration);
+		}
+	}
+}
