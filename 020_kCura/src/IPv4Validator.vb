@@ -95,7 +95,9 @@ Friend Class IPv4Validator
 		Dim ipPieces As String() = trustedIP.Split(New Char() {"/"c})
 		Dim trustedIPAddressAsUInt As UInteger = GetUIntegerFromIPAddress(ipPieces(0))
 		' Example: prefix 24 gives &HFFFFFFFF << 8 = &HFFFFFF00, keeping the first three octets.
-		Dim trustedIPPrefixAsUInt As UInteger = CType("&Hffffffff", UInteger) << (32 - CType(ipPieces(1), Integer))
+		' A shift by 32 is taken as a shift by 0, so prefix 0 gets the empty mask directly.
+		Dim prefixLength As Integer = CType(ipPieces(1), Integer)
+		Dim trustedIPPrefixAsUInt As UInteger = If(prefixLength = 0, 0UI, CType("&Hffffffff", UInteger) << (32 - prefixLength))
 		isMatch = ((clientIPAddressAsUInt And trustedIPPrefixAsUInt) = (trustedIPAddressAsUInt And trustedIPPrefixAsUInt))
 		Return isMatch
 	End Function

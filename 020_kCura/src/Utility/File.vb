@@ -527,7 +527,7 @@ Namespace Utility
 				' Nothing is inserted between folderPath and fileGuid, so folderPath must end with
 				' a separator here, unlike in FileFill.
 				Dim fs As New System.IO.FileStream(folderPath & fileGuid, IO.FileMode.Create)
-				fs.Write(b, 0, b.Length - 1)
+				fs.Write(b, 0, b.Length)
 				fs.Close()
 				Return fileGuid
 			End Function
@@ -540,7 +540,7 @@ Namespace Utility
 				Dim filePath As String = folderPath.TrimEnd("\"c) + "\" + fileGuid
 				If System.IO.File.Exists(filePath) Then
 					Dim fs As New System.IO.FileStream(filePath, IO.FileMode.Append)
-					fs.Write(b, 0, b.Length - 1)
+					fs.Write(b, 0, b.Length)
 					fs.Close()
 				Else
 					Throw New System.IO.IOException("File Fill failed - file path not found: " + filePath)
