@@ -1,0 +1,90 @@
+Imports System.IO
+Imports kCura.Utility
+
+Namespace Part020
+	Public Class UtilityTests
+
+		' K4: a table with commas, quotes and line breaks goes to CSV and back unchanged.
+		<Fact>
+		Public Sub CsvRoundTripKeepsQuotedCells()
+			Dim table As New System.Data.DataTable()
+			table.Columns.Add("Name")
+			table.Columns.Add("Note")
+			table.Rows.Add("Smith, J", "said ""hi""")
+			table.Rows.Add("Lee", "two" & Environment.NewLine & "lines")
+			Dim csv As String = kCura.Utility.DataTable.ToCsv(table, True)
+			Dim back As System.Data.DataTable = kCura.Utility.DataTable.CsvToDataTable(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(csv)))
+			Assert.Equal(2, back.Rows.Count)
+			For i As Integer = 0 To 1
+				Assert.Equal(table.Rows(i).ItemArray, back.Rows(i).ItemArray)
+			Next
+		End Sub
+
+		<Fact>
+		Public Sub AuditXmlAndJdbcText()
+			Dim values As New Hashtable From {{"a", "1 < 2"}}
+			Assert.Equal("<auditElement><field><a>1 &lt; 2</a></field></auditElement>", XmlHelper.GenerateAuditElement("field", values))
+			Assert.Equal("value", XmlHelper.LoadUntrustedString("<r>value</r>").DocumentElement.InnerText)
+			Assert.Equal("jdbc:sqlserver://db01:1433;databaseName=EDDS;user=u;password=p", JdbcHelper.ConvertFromSqlClientConnectionString("Data Source=db01,1433;Initial Catalog=EDDS;User ID=u;Password=p"))
+		End Sub
+
+		' K5: chunks written by the uploader add up to the whole file, and read back by the downloader.
+		<Fact>
+		Public Sub ChunkedCopyKeepsEveryByte()
+			Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString()) & Path.DirectorySeparatorChar
+			System.IO.Directory.CreateDirectory(folder)
+			Dim uploader As New kCura.Utility.File.Uploader()
+			uploader.BeginFill(New Byte() {1, 2, 3}, folder, 0, "f")
+			uploader.FileFill(New Byte() {4, 5}, folder, 0, "f")
+			Dim target As String = folder & "f"
+			Assert.Equal(New Byte() {1, 2, 3, 4, 5}, System.IO.File.ReadAllBytes(target))
+			Assert.Equal(New Byte() {3, 4}, New kCura.Utility.File.Downloader().GetChunk(target, 2, 2))
+			Assert.Equal("11966AB9C099F8FABEFAC54C08D5BE2BD8C903AF", kCura.Utility.File.Instance.GenerateHashForFile(target))
+			System.IO.Directory.Delete(folder, True)
+		End Sub
+
+		' K6: a cached value is built once and built again after it expires.
+		<Fact>
+		Public Sub CacheValueExpires()
+			Dim builds As Integer = 0
+			Dim factory As Func(Of String, Object, Threading.CancellationToken, Object) = Function(k, d, t)
+																						   builds += 1
+																						   Return builds
+																					   End Function
+			Dim getValue As Func(Of Object) = Function() LazyMemoryCache.Instance.GetOrAdd("k020", Nothing, factory, Nothing, TimeSpan.FromMilliseconds(300), LazyMemoryCache.ExpirationType.Absolute, TimeSpan.FromSeconds(5))
+			Assert.Equal(1, getValue())
+			Assert.Equal(1, getValue())
+			Threading.Thread.Sleep(700)
+			Assert.Equal(2, getValue())
+		End Sub
+
+		' K7: an overridden clock holds until it is cleared.
+		<Fact>
+		Public Sub SystemTimeOverride()
+			Dim fixedTime As New System.DateTime(2020, 1, 2)
+			SystemTime.Instance.OverrideTime(fixedTime)
+			Assert.Equal(fixedTime, SystemTime.Instance.UtcNow())
+			SystemTime.Instance.OverrideTime(Nothing)
+			Assert.NotEqual(fixedTime, SystemTime.Instance.Now())
+		End Sub
+
+		' K8: settings values read through the config manager fall back to their defaults.
+		<Theory>
+		<InlineData("7", 7)>
+		<InlineData("seven", 3)>
+		<InlineData(Nothing, 3)>
+		Public Sub SafeInt32Setting(value As String, expected As Integer)
+			Dim settings As New Hashtable From {{"n", value}}
+			Assert.Equal(expected, kCura.Config.Manager.GetSafeInt32Value(settings, "n", 3))
+		End Sub
+
+		<Fact>
+		Public Sub ConnectionStringGetsWorkstation()
+			Dim result As New System.Data.SqlClient.SqlConnectionStringBuilder(kCura.Config.Config.EnsureAppNameInConnectionString("Data Source=s;Initial Catalog=d;workstation id=localhost;persist security info=True"))
+			Assert.Equal(Environment.MachineName, result.WorkstationID)
+			Assert.False(result.PersistSecurityInfo)
+			Assert.Equal("", kCura.Config.Config.EnsureAppNameInConnectionString(""))
+		End Sub
+
+	End Class
+End Namespace
