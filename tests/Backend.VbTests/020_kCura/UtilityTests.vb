@@ -31,15 +31,17 @@ Namespace Part020
 		' K5: chunks written by the uploader add up to the whole file, and read back by the downloader.
 		<Fact>
 		Public Sub ChunkedCopyKeepsEveryByte()
-			Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString()) & Path.DirectorySeparatorChar
+			' The uploader joins with "\", so the folder is given that way too (with or without MONO_IOMAP).
+			Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
 			System.IO.Directory.CreateDirectory(folder)
 			Dim uploader As New kCura.Utility.File.Uploader()
-			uploader.BeginFill(New Byte() {1, 2, 3}, folder, 0, "f")
+			uploader.BeginFill(New Byte() {1, 2, 3}, folder & "\", 0, "f")
 			uploader.FileFill(New Byte() {4, 5}, folder, 0, "f")
-			Dim target As String = folder & "f"
+			Dim target As String = folder & "\f"
 			Assert.Equal(New Byte() {1, 2, 3, 4, 5}, System.IO.File.ReadAllBytes(target))
 			Assert.Equal(New Byte() {3, 4}, New kCura.Utility.File.Downloader().GetChunk(target, 2, 2))
 			Assert.Equal("11966AB9C099F8FABEFAC54C08D5BE2BD8C903AF", kCura.Utility.File.Instance.GenerateHashForFile(target))
+			System.IO.File.Delete(target)
 			System.IO.Directory.Delete(folder, True)
 		End Sub
 
