@@ -53,5 +53,24 @@ Namespace Part020
 			Assert.Equal(" ( (A IS NULL) Or B > 1)", New SQLFilterGenerator().Generate(both, False, ""))
 		End Sub
 
+		' K2: a data view grouped by a field lists each value once with its count, and expanding a
+		' group lists its rows under it.
+		<Fact>
+		Public Sub DataViewGrouping()
+			Dim table As New System.Data.DataTable()
+			table.Columns.Add("Company")
+			table.Columns.Add("Id")
+			table.Rows.Add("B", "1")
+			table.Rows.Add("A", "2")
+			table.Rows.Add("B", "3")
+			Dim view As New kCura.Data.DataView(table)
+			view.GroupByField = New kCura.Data.GroupByFieldInfo With {.Name = "Company"}
+			Assert.Equal(2, view.Count)
+			Assert.Equal(2, view.UniqueValuesCount("Company", "B"))
+			view.GroupByExpandedFields = "xBþ"
+			Assert.Equal(4, view.Count)
+			Assert.Equal("3", view(3)("Id"))
+		End Sub
+
 	End Class
 End Namespace
