@@ -17,16 +17,16 @@ Public Class ObjectRuleTypeHelper
 	Public Shared Function GetAllToPopulateDropdown() As List(Of ObjectRuleType)
 		Return New List(Of ObjectRuleType) From
 		{
-			New ObjectRuleType With {.Name = "Default Layout", .Value = ObjectRule.ObjectArtifact},
+			New ObjectRuleType With {.Name = "Default Layout", .Value = ObjectRule.DefaultLayout},
 			New ObjectRuleType With {.Name = "Custom Single Object Add Link Visibility", .Value = ObjectRule.CustomSingleObjectAddLinkVisibility},
-			New ObjectRuleType With {.Name = "Default Layout on New", .Value = ObjectRule.ObjectAdd},
-			New ObjectRuleType With {.Name = "Global Button Visibility", .Value = ObjectRule.GlobalButtons},
-			New ObjectRuleType With {.Name = "Mass Action Visibility", .Value = ObjectRule.MassButtons},
-			New ObjectRuleType With {.Name = "New Button Override", .Value = ObjectRule.NewButtons},
-			New ObjectRuleType With {.Name = "Choice Behavior", .Value = ObjectRule.ChoiceCoding},
-			New ObjectRuleType With {.Name = "Sub-List Button Visibility", .Value = ObjectRule.ObjectSingleAddButtons},
-			New ObjectRuleType With {.Name = "Override View Link URL", .Value = ObjectRule.OverrideViewLinkUrls},
-			New ObjectRuleType With {.Name = "Override Edit Link URL", .Value = ObjectRule.OverrideEditLinkUrls}
+			New ObjectRuleType With {.Name = "Default Layout on New", .Value = ObjectRule.DefaultLayoutOnNew},
+			New ObjectRuleType With {.Name = "Global Button Visibility", .Value = ObjectRule.GlobalButtonVisibility},
+			New ObjectRuleType With {.Name = "Mass Action Visibility", .Value = ObjectRule.MassActionVisibility},
+			New ObjectRuleType With {.Name = "New Button Override", .Value = ObjectRule.NewButtonOverride},
+			New ObjectRuleType With {.Name = "Choice Behavior", .Value = ObjectRule.ChoiceAddLinkVisibility},
+			New ObjectRuleType With {.Name = "Sub-List Button Visibility", .Value = ObjectRule.ConditionalButtonVisibility},
+			New ObjectRuleType With {.Name = "Override View Link URL", .Value = ObjectRule.OverrideViewLinkURL},
+			New ObjectRuleType With {.Name = "Override Edit Link URL", .Value = ObjectRule.OverrideEditLinkURL}
 		}
 	End Function
 End Class

@@ -326,8 +326,8 @@ Namespace Query
 				' Also, should not be converted by boolean operator NOT
 				invertedTerms = invertedCondition._terms
 			Else
-				' Child conditions are inverted recursively. And becomes OpenParenN, and any other
-				' BooleanOperator becomes CloseParenN.
+				' Child conditions are inverted recursively. And becomes Or, and any other
+				' BooleanOperator becomes And (De Morgan).
 				For Each item In invertedCondition
 					Dim asCondition As Condition
 					Dim asBooleanOperator As BooleanOperator
@@ -341,9 +341,9 @@ Namespace Query
 						If TypeOf item Is BooleanOperator Then
 							asBooleanOperator = CType(item, BooleanOperator)
 							If asBooleanOperator = BooleanOperator.And Then
-								invertedTerms.Add(BooleanOperator.OpenParenN)
+								invertedTerms.Add(BooleanOperator.Or)
 							Else
-								invertedTerms.Add(BooleanOperator.CloseParenN)
+								invertedTerms.Add(BooleanOperator.And)
 							End If
 						Else
 							' Fields, operators and operand values are copied over unchanged.
