@@ -6,7 +6,7 @@ Public Class GenericTextConditionBuilder
         condition.InitializeCondition(primaryOperand, [Operator].EqualTo, New Object() {secondaryOperand})
     End Sub
     Public Shared Sub BuildInCondition(ByVal condition As Condition, ByVal primaryOperand As ViewFieldInfo, ByVal secondaryOperand() As String)
-        condition.InitializeCondition(primaryOperand, [Operator].EqualTo, New Object() {secondaryOperand})
+        condition.InitializeCondition(primaryOperand, [Operator].In, New Object() {secondaryOperand})
     End Sub
     Public Shared Sub BuildLikeCondition(ByVal condition As Condition, ByVal primaryOperand As ViewFieldInfo, ByVal secondaryOperand() As TextLikeOperand)
         condition.InitializeCondition(primaryOperand, [Operator].Like, New Object() {secondaryOperand})
