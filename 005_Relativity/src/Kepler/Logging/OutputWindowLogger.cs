@@ -1,4 +1,5 @@
 using System;
+using Relativity.Logging;
 
 namespace Relativity.Kepler.Logging
 {
@@ -90,5 +91,14 @@ namespace Relativity.Kepler.Logging
 		{
 			throw new NotImplementedException();
 		}
+
+		// Written explicitly: a member named System would hide the System namespace in this class.
+		bool ILog.IsEnabled => true;
+
+		string ILog.Application => string.Empty;
+
+		string ILog.SubSystem => string.Empty;
+
+		string ILog.System => string.Empty;
 	}
 }

@@ -1,6 +1,14 @@
 namespace Relativity.Kepler.Serialization
 {
     /// <summary>
+    /// Marks a model serializer; the models it handles are the type arguments of the
+    /// IModelSerializer&lt;T&gt; interfaces it implements (see GetModelSerializerTypeArgs).
+    /// </summary>
+    public interface IModelSerializer
+    {
+    }
+
+    /// <summary>
     /// This is the interface for model transformation methods that allow
     /// us to serialize and deserialize models.
     /// 

@@ -15,7 +15,7 @@ namespace Relativity.Kepler.Serialization
 		/// Accepts only a boxed long that fits in Int32. For example, 3000000000L throws, and so
 		/// does a boxed int or null.
 		/// </summary>
-		public static int ObjectAsLongToInt(object input, string propertyName)
+		public static int ObjectAsLongToInt(this object input, string propertyName)
 		{
 			int result;
 			if (input is long)

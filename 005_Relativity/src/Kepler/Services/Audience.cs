@@ -24,5 +24,10 @@ namespace Relativity.Kepler.Services
         /// Intended to be used for testing purposes only.
         /// </summary>
         Testing,
+
+        /// <summary>
+        /// Accessible only to members of the product's own services.
+        /// </summary>
+        Member,
     }
 }
