@@ -124,7 +124,7 @@ namespace Relativity.Services.Pivot
 		/// <param name="workspaceId">The context of the caller.</param>
 		/// <param name="artifactTypeId">The value of the artifact type.</param>
 		/// <returns>Returns a list of Fields that are able to be grouped by.</returns>
-		Task<List<FieldRef>> GetFieldsForGroupByAsync(int workspaceId, int artifactTypeId);
+		Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForGroupByAsync(int workspaceId, int artifactTypeId);
 
 		/// <summary>
 		/// Data results in a data grid can be related or shown to be in collaboration with a field.
@@ -132,7 +132,7 @@ namespace Relativity.Services.Pivot
 		/// <param name="workspaceId">The context of the caller.</param>
 		/// <param name="artifactTypeId">The value of the artifact type.</param>
 		/// <returns>Returns a list of Fields that are able to be pivoted on.</returns>
-		Task<List<FieldRef>> GetFieldsForPivotOnAsync(int workspaceId, int artifactTypeId);
+		Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForPivotOnAsync(int workspaceId, int artifactTypeId);
 
 		/// <summary>
 		/// Updates a single Pivot profile from the Relativity application

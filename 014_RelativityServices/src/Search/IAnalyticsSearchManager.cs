@@ -109,7 +109,7 @@ namespace Relativity.Services.Search
 		/// <summary>
 		/// Gets search indexes
 		/// </summary>
-		Task<List<SearchIndexRef>> GetSearchIndexesAsync(int workspaceArtifactID);
+		Task<List<Relativity.Services.SearchIndex.SearchIndexRef>> GetSearchIndexesAsync(int workspaceArtifactID);
 
 		/// <summary>
 		/// Gets fields for the search result view fields box.
@@ -124,12 +124,12 @@ namespace Relativity.Services.Search
 		/// <summary>
 		/// Gets fields for the check list box object criteria
 		/// </summary>
-		Task<List<FieldRef>> GetFieldsForObjectCriteriaCollectionAsync(int workspaceArtifactID, FieldRef field, int artifactTypeID);
+		Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForObjectCriteriaCollectionAsync(int workspaceArtifactID, Relativity.Services.Field.FieldRef field, int artifactTypeID);
 
 		/// <summary>
 		/// Gets fields for the criteria condition field names
 		/// </summary>
-		Task<List<FieldRef>> GetFieldsForCriteriaConditionAsync(int workspaceArtifactID, int artifactTypeID);
+		Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForCriteriaConditionAsync(int workspaceArtifactID, int artifactTypeID);
 
 		/// <summary>
 		/// Gets the email to link url for the search

@@ -119,12 +119,12 @@ namespace Relativity.Services.Search
 		/// <summary>
 		/// Gets fields for the check list box object criteria
 		/// </summary>
-		Task<List<FieldRef>> GetFieldsForObjectCriteriaCollectionAsync(int workspaceArtifactID, FieldRef field, int artifactTypeID);
+		Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForObjectCriteriaCollectionAsync(int workspaceArtifactID, Relativity.Services.Field.FieldRef field, int artifactTypeID);
 
 		/// <summary>
 		/// Gets fields for the criteria condition field names
 		/// </summary>
-		Task<List<FieldRef>> GetFieldsForCriteriaConditionAsync(int workspaceArtifactID, int artifactTypeID);
+		Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForCriteriaConditionAsync(int workspaceArtifactID, int artifactTypeID);
 
 		/// <summary>
 		/// Gets the email to link url for the search

@@ -138,14 +138,14 @@ namespace Relativity.Services.Search
         /// </summary>
         /// <param name="workspaceArtifactID">Given workspace ArtifactID</param>
         /// <returns>list of field refs</returns>
-        Task<List<FieldRef>> GetSearchIncludesAsync(int workspaceArtifactID);
+        Task<List<Relativity.Services.Field.FieldRef>> GetSearchIncludesAsync(int workspaceArtifactID);
 
         /// <summary>
         /// Retrieves all available indexes.
         /// </summary>
         /// <param name="workspaceArtifactID">Given workspace ArtifactID</param>
         /// <returns>list of search index refs</returns>
-        Task<List<SearchIndexRef>> GetSearchIndexesAsync(int workspaceArtifactID);
+        Task<List<Relativity.Services.SearchIndex.SearchIndexRef>> GetSearchIndexesAsync(int workspaceArtifactID);
 
         /// <summary>
         /// Retrieves fields and assigns default field.
@@ -177,9 +177,9 @@ namespace Relativity.Services.Search
         /// <param name="artifactTypeID">Given root object's artifact type ID</param>
         /// <returns>list of field refs</returns>
         /// <exception cref="AccessDeniedException">Thrown when the user has insufficient permissions to perform the operation.</exception>
-        Task<List<FieldRef>> GetFieldsForObjectCriteriaCollectionAsync(
+        Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForObjectCriteriaCollectionAsync(
             int workspaceArtifactID,
-            FieldRef field,
+            Relativity.Services.Field.FieldRef field,
             int artifactTypeID);
 
         /// <summary>
@@ -189,7 +189,7 @@ namespace Relativity.Services.Search
         /// <param name="artifactTypeID">Given root object's artifact type ID</param>
         /// <returns>list of field refs</returns>
         /// <exception cref="AccessDeniedException">Thrown when the user has insufficient permissions to perform the operation.</exception>
-        Task<List<FieldRef>> GetFieldsForCriteriaConditionAsync(int workspaceArtifactID, int artifactTypeID);
+        Task<List<Relativity.Services.Field.FieldRef>> GetFieldsForCriteriaConditionAsync(int workspaceArtifactID, int artifactTypeID);
 
         /// <summary>
         /// Retrieves an emailTo link for the saved search

@@ -5,6 +5,7 @@ namespace Relativity.Services.Serialization
     using Relativity.Kepler.Serialization;
 	using Services.Exceptions;
 	using Services.Field;
+	using SortEnum = Relativity.Services.Objects.DataContracts.SortEnum;
 
 	public class SortSerializer : IModelSerializer<Sort>
 	{

@@ -6,7 +6,7 @@ namespace Relativity.Services.Batching
 	using Relativity.Services.Field;
 	using Relativity.Services.Objects.DataContracts;
 
-	public class SecurableField : FieldRef, ISecurableArtifact
+	public class SecurableField : Relativity.Services.Field.FieldRef, ISecurableArtifact
 	{
 		public bool IsSecured { get; set; }
 

@@ -9,7 +9,7 @@ namespace Relativity.Services.Permission
 	/// the base member names.
 	/// </summary>
 	[PDVMagic]
-	[DebuggerDisplay('{' + nameof(PermissionRef.Name) + "} " + "PermissionID" + ":{" + nameof(PermissionRef.PermissionID) + "} " + "ArtifactTypeID" + ":{" + nameof(PermissionRef.ArtifactType) + '.' + nameof(PermissionRef.ArtifactType.ID) + "} " + "PermissionType" + ":{" + nameof(PermissionRef.PermissionType) + '.' + nameof(PermissionRef.PermissionType.ID) + '}')]
+	[DebuggerDisplay("{" + nameof(PermissionRef.Name) + "} " + "PermissionID" + ":{" + nameof(PermissionRef.PermissionID) + "} " + "ArtifactTypeID" + ":{" + nameof(PermissionRef.ArtifactType) + "." + nameof(PermissionRef.ArtifactType.ID) + "} " + "PermissionType" + ":{" + nameof(PermissionRef.PermissionType) + "." + nameof(PermissionRef.PermissionType.ID) + "}")]
 	public class Permission : PermissionRef
 	{
 	}

@@ -5,7 +5,7 @@ namespace Relativity.Services.Permission
 
 	using Relativity.Kepler.Services;
 
-	[DebuggerDisplay('{' + nameof(Name) + "} " + "PermissionID" + ":{" + nameof(PermissionID) + "} " + "ArtifactTypeID" + ":{" + nameof(ArtifactType) + '.' + nameof(ArtifactType.ID) + "} " + "PermissionType" + ":{" + nameof(PermissionType) + '.' + nameof(PermissionType.ID) + '}')]
+	[DebuggerDisplay("{" + nameof(Name) + "} " + "PermissionID" + ":{" + nameof(PermissionID) + "} " + "ArtifactTypeID" + ":{" + nameof(ArtifactType) + "." + nameof(ArtifactType.ID) + "} " + "PermissionType" + ":{" + nameof(PermissionType) + "." + nameof(PermissionType.ID) + "}")]
 	[System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Maintainability", "CA1501")]
 	public class PermissionRef : IEquatable<PermissionRef>
 	{

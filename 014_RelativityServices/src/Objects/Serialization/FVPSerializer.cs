@@ -1,14 +1,14 @@
-using System;
-using System.Collections.Generic;
-using System.Dynamic;
-using System.Linq;
-using Relativity.Services.Objects.DataContracts;
-using Relativity.Services.Objects.Extensions;
-using Relativity.Services.Exceptions;
-using Relativity.Kepler.Serialization;
-
 namespace Relativity.Services.Objects.Serialization
 {
+	using System;
+	using System.Collections.Generic;
+	using System.Dynamic;
+	using System.Linq;
+	using Relativity.Services.Objects.DataContracts;
+	using Relativity.Services.Objects.Extensions;
+	using Relativity.Services.Exceptions;
+	using Relativity.Kepler.Serialization;
+
 	public class FVPSerializer : IModelSerializer<FieldValuePair>
 	{
 		private const string _FIELD = "Field";

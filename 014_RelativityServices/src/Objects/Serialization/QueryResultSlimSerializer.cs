@@ -1,10 +1,10 @@
-using System.Dynamic;
-using Relativity.Services.Objects.DataContracts;
-using Relativity.Services.Objects.Extensions;
-using Relativity.Kepler.Serialization;
-
 namespace Relativity.Services.Objects.Serialization
 {
+	using System.Dynamic;
+	using Relativity.Services.Objects.DataContracts;
+	using Relativity.Services.Objects.Extensions;
+	using Relativity.Kepler.Serialization;
+
 	public class QueryResultSlimSerializer : IModelSerializer<QueryResultSlim>
 	{
 		readonly ExpandoObjectConverter _objectConverter;

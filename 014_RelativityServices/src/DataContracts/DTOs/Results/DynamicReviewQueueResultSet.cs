@@ -8,6 +8,6 @@ namespace Relativity.Services.DataContracts.DTOs.Results
 	/// </summary>
 	public class DynamicReviewQueueResultSet
 	{
-		public List<DynamicReviewQueue> DynamicReviewQueues { get; set; }
+		public List<Review.DynamicReviewQueue.DynamicReviewQueue> DynamicReviewQueues { get; set; }
 	}
 }

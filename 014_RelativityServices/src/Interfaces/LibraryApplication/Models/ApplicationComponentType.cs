@@ -1,6 +1,5 @@
 namespace Relativity.Services.Interfaces.LibraryApplication.Models
 {
-    using Relativity.Services.ObjectType;
 
     /// <summary>
     /// Identifies the component type. Used to identify an artifact within the <see cref="RelativityApplicationPackage"/>.

@@ -5,6 +5,7 @@ namespace Relativity.Services.Interfaces.Matter.Models
 
     using Relativity.Services.Interfaces.Shared;
     using Relativity.Services.Interfaces.Shared.Models;
+    using Action = Relativity.Services.Interfaces.Shared.Models.Action;
 
     /// <summary>
     /// Represents the model for the Matter read response.

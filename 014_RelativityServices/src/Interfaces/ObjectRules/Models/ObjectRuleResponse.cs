@@ -5,6 +5,7 @@ namespace Relativity.Services.Interfaces.ObjectRules.Models
 
 	using Relativity.Services.Interfaces.Shared;
 	using Relativity.Services.Interfaces.Shared.Models;
+	using Action = Relativity.Services.Interfaces.Shared.Models.Action;
 
 	/// <summary>
 	/// Defines the get object rule response definition.

@@ -5,6 +5,7 @@ namespace Relativity.Services.Interfaces.ResourcePool.Models
 
 	using Relativity.Services.Interfaces.Shared;
 	using Relativity.Services.Interfaces.Shared.Models;
+	using Action = Relativity.Services.Interfaces.Shared.Models.Action;
 
 	/// <summary>
 	/// Gets or sets the resource pool response.

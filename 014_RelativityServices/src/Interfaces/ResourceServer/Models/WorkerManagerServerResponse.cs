@@ -4,6 +4,7 @@ namespace Relativity.Services.Interfaces.ResourceServer.Models
 	using System.Collections.Generic;
 
 	using Relativity.Services.Interfaces.Shared.Models;
+	using Action = Relativity.Services.Interfaces.Shared.Models.Action;
 	using Relativity.Services.ResourceServer.Models.Interfaces;
 
 	/// <summary>

@@ -5,6 +5,7 @@ namespace Relativity.Services.Interfaces.ResourceServer.Models
 
 	using Relativity.Services.Interfaces.Shared;
 	using Relativity.Services.Interfaces.Shared.Models;
+	using Action = Relativity.Services.Interfaces.Shared.Models.Action;
 	using Relativity.Services.ResourceServer.Models.Interfaces;
 
     /// <summary>

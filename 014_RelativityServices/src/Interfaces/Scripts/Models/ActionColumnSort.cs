@@ -1,5 +1,7 @@
 namespace Relativity.Services.Interfaces.Scripts.Models
 {
+    using SortEnum = Relativity.Services.Objects.DataContracts.SortEnum;
+
     /// <summary>
     /// Sort order for one result column, named by ColumnName.
     /// </summary>

@@ -1,0 +1,6 @@
+namespace Relativity.Services.Interfaces.Field.Models
+{
+	public class LongTextFieldRequest : BaseFieldRequest
+	{
+	}
+}

@@ -1,0 +1,35 @@
+namespace Relativity.Services.Permission
+{
+	using System;
+	using System.Collections.Generic;
+
+	/// <summary>
+	/// The artifact type a permission applies to. Two identifiers are equal when their IDs are.
+	/// </summary>
+	public class ArtifactTypeIdentifier : IEquatable<ArtifactTypeIdentifier>
+	{
+		public ArtifactTypeIdentifier()
+		{
+			this.Guids = new List<Guid>();
+		}
+
+		public int ID { get; set; }
+
+		public List<Guid> Guids { get; set; }
+
+		public bool Equals(ArtifactTypeIdentifier other)
+		{
+			return other != null && this.ID == other.ID;
+		}
+
+		public override bool Equals(object obj)
+		{
+			return this.Equals(obj as ArtifactTypeIdentifier);
+		}
+
+		public override int GetHashCode()
+		{
+			return this.ID;
+		}
+	}
+}
