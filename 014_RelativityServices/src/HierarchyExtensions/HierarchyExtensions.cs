@@ -37,8 +37,25 @@ namespace Relativity.Services.HierarchyExtensions
 		public static IEnumerable<T> ToNestedList<T, TProperty>(this IEnumerable<T> allItems, Func<T, TProperty> idProperty,
 		                                                   Func<T, TProperty> parentIdProperty, Func<T, TProperty> childProperty) where T : IEnumerable<TProperty>
 		{
-			// It always returns an empty list and never looks at its arguments.
-			return new List<T>();
+			// Parents come before their children (depth first); a child is kept when its parent
+			// holds the child's childProperty value.
+			var searcher = new HierarchySearcher<T, TProperty>(allItems, idProperty, parentIdProperty);
+			var nestedList = new List<T>();
+			void AddWithChildren(T parent)
+			{
+				nestedList.Add(parent);
+				foreach (T child in searcher.GetChildren(parent).Where(c => parent.Contains(childProperty(c))))
+				{
+					AddWithChildren(child);
+				}
+			}
+
+			foreach (T root in searcher.GetAllRoots())
+			{
+				AddWithChildren(root);
+			}
+
+			return nestedList;
 		}
 		/// <summary>Creates a hierarchy starting from the provided parent node.</summary>
 		/// <typeparam name="T">The node payload of the hierarchy.</typeparam>

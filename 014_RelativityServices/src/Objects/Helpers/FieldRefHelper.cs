@@ -2,6 +2,7 @@ namespace Relativity.Services.Objects.Helpers
 {
 	using System;
 	using Relativity.Kepler.Serialization;
+	using Relativity.Services.Objects.Extensions;
     using System.Collections.Generic;
     using System.Dynamic;
 
@@ -42,11 +43,11 @@ namespace Relativity.Services.Objects.Helpers
 
 			if (TransformHelpers.ExpandoContainsKey(expando, "Guids"))
 			{
-				fieldRef.Guid = TransformHelpers.ObjectAsListObjectToListGuid(eo.Guids, string.Format("{0}.Guids", fieldName));
+				fieldRef.Guid = GuidListExtensions.GetOptionalGuid(TransformHelpers.ObjectAsListObjectToListGuid(eo.Guids, string.Format("{0}.Guids", fieldName)));
 			}
 			else if (TransformHelpers.ExpandoContainsKey(expando, "guids"))
 			{
-				fieldRef.Guid = TransformHelpers.ObjectAsListObjectToListGuid(eo.guids, string.Format("{0}.Guids", fieldName));
+				fieldRef.Guid = GuidListExtensions.GetOptionalGuid(TransformHelpers.ObjectAsListObjectToListGuid(eo.guids, string.Format("{0}.Guids", fieldName)));
 			}
 
 			if (TransformHelpers.ExpandoContainsKey(expando, "Name"))

@@ -5,6 +5,7 @@ using System.Linq;
 using Relativity.Kepler.Serialization;
 using Relativity.Services.Exceptions;
 using Relativity.Services.Objects.DataContracts;
+using Relativity.Services.Objects.Extensions;
 using Relativity.Services.Serialization.Foundation;
 
 namespace Relativity.Services.Objects.Helpers
@@ -51,10 +52,10 @@ namespace Relativity.Services.Objects.Helpers
 				
 				if (TransformHelpers.ExpandoContainsKey(exObj, "ArtifactTypeID"))
 				{
-					artifactTypeID = TransformHelpers.ObjectAsLongToInt(exObj.DescriptorArtifactTypeID, "DescriptorArtifactTypeID");
+					artifactTypeID = TransformHelpers.ObjectAsLongToInt(exObj.ArtifactTypeID, "ArtifactTypeID");
 				}
 				
-				if (TransformHelpers.ExpandoContainsKey(exObj, nameof(DataContracts.ObjectTypeRef.Guid)))
+				if (TransformHelpers.ExpandoContainsKey(exObj, "Guids"))
 				{
 					guids = TransformHelpers.ObjectAsListObjectToListGuid(exObj.Guids, "Guids");
 				}
@@ -76,7 +77,7 @@ namespace Relativity.Services.Objects.Helpers
 			{
 				ArtifactID = artifactID,
 				ArtifactTypeID = artifactTypeID,
-				Guid = guids.FirstOrDefault(),
+				Guid = guids.GetOptionalGuid(),
 				Name = name
 			};
 			return result;

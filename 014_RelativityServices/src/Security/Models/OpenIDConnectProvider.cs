@@ -296,9 +296,8 @@ namespace Relativity.Services.Security.Models
 				info.AddValue("RedirectUri", RedirectUri.AbsoluteUri);
 			}
 
-			// Flow is written with ToString() but read back by description through
-			// OAuth2FlowHelper, so both must agree on the text for each value.
-			info.AddValue("Flow", this.Flow.ToString());
+			// Flow is written by its description, the text OAuth2FlowHelper reads it back by.
+			info.AddValue("Flow", ((System.ComponentModel.DescriptionAttribute)typeof(OAuth2Flow).GetField(this.Flow.ToString()).GetCustomAttributes(typeof(System.ComponentModel.DescriptionAttribute), false)[0]).Description);
 			info.AddValue("SubjectClaimType", string.IsNullOrEmpty(this.SubjectClaimType) ? string.Empty : SubjectClaimType);
 			// Joined with a single space to match the Split(' ') in the deserializing constructor;
 			// a scope holding a space would come back as two.
