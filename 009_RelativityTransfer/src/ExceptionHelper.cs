@@ -40,7 +40,7 @@ namespace Relativity.Transfer
 				typeof(UnauthorizedAccessException)
 			};
 
-		public static bool IsFatalException(Exception exception)
+		public static bool IsFatalException(this Exception exception)
 		{
 			if (exception == null)
 			{

@@ -255,7 +255,7 @@ namespace Relativity.Transfer
 		/// </exception>
 		public void Add(TransferPath path, PathValidationResult validationResult)
 		{
-			if (validationResult.Status == PathStatus.Success)
+			if (validationResult.Status == PathValidationStatus.Ok)
 			{
 				Add(path);
 				return;

@@ -55,7 +55,7 @@ namespace Relativity.Transfer
 		/// <param name="value">The value.</param>
 		/// <typeparam name="T">The Type to be serialized.</typeparam>
 		/// <returns>The JSON string.</returns>
-		public static string SerializeToJson<T>(T value)
+		public static string SerializeToJson<T>(this T value)
 		{
 			return SerializationHelper.SerializeToJson(value, false);
 		}

@@ -1237,7 +1237,7 @@ namespace Relativity.Transfer
 		/// </summary>
 		private void PreparePath(TransferPath path)
 		{
-			if (path.Direction == TransferDirection.Undefined)
+			if (path.Direction == TransferDirection.None)
 			{
 				path.Direction = Request.Direction;
 			}

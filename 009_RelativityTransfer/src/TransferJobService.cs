@@ -222,7 +222,7 @@ namespace Relativity.Transfer
 		/// <returns>Returns job transfer paths.</returns>
 		public virtual IReadOnlyCollection<JobTransferPath> GetJobTransferPaths()
 		{
-			return this.jobTransferPathRepository.SelectAll();
+			return this.jobTransferPathRepository.SelectAll().ToList();
 		}
 
 		/// <summary>
@@ -286,7 +286,7 @@ namespace Relativity.Transfer
 					"Requested transfer paths are not available in saving memory mode.");
 			}
 
-			return this.transferPathRepository.SelectAll();
+			return this.transferPathRepository.SelectAll().ToList();
 		}
 
 		/// <summary>

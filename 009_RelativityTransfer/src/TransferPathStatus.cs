@@ -59,5 +59,10 @@ namespace Relativity.Transfer
 		/// The transfer path request has failed because the file is blocked from being transfered before.
 		/// </summary>
 		FileBlocked,
+
+		/// <summary>
+		/// The path is being transferred.
+		/// </summary>
+		Transferring,
 	}
 }
