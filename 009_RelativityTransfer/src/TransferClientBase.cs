@@ -142,6 +142,7 @@ namespace Relativity.Transfer
 		{
 			using (ITransferJob job = await this.CreateJobAsync(request, token).ConfigureAwait(false))
 			{
+				await job.AddPathsAsync(request.Paths, token).ConfigureAwait(false);
 				return await job.CompleteAsync(token).ConfigureAwait(false);
 			}
 		}

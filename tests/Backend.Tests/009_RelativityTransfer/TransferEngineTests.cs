@@ -1,0 +1,95 @@
+namespace Backend.Tests.RelativityTransfer
+{
+	using System;
+	using System.Collections.Generic;
+	using System.IO;
+	using System.Linq;
+	using System.Threading;
+	using Relativity.Transfer;
+	using Xunit;
+
+	public class TransferEngineTests : IDisposable
+	{
+		private readonly string root = Path.Combine(Path.GetTempPath(), "i9-" + Guid.NewGuid().ToString("N"));
+
+		public TransferEngineTests()
+		{
+			Directory.CreateDirectory(Path.Combine(this.root, "src"));
+			Directory.CreateDirectory(Path.Combine(this.root, "dst"));
+		}
+
+		public void Dispose() => Directory.Delete(this.root, true);
+
+		[Fact]
+		public void JobCopiesPathsCountsTotalsAndPublishesEvents()
+		{
+			string a = this.Write("a.txt", "hello"), b = this.Write("b.txt", "transfer!");
+			string missing = Path.Combine(this.root, "src", "missing.txt");
+			string target = Path.Combine(this.root, "dst");
+			var context = new TransferContext();
+			var requestEvents = new List<TransferRequestStatus>();
+			var issues = new List<ITransferIssue>();
+			context.TransferRequest += (s, e) => requestEvents.Add(e.Status);
+			context.TransferPathIssue += (s, e) => issues.Add(e.Issue);
+			var request = TransferRequest.ForUpload(new[] { new TransferPath(a), new TransferPath(b), new TransferPath(missing) }, target, context);
+			request.SubmitApmMetrics = false;
+			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, FileNotFoundErrorsRetry = false, ValidateSourcePaths = false };
+			var log = new ListLog();
+
+			ITransferResult result;
+			var service = new TransferJobService(request, configuration, log, CancellationToken.None);
+			using (var job = new TransferEngineJob(log, request, service, configuration, new LocalServiceFactory(), new CopyCommand(log, request, service, configuration)))
+			{
+				job.StartAsync().Wait();
+				job.AddPaths(request.Paths);
+				result = job.CompleteAsync().Result;
+			}
+
+			Assert.Equal("hello", File.ReadAllText(Path.Combine(target, "a.txt")));
+			Assert.Equal("transfer!", File.ReadAllText(Path.Combine(target, "b.txt")));
+			Assert.Equal(2, result.TotalTransferredFiles);
+			Assert.Equal(14, result.TotalTransferredBytes);
+			Assert.Equal(1, result.TotalFilesNotFound);
+			Assert.Equal(TransferStatus.Failed, result.Status);
+			Assert.Equal(new[] { TransferRequestStatus.Started, TransferRequestStatus.Ended }, requestEvents.ToArray());
+			Assert.Contains(issues, i => i.Path.SourcePath == missing && i.Attributes.HasFlag(IssueAttributes.FileNotFound));
+			Assert.Contains(log.Messages, m => m.Contains("Transfer Report") && m.Contains("Status: Failed"));
+		}
+
+		private string Write(string name, string text)
+		{
+			string path = Path.Combine(this.root, "src", name);
+			File.WriteAllText(path, text);
+			return path;
+		}
+
+		private sealed class CopyCommand : TransferPathCommandBase
+		{
+			public CopyCommand(ITransferLog log, ITransferRequest request, ITransferJobService service, ClientConfiguration configuration)
+				: base(log, request, service, ServiceObjectLocator.GetService<IFileSystemService>(), configuration)
+			{
+			}
+
+			protected override TransferPathResult OnExecute(TransferPath path, CancellationToken token)
+			{
+				var result = new TransferPathResult { Path = path, StartTime = DateTime.Now };
+				if (!this.FileSystemService.FileExists(path.SourcePath))
+				{
+					this.RegisterIssue(new TransferIssue { Attributes = IssueAttributes.FileNotFound | this.GetWarningErrorAttribute(), Path = path, Message = "missing" });
+					result.Status = TransferPathStatus.FileNotFound;
+				}
+				else
+				{
+					string target = Path.Combine(path.TargetPath, Path.GetFileName(path.SourcePath));
+					this.FileSystemService.CopyFile(path.SourcePath, target, this.OverwriteFiles);
+					result.BytesTransferred = this.FileSystemService.GetFileLength(target);
+					this.JobService.Statistics.TotalTransferredBytes += result.BytesTransferred;
+					result.Status = TransferPathStatus.Successful;
+				}
+
+				result.EndTime = DateTime.Now;
+				return result;
+			}
+		}
+	}
+}
