@@ -1,0 +1,130 @@
+// Example of the transfer area: a transfer job of the core's engine (TransferEngineJob) copying local files
+// to a target folder, printing the request's context events, the job's totals and the report it logs.
+namespace TransferExample
+{
+	using System;
+	using System.IO;
+	using System.Linq;
+	using System.Threading;
+	using Relativity.Transfer;
+
+	public static class Program
+	{
+		public static int Main(string[] args)
+		{
+			if (args.Length < 3 || args[0] != "copy")
+			{
+				Console.WriteLine("usage: Transfer.exe copy <targetFolder> <file>...");
+				return 1;
+			}
+
+			var context = new TransferContext();
+			context.TransferRequest += (s, e) => Console.WriteLine($"request {e.Status}");
+			context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message}");
+			var request = TransferRequest.ForUploadJob(Path.GetFullPath(args[1]), context);
+			request.SubmitApmMetrics = false;
+			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0 };
+			var log = new ConsoleLog();
+			var service = new TransferJobService(request, configuration, log, CancellationToken.None);
+			using (var job = new TransferEngineJob(log, request, service, configuration, new NoServerServiceFactory(), new CopyCommand(log, request, service, configuration)))
+			{
+				job.StartAsync().Wait();
+				foreach (string file in args.Skip(2))
+				{
+					try
+					{
+						var source = new FileInfo(file);
+						job.AddPath(new TransferPath(source.FullName) { TargetPath = Path.GetFullPath(args[1]), Bytes = source.Exists ? source.Length : 0 });
+					}
+					catch (ArgumentException e)
+					{
+						Console.WriteLine($"refused {file}: {e.Message}");
+					}
+				}
+
+				ITransferResult result = job.CompleteAsync().Result;
+				Console.WriteLine($"status {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.Issues.Count} issues");
+				return result.Status == TransferStatus.Successful ? 0 : 2;
+			}
+		}
+
+		/// <summary>The client's part of the job: copies one path into its target folder.</summary>
+		private sealed class CopyCommand : TransferPathCommandBase
+		{
+			public CopyCommand(ITransferLog log, ITransferRequest request, ITransferJobService service, ClientConfiguration configuration)
+				: base(log, request, service, ServiceObjectLocator.GetService<IFileSystemService>(), configuration)
+			{
+			}
+
+			protected override TransferPathResult OnExecute(TransferPath path, CancellationToken token)
+			{
+				var result = new TransferPathResult { Path = path, StartTime = DateTime.Now };
+				string target = Path.Combine(path.TargetPath, Path.GetFileName(path.SourcePath));
+				this.FileSystemService.CreateDirectory(path.TargetPath);
+				this.FileSystemService.CopyFile(path.SourcePath, target, this.OverwriteFiles);
+				result.BytesTransferred = this.FileSystemService.GetFileLength(target);
+				this.JobService.Statistics.TotalTransferredBytes += result.BytesTransferred;
+				result.Status = TransferPathStatus.Successful;
+				result.EndTime = DateTime.Now;
+				return result;
+			}
+		}
+
+		/// <summary>The job's log: prints the report the job writes when it ends.</summary>
+		private sealed class ConsoleLog : ITransferLog
+		{
+			public bool IsEnabled { get; set; } = true;
+			public void Dispose() { }
+			public void LogVerbose(string m, params object[] v) { }
+			public void LogVerbose(Exception e, string m, params object[] v) { }
+			public void LogDebug(string m, params object[] v) { }
+			public void LogDebug(Exception e, string m, params object[] v) { }
+			public void LogInformation(string m, params object[] v) => Print(m);
+			public void LogInformation(Exception e, string m, params object[] v) => Print(m);
+			public void LogWarning(string m, params object[] v) => Print(m);
+			public void LogWarning(Exception e, string m, params object[] v) => Print(m);
+			public void LogError(string m, params object[] v) => Print(m);
+			public void LogError(Exception e, string m, params object[] v) => Print(m);
+			public void LogFatal(string m, params object[] v) => Print(m);
+			public void LogFatal(Exception e, string m, params object[] v) => Print(m);
+
+			private static void Print(string message)
+			{
+				if (message.StartsWith("Transfer Report", StringComparison.Ordinal))
+				{
+					Console.WriteLine(message.Substring(0, message.IndexOf(" [Job", StringComparison.Ordinal)));
+				}
+			}
+		}
+
+		/// <summary>
+		/// The server's services, which this example runs without: the job's data-rate look-ups pass the
+		/// configured rates unchanged, and nothing else is looked up.
+		/// </summary>
+		private sealed class NoServerServiceFactory : IRelativityServiceFactory, ITargetRateValidator, ITargetRateThrottler
+		{
+			public RelativityConnectionInfo ConnectionInfo { get; } = new RelativityConnectionInfo();
+			public int MaxRetryAttempts { get; set; }
+			public double TimeoutSeconds { get; set; }
+			public IPathValidationProvider PathValidationProvider { get; } = new PathValidationProvider();
+			public ITargetRateValidator CreateTargetRateValidator() => this;
+			public ITargetRateThrottler CreateTargetRateThrottler() => this;
+			public void Validate(int minRateMbps, int targetRateMbps) { }
+			public void Validate(ClientConfiguration configuration) { }
+			public void ThrottleToMaxAllowedValue(ClientConfiguration configuration) { }
+			public int ThrottleToMaxAllowedValue(int targetRateMbps) => targetRateMbps;
+			public ICredentialService CreateCredentialService() => throw new NotSupportedException();
+			public IApmMetricsService CreateApmMetricsService() => throw new NotSupportedException();
+			public IInstanceDetailsService CreateInstanceDetailsService() => throw new NotSupportedException();
+			public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service) => throw new NotSupportedException();
+			public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service, ClientConfiguration configuration) => throw new NotSupportedException();
+			public IResourcePoolService CreateResourcePoolService() => throw new NotSupportedException();
+			public IResourceServerService CreateResourceServerService() => throw new NotSupportedException();
+			public IUserManagerService CreateUserManagerService() => throw new NotSupportedException();
+			public IUserManagerService CreateUserManagerService(ClientConfiguration configuration) => throw new NotSupportedException();
+			public IWorkspaceService CreateWorkspaceService() => throw new NotSupportedException();
+			public IFileShareService CreateFileShareService(int fileShareId) => throw new NotSupportedException();
+			public IInstanceSettingService CreateInstanceSettingService() => throw new NotSupportedException();
+		}
+	}
+}
