@@ -109,5 +109,10 @@ namespace Relativity.Transfer
 		/// The issue is related to a file status containing Malware.
 		/// </summary>
 		Malware = 1 << 18,
+
+		/// <summary>
+		/// The issue does not go away on a retry.
+		/// </summary>
+		Permanent = 1 << 19,
 	}
 }

@@ -41,6 +41,31 @@ namespace Relativity.Transfer
 		/// <summary>
 		/// The hig-speed transfer.
 		/// </summary>
-		HighSpeed = 32
+		HighSpeed = 32,
+
+		/// <summary>
+		/// The client uploads.
+		/// </summary>
+		Uploader = 64,
+
+		/// <summary>
+		/// The client downloads.
+		/// </summary>
+		Downloader = 128,
+
+		/// <summary>
+		/// The client needs the user to log in to the server.
+		/// </summary>
+		RequireLogin = 256,
+
+		/// <summary>
+		/// The client is the one to fall back on.
+		/// </summary>
+		Default = 512,
+
+		/// <summary>
+		/// The client is recommended.
+		/// </summary>
+		Recommended = 1024
 	}
 }

@@ -28,6 +28,16 @@ namespace Relativity.Transfer
 		/// <summary>
 		/// A third-party client.
 		/// </summary>
-		ThirdParty = 4
+		ThirdParty = 4,
+
+		/// <summary>
+		/// The Azure Blob storage client.
+		/// </summary>
+		AzureBlob = 5,
+
+		/// <summary>
+		/// The Azure Files storage client.
+		/// </summary>
+		AzureFiles = 6
 	}
 }

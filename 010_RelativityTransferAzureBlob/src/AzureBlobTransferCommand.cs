@@ -176,7 +176,7 @@ namespace Relativity.Transfer.AzureBlob
 						// Upload a file to blob.
 						TransferManager.UploadAsync(stream, targetBlob, null, this.azureTransferContext, token).Wait(token);
 						tpr.EndTime = DateTime.Now;
-						tpr.Status = token.IsCancellationRequested ? TransferPathStatus.Cancelled : TransferPathStatus.Complete;
+						tpr.Status = token.IsCancellationRequested ? TransferPathStatus.Canceled : TransferPathStatus.Successful;
 						// The byte count comes from the local stream length, not from DML
 						// progress.
 						tpr.BytesTransferred += totalBytes;
@@ -233,7 +233,7 @@ namespace Relativity.Transfer.AzureBlob
 							// Download a file from blob.
 							TransferManager.DownloadAsync(targetBlob, stream, null, this.azureTransferContext, token).GetAwaiter().GetResult();
 							tpr.EndTime = DateTime.Now;
-							tpr.Status = token.IsCancellationRequested ? TransferPathStatus.Cancelled : TransferPathStatus.Complete;
+							tpr.Status = token.IsCancellationRequested ? TransferPathStatus.Canceled : TransferPathStatus.Successful;
 							tpr.BytesTransferred += stream.Length;
 							tpr.Checksum = string.Empty;
 
@@ -277,7 +277,7 @@ namespace Relativity.Transfer.AzureBlob
 					Timestamp = DateTime.Now
 				});
 
-				tpr.Status = TransferPathStatus.Ignored;
+				tpr.Status = TransferPathStatus.Skipped;
 				tpr.EndTime = DateTime.Now;
 				return tpr;
 			}
@@ -295,7 +295,7 @@ namespace Relativity.Transfer.AzureBlob
 				if (ex.InnerException is StorageException innerEx && innerEx.RequestInformation.HttpStatusCode == 404)
 				{
 					// Resource not found
-					status = TransferPathStatus.Ignored;
+					status = TransferPathStatus.Skipped;
 					attributes |= IssueAttributes.FileNotFound;
 				}
 

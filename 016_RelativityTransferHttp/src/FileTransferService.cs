@@ -119,7 +119,7 @@ namespace Relativity.Transfer.Http
 			var result = new TransferPathResult
 			{
 				Path = path,
-				Status = TransferPathStatus.InProgress,
+				Status = TransferPathStatus.Transferring,
 				StartTime = DateTime.Now,
 			};
 
@@ -127,7 +127,7 @@ namespace Relativity.Transfer.Http
 			// opened.
 			if (token.IsCancellationRequested)
 			{
-				result.Status = TransferPathStatus.Cancelled;
+				result.Status = TransferPathStatus.Canceled;
 				result.EndTime = DateTime.Now;
 				return result;
 			}
@@ -150,7 +150,7 @@ namespace Relativity.Transfer.Http
 				{
 					if (token.IsCancellationRequested)
 					{
-						result.Status = TransferPathStatus.Cancelled;
+						result.Status = TransferPathStatus.Canceled;
 						result.EndTime = DateTime.Now;
 						return result;
 					}
@@ -199,7 +199,7 @@ namespace Relativity.Transfer.Http
 				}
 
 				result.EndTime = DateTime.Now;
-				result.Status = token.IsCancellationRequested ? TransferPathStatus.Cancelled : TransferPathStatus.Success;
+				result.Status = token.IsCancellationRequested ? TransferPathStatus.Canceled : TransferPathStatus.Successful;
 				return result;
 			}
 		}
@@ -234,13 +234,13 @@ namespace Relativity.Transfer.Http
 			var result = new TransferPathResult
 			{
 				Path = path,
-				Status = TransferPathStatus.InProgress,
+				Status = TransferPathStatus.Transferring,
 				StartTime = DateTime.Now,
 			};
 
 			if (token.IsCancellationRequested)
 			{
-				result.Status = TransferPathStatus.Cancelled;
+				result.Status = TransferPathStatus.Canceled;
 				result.EndTime = DateTime.Now;
 				return result;
 			}
@@ -258,7 +258,7 @@ namespace Relativity.Transfer.Http
 			// Bytes transferred come from the file now on disk rather than from progress reports.
 			result.BytesTransferred = fileData.Length;
 			result.EndTime = DateTime.Now;
-			result.Status = token.IsCancellationRequested ? TransferPathStatus.Cancelled : TransferPathStatus.Success;
+			result.Status = token.IsCancellationRequested ? TransferPathStatus.Canceled : TransferPathStatus.Successful;
 			return result;
 		}
 		#endregion Download

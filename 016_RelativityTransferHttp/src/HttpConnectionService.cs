@@ -57,7 +57,7 @@ namespace Relativity.Transfer.Http
 
 			TransferPathResult transferResult = await this.fileTransferService.UploadAsync(transferPath, token, null).ConfigureAwait(false);
 
-			if (transferResult.Status != TransferPathStatus.Success)
+			if (transferResult.Status != TransferPathStatus.Successful)
 			{
 				throw new TransferException(string.Format(CultureInfo.CurrentCulture, HttpStrings.ConnectionCheckUploadFailedMessage, ClientDisplayName, transferResult.Status));
 			}
@@ -81,7 +81,7 @@ namespace Relativity.Transfer.Http
 
 			TransferPathResult transferResult = await this.fileTransferService.DownloadAsync(transferPath, token, null).ConfigureAwait(false);
 
-			if (transferResult.Status != TransferPathStatus.Success)
+			if (transferResult.Status != TransferPathStatus.Successful)
 			{
 				throw new TransferException(string.Format(CultureInfo.CurrentCulture, HttpStrings.ConnectionCheckDownloadFailedMessage, ClientDisplayName, transferResult.Status));
 			}

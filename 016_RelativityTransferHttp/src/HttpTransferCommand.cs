@@ -82,7 +82,7 @@ namespace Relativity.Transfer.Http
             {
                 if (token.IsCancellationRequested)
                 {
-                    result.Status = TransferPathStatus.Cancelled;
+                    result.Status = TransferPathStatus.Canceled;
                     result.EndTime = DateTime.Now;
                     return result;
                 }
@@ -112,7 +112,7 @@ namespace Relativity.Transfer.Http
 
                 // Skipped files count toward the transferred total, but bytes are added for every
                 // outcome, including failed ones, so the byte total can include partial transfers.
-                if (result.Status == TransferPathStatus.Succeeded || result.Status == TransferPathStatus.Skipped)
+                if (result.Status == TransferPathStatus.Successful || result.Status == TransferPathStatus.Skipped)
                 {
                     this.JobService.Statistics.TotalTransferredFiles++;
                 }
@@ -125,7 +125,7 @@ namespace Relativity.Transfer.Http
                 // returned, after statistics are already counted and published.
                 if (token.IsCancellationRequested)
                 {
-                    result.Status = TransferPathStatus.Cancelled;
+                    result.Status = TransferPathStatus.Canceled;
                     result.EndTime = DateTime.Now;
                 }
 
@@ -147,7 +147,7 @@ namespace Relativity.Transfer.Http
             catch (IOException ioex)
             {
                 this.Log.LogError(ioex, "An error occurred in File IO when {0} of path '{1}' with target name '{2}' to destination '{3}'", this.Request.Direction.ToString(), path.SourcePath, path.TargetFileName ?? string.Empty, path.TargetPath, LogRedaction.OnPositions(1, 2, 3));
-                IssueAttributes issueAttribute = IssueAttributes.ReadWriteFile | IssueAttributes.Io
+                IssueAttributes issueAttribute = IssueAttributes.StorageReadWrite | IssueAttributes.Io
                                                     | IssueAttributes.File | this.GetWarningErrorAttribute();
                 this.PublishTransferIssue(path, issueAttribute, ioex);
                 throw new TransferException(ioex.Message, ioex, false);
@@ -181,9 +181,9 @@ namespace Relativity.Transfer.Http
                     return result;
                 }
 
-                if (this.FilePermissionErrorsRetry && attribute.HasFlag(IssueAttributes.FilePermissions))
+                if (this.FilePermissionErrorsRetry && attribute.HasFlag(IssueAttributes.ReadWritePermissions))
                 {
-                    result.Status = TransferPathStatus.Retry;
+                    result.Status = TransferPathStatus.Failed;
                     result.EndTime = DateTime.Now;
                     return result;
                 }
@@ -280,7 +280,7 @@ namespace Relativity.Transfer.Http
             {
                 // Permission failures become an error unless permission retries are enabled, in
                 // which case the configured warning-or-error choice applies.
-                attribute = attribute | IssueAttributes.FilePermissions | IssueAttributes.File
+                attribute = attribute | IssueAttributes.ReadWritePermissions | IssueAttributes.File
                             | (this.FilePermissionErrorsRetry ? this.GetWarningErrorAttribute() : IssueAttributes.Error);
             }
             else if (exception.GetType() == typeof(ArgumentException))

@@ -163,7 +163,7 @@ namespace Relativity.Transfer.AzureFiles
 						// A cancelled token marks the path Cancelled, even if the upload call
 						// returned.
 						result.Status = token.IsCancellationRequested
-											? TransferPathStatus.Cancelled
+											? TransferPathStatus.Canceled
 											: TransferPathStatus.Successful;
 						result.BytesTransferred += bytesTransferred;
 
@@ -217,7 +217,7 @@ namespace Relativity.Transfer.AzureFiles
 
 						// Populate the results.
 						result.Status = token.IsCancellationRequested
-											? TransferPathStatus.Cancelled
+											? TransferPathStatus.Canceled
 											: TransferPathStatus.Successful;
 						result.BytesTransferred += destinationLocalFileStream.Length;
 						result.Checksum = string.Empty;

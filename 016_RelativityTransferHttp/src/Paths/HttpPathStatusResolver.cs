@@ -33,27 +33,27 @@ namespace Relativity.Transfer.Http.Paths
             // service guards. Bad input is not worth retrying.
             if (exception is ArgumentException)
             {
-                return TransferPathStatus.FatalError;
+                return TransferPathStatus.Fatal;
             }
 
             if (exception is UnauthorizedAccessException)
             {
-                return TransferPathStatus.CannotBeAccessed;
+                return TransferPathStatus.PermissionsError;
             }
 
             if (exception is FileNotFoundException)
             {
-                return TransferPathStatus.Missing;
+                return TransferPathStatus.FileNotFound;
             }
 
             // fatal catch-all
             if (ExceptionHelper.IsFatalException(exception))
             {
-                return TransferPathStatus.FatalError;
+                return TransferPathStatus.Fatal;
             }
 
             // recoverable catch-all
-            return TransferPathStatus.RecoverableError;
+            return TransferPathStatus.Failed;
         }
     }
 }
