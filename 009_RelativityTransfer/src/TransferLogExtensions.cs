@@ -37,7 +37,7 @@ namespace Relativity.Transfer
 
 		public static void LogTransferStatistics(this ITransferLog log, ITransferRequest request, ITransferStatistics statistics)
 		{
-			if (statistics == null || !GlobalSettings.Instance.StatisticsLogEnabled)
+			if (statistics == null)
 			{
 				return;
 			}
