@@ -349,22 +349,22 @@ namespace Relativity.Transfer.Aspera
 			// A null errorCode matches no case and yields IssueAttributes.None.
 			switch (errorCode)
 			{
-				// These timeout codes carry RetryIssue, so the item can be retried instead of
+				// These timeout codes carry Retry, so the item can be retried instead of
 				// failed outright.
 				case AsperaErrorCodes.TransferTimeoutError:
 				case AsperaErrorCodes.ConnectionTimeoutError:
 				case AsperaErrorCodes.DataTransferTimeoutError:
-					return IssueAttributes.TimeoutIssue | IssueAttributes.RetryIssue;
+					return IssueAttributes.Timeout | IssueAttributes.Retry;
 
 				case AsperaErrorCodes.AlreadyExistsError:
-					return IssueAttributes.OverwriteIssue;
+					return IssueAttributes.Overwrite;
 
 				case AsperaErrorCodes.NoSuchFileError:
-					return IssueAttributes.MissingIssue | IssueAttributes.RetryIssue;
+					return IssueAttributes.FileNotFound | IssueAttributes.Retry;
 
 				case AsperaErrorCodes.AuthenticationError:
 				case AsperaErrorCodes.UnauthorizedError:
-					return IssueAttributes.TroubleshootException;
+					return IssueAttributes.Authentication;
 
 				// If the description equals the not-enough-space resource, the item is always
 				// failed, whatever the retry settings say.
@@ -373,47 +373,47 @@ namespace Relativity.Transfer.Aspera
 					// null description with NoPermissionsError throws NullReferenceException.
 					if (errorDescription.Equals(AsperaStrings.ThereIsNotEnoughtSpaceError))
 					{
-						return IssueAttributes.OutOfSpaceIssue | IssueAttributes.FailedItem;
+						return IssueAttributes.StorageOutOfSpace | IssueAttributes.Permanent;
 					}
 
-					// When permission retries are enabled, FailedItem is omitted so the item stays
+					// When permission retries are enabled, Permanent is omitted so the item stays
 					// eligible for another attempt. BadPathError below follows the same pattern.
 					if (configuration.PermissionErrorsRetry)
 					{
-						return IssueAttributes.PermissionsIssue;
+						return IssueAttributes.ReadWritePermissions;
 					}
 
-					return IssueAttributes.PermissionsIssue | IssueAttributes.FailedItem;
+					return IssueAttributes.ReadWritePermissions | IssueAttributes.Permanent;
 
 				case AsperaErrorCodes.BadPathError:
 					if (configuration.BadPathErrorsRetry)
 					{
-						return IssueAttributes.BadPathIssue;
+						return IssueAttributes.InvalidPath;
 					}
 
-					return IssueAttributes.BadPathIssue | IssueAttributes.FailedItem;
+					return IssueAttributes.InvalidPath | IssueAttributes.Permanent;
 
 				case AsperaErrorCodes.DiskReadError:
 				case AsperaErrorCodes.DiskWriteError:
-					return IssueAttributes.ModifiedOrDeletedIssue | IssueAttributes.RetryIssue;
+					return IssueAttributes.StorageReadWrite | IssueAttributes.Retry;
 
 				case AsperaErrorCodes.FilePathTooLongError:
-					return IssueAttributes.NameLengthIssue | IssueAttributes.FailedItem;
+					return IssueAttributes.LongPath | IssueAttributes.Permanent;
 
 				case AsperaErrorCodes.IllegalCharsInPathError:
-					return IssueAttributes.NameCharsIssue | IssueAttributes.FailedItem;
+					return IssueAttributes.InvalidCharacters | IssueAttributes.Permanent;
 
-				// Every license code, including rate-exceeded, maps to ThreadsDecreaseIssue and
-				// nothing else. None of them carries FailedItem or RetryIssue.
+				// Every license code, including rate-exceeded, maps to Licensing and
+				// nothing else. None of them carries Permanent or Retry.
 				case AsperaErrorCodes.LicenseDuplicateError:
 				case AsperaErrorCodes.LicenseRateExceededError:
 				case AsperaErrorCodes.LicenseNotFoundError:
 				case AsperaErrorCodes.LicenseExpiredError:
 				case AsperaErrorCodes.LicenseIllegalError:
-					return IssueAttributes.ThreadsDecreaseIssue;
+					return IssueAttributes.Licensing;
 
 				case AsperaErrorCodes.NoSpaceLeftError:
-					return IssueAttributes.OutOfSpaceIssue | IssueAttributes.RetryIssue;
+					return IssueAttributes.StorageOutOfSpace | IssueAttributes.Retry;
 			}
 
 			// Codes without a case here, including NoError, get no issue attributes.

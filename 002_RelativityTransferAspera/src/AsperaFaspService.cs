@@ -162,7 +162,7 @@ namespace Relativity.Transfer.Aspera
 			FileLocation source;
 			FileLocation target;
 
-			if (request.Direction == TransferDirection.Push)
+			if (request.Direction == TransferDirection.Upload)
 			{
 				source = new LocalFileLocation();
 				// The remote location is built with no paths; files are added later through

@@ -160,7 +160,7 @@ namespace Relativity.Transfer.Aspera
 				this.sessionStatistics.TotalRequestFiles = this.repository.Count;
 			}
 
-			this.Status = TransferStatus.None;
+			this.Status = TransferStatus.NotStarted;
 
 			// Set the wait handles to their initial state
 			this.startJobWaitHandle.Reset();
@@ -347,18 +347,18 @@ namespace Relativity.Transfer.Aspera
 			switch (transferEvent)
 			{
 				case TransferEvent.Cancelled:
-					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Cancelled);
+					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Canceled);
 					break;
 				case TransferEvent.Destination:
-					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Processing);
+					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Transferring);
 					break;
 				case TransferEvent.File:
 
 					// A zero-byte file may produce no Destination event, so it is marked
-					// Processing here to get a start time before its final status is set.
+					// Transferring here to get a start time before its final status is set.
 					if (fileStats.sizeBytes == 0)
 					{
-						this.PublishTransferPathProgress(fileStats, TransferPathStatus.Processing);
+						this.PublishTransferPathProgress(fileStats, TransferPathStatus.Transferring);
 					}
 
 					var status = this.UpdateJobTransferPath(fileStats);
@@ -429,7 +429,7 @@ namespace Relativity.Transfer.Aspera
 
 			if (stats.state == FileState.Completed)
 			{
-				transferPath.Status = TransferPathStatus.CompletedSuccessfully;
+				transferPath.Status = TransferPathStatus.Successful;
 				// A file that failed with a retryable error was counted as failed once; completing
 				// it on a retry takes that count back.
 				if (transferPath.RetryCount > 0)
@@ -454,15 +454,15 @@ namespace Relativity.Transfer.Aspera
 				case 41: // FASP_ERR_CONNECT
 				case 55: // FASP_ERR_NO_FILE
 				case 56: // FASP_ERR_FILE_ATTR
-					transferPath.Status = TransferPathStatus.NonRetryableError;
+					transferPath.Status = TransferPathStatus.Fatal;
 					this.sessionStatistics.TotalFatalErrors++;
 					break;
 				case 28: // FASP_ERR_FILE_EOF
-					transferPath.Status = TransferPathStatus.NonRetryableWarning;
+					transferPath.Status = TransferPathStatus.Skipped;
 					break;
 				default:
 					{
-						transferPath.Status = TransferPathStatus.RetryableError;
+						transferPath.Status = TransferPathStatus.Failed;
 						transferPath.RetryCount++;
 
 						if (transferPath.RetryCount == 1)
@@ -576,7 +576,7 @@ namespace Relativity.Transfer.Aspera
 
 			var issue = new TransferIssue
 			{
-				Attributes = IssueAttributes.Off | this.GetWarningErrorAttribute() | ToIssueTags(statistics.ErrorCode),
+				Attributes = IssueAttributes.None | this.GetWarningErrorAttribute() | ToIssueTags(statistics.ErrorCode),
 				Code = statistics.ErrorCode,
 				MaxRetryAttempts = this.configuration.MaxJobRetryAttempts,
 				Message = AsperaErrorHelper.GetDisplayErrorMessage(statistics),
@@ -611,16 +611,16 @@ namespace Relativity.Transfer.Aspera
 
 			switch (status)
 			{
-				case TransferPathStatus.Cancelled:
+				case TransferPathStatus.Canceled:
 					transferPath.StartTime = DateTime.Now;
 					transferPath.EndTime = DateTime.Now;
 					break;
-				case TransferPathStatus.Processing:
+				case TransferPathStatus.Transferring:
 					transferPath.StartTime = DateTime.Now;
 					break;
-				case TransferPathStatus.RetryableError:
-				case TransferPathStatus.NonRetryableError:
-				case TransferPathStatus.CompletedSuccessfully:
+				case TransferPathStatus.Failed:
+				case TransferPathStatus.Fatal:
+				case TransferPathStatus.Successful:
 					transferPath.EndTime = DateTime.Now;
 					break;
 			}
@@ -647,15 +647,15 @@ namespace Relativity.Transfer.Aspera
 				return;
 			}
 
-			// Completed requires no session error, no failed files and at least one transferred
-			// file, so a session that moved nothing is reported as CompletedWithErrors.
+			// Successful requires no session error, no failed files and at least one transferred
+			// file, so a session that moved nothing is reported as Failed.
 			if (!this.sessionStatistics.SessionError && this.sessionStatistics.TotalFailedFiles == 0 && this.sessionStatistics.TotalTransferredFiles > 0)
 			{
-				this.Status = TransferStatus.Completed;
+				this.Status = TransferStatus.Successful;
 				return;
 			}
 
-			this.Status = TransferStatus.CompletedWithErrors;
+			this.Status = TransferStatus.Failed;
 		}
 
 		private JobTransferPath GetJobTransferPath(string path)
@@ -665,7 +665,7 @@ namespace Relativity.Transfer.Aspera
 			var cleanPath = AsperaPathHelper.Convert(path);
 
 			// The lookup first tries the separator-converted path and then the raw Aspera path; a
-			// path not found is added with the next order number and status Processing.
+			// path not found is added with the next order number and status Transferring.
 			var result = this.repository.SelectByKey(this.CreateTransferPath(cleanPath, noOrder)) ?? this.repository.SelectByKey(this.CreateTransferPath(path, noOrder));
 
 			if (null == result)
@@ -674,7 +674,7 @@ namespace Relativity.Transfer.Aspera
 				result = new JobTransferPath
 				{
 					Path = this.CreateTransferPath(path, order),
-					Status = TransferPathStatus.Processing,
+					Status = TransferPathStatus.Transferring,
 				};
 				this.repository.Upsert(result);
 			}
@@ -716,10 +716,10 @@ namespace Relativity.Transfer.Aspera
 
 				case 19:
 				case 34: // FASP_INFO_CONNECTION_ONLY
-					return IssueAttributes.Cancelled;
+					return IssueAttributes.Canceled;
 
 				case 5: // FASP_ERR_LICENSE
-					return IssueAttributes.License | IssueAttributes.Error;
+					return IssueAttributes.Licensing | IssueAttributes.Error;
 
 				case 35: // FASP_ERR_NO_TRANSFER_RATE
 				case 36: // FASP_ERR_BAD_TRANSFER_RATE
@@ -729,7 +729,7 @@ namespace Relativity.Transfer.Aspera
 					return IssueAttributes.Connect | IssueAttributes.Error;
 
 				case 55: // FASP_ERR_NO_FILE
-					return IssueAttributes.NotFound | IssueAttributes.Error;
+					return IssueAttributes.FileNotFound | IssueAttributes.Error;
 
 				case 56: // FASP_ERR_FILE_ATTR
 					return IssueAttributes.Invalid | IssueAttributes.Error;
@@ -742,7 +742,7 @@ namespace Relativity.Transfer.Aspera
 					return IssueAttributes.Job;
 
 				case 25: // FASP_ERR_DISK_FULL
-					return IssueAttributes.Disk | IssueAttributes.Transfer;
+					return IssueAttributes.StorageOutOfSpace | IssueAttributes.Transfer;
 
 				default:
 					return IssueAttributes.None;

@@ -8,8 +8,8 @@ namespace Relativity.Transfer
 		/// <summary>
 		/// Default well known Transfer client strategy:
 		/// 1st preference: Aspera,
-		/// 2nd preference: Native,
-		/// 3rd preference: Acceleration
+		/// 2nd preference: FileShare,
+		/// 3rd preference: Http
 		/// </summary>
 		public static ITransferClientStrategy DefaultStrategy => new TransferClientStrategy(); // use default preference
 	}

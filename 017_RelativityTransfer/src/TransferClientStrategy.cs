@@ -15,8 +15,8 @@ namespace Relativity.Transfer
 		private static readonly List<WellKnownTransferClient> DefaultClientOrder = new List<WellKnownTransferClient>
 		{
 			WellKnownTransferClient.Aspera,
-			WellKnownTransferClient.Native,
-            WellKnownTransferClient.Acceleration
+			WellKnownTransferClient.FileShare,
+            WellKnownTransferClient.Http
         };
 
 		private readonly List<WellKnownTransferClient> clients = new List<WellKnownTransferClient>();
@@ -25,7 +25,7 @@ namespace Relativity.Transfer
 		/// Specify a default preference candidate list.
 		/// </summary>
 		/// <example>
-		/// This will create a candidate list based on this particular order. 1) aspera, 2) native, 3) acceleration
+		/// This will create a candidate list based on this particular order. 1) aspera, 2) file share, 3) http
 		/// </example>
 		public TransferClientStrategy()
 		{
@@ -46,7 +46,7 @@ namespace Relativity.Transfer
 				throw new ArgumentNullException(nameof(delimitedCandidates));
 			}
 
-			// Empty entries are dropped, so "Aspera;;Native;" gives two candidates; a string of
+			// Empty entries are dropped, so "Aspera;;FileShare;" gives two candidates; a string of
 			// only semicolons gives an empty list.
 			string[] splits = delimitedCandidates.Split(new string[] { ";" }, StringSplitOptions.RemoveEmptyEntries);
 			// Enum.Parse is case-sensitive and throws ArgumentException for an unknown name;
@@ -92,8 +92,8 @@ namespace Relativity.Transfer
 			List<ITransferClientMetadata> availableList = availableClients.ToList();
 			// The result follows this strategy's order, not the discovery order. Preferences with
 			// no available client are skipped, and the first matching client wins if several share
-			// a kind. Example: preference Aspera, Native, Acceleration with Native and
-			// Acceleration available gives Native, Acceleration.
+			// a kind. Example: preference Aspera, FileShare, Http with FileShare and
+			// Http available gives FileShare, Http.
 			return (from client in this.clients select availableList.FirstOrDefault(x => x.Client == client) into result where result != null select result).ToList();
 		}
 	}

@@ -8,7 +8,7 @@ using System.Text;
 namespace Relativity.Transfer.Enumeration.Filters
 {
 	/// <summary>
-	/// Filters out the <see cref="INode"/> for which there is not sufficient space in the directory structure of <see cref="TransferDirection.Push"/> combined target path.
+	/// Filters out the <see cref="INode"/> for which there is not sufficient space in the directory structure of <see cref="TransferDirection.Upload"/> combined target path.
 	/// </summary>
 	public class R1PathSizeFilter : INodeFilter
 	{
