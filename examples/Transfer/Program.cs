@@ -48,28 +48,6 @@ namespace TransferExample
 			}
 		}
 
-		/// <summary>The client's part of the job: copies one path into its target folder.</summary>
-		private sealed class CopyCommand : TransferPathCommandBase
-		{
-			public CopyCommand(ITransferLog log, ITransferRequest request, ITransferJobService service, ClientConfiguration configuration)
-				: base(log, request, service, ServiceObjectLocator.GetService<IFileSystemService>(), configuration)
-			{
-			}
-
-			protected override TransferPathResult OnExecute(TransferPath path, CancellationToken token)
-			{
-				var result = new TransferPathResult { Path = path, StartTime = DateTime.Now };
-				string target = Path.Combine(path.TargetPath, Path.GetFileName(path.SourcePath));
-				this.FileSystemService.CreateDirectory(path.TargetPath);
-				this.FileSystemService.CopyFile(path.SourcePath, target, this.OverwriteFiles);
-				result.BytesTransferred = this.FileSystemService.GetFileLength(target);
-				this.JobService.Statistics.TotalTransferredBytes += result.BytesTransferred;
-				result.Status = TransferPathStatus.Successful;
-				result.EndTime = DateTime.Now;
-				return result;
-			}
-		}
-
 		/// <summary>The job's log: prints the report the job writes when it ends.</summary>
 		private sealed class ConsoleLog : ITransferLog
 		{
@@ -96,35 +74,66 @@ namespace TransferExample
 				}
 			}
 		}
+	}
 
-		/// <summary>
-		/// The server's services, which this example runs without: the job's data-rate look-ups pass the
-		/// configured rates unchanged, and nothing else is looked up.
-		/// </summary>
-		private sealed class NoServerServiceFactory : IRelativityServiceFactory, ITargetRateValidator, ITargetRateThrottler
+	/// <summary>The client's part of the job: copies one path into its target folder; a missing source is an issue.</summary>
+	public sealed class CopyCommand : TransferPathCommandBase
+	{
+		public CopyCommand(ITransferLog log, ITransferRequest request, ITransferJobService service, ClientConfiguration configuration)
+			: base(log, request, service, ServiceObjectLocator.GetService<IFileSystemService>(), configuration)
 		{
-			public RelativityConnectionInfo ConnectionInfo { get; } = new RelativityConnectionInfo();
-			public int MaxRetryAttempts { get; set; }
-			public double TimeoutSeconds { get; set; }
-			public IPathValidationProvider PathValidationProvider { get; } = new PathValidationProvider();
-			public ITargetRateValidator CreateTargetRateValidator() => this;
-			public ITargetRateThrottler CreateTargetRateThrottler() => this;
-			public void Validate(int minRateMbps, int targetRateMbps) { }
-			public void Validate(ClientConfiguration configuration) { }
-			public void ThrottleToMaxAllowedValue(ClientConfiguration configuration) { }
-			public int ThrottleToMaxAllowedValue(int targetRateMbps) => targetRateMbps;
-			public ICredentialService CreateCredentialService() => throw new NotSupportedException();
-			public IApmMetricsService CreateApmMetricsService() => throw new NotSupportedException();
-			public IInstanceDetailsService CreateInstanceDetailsService() => throw new NotSupportedException();
-			public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service) => throw new NotSupportedException();
-			public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service, ClientConfiguration configuration) => throw new NotSupportedException();
-			public IResourcePoolService CreateResourcePoolService() => throw new NotSupportedException();
-			public IResourceServerService CreateResourceServerService() => throw new NotSupportedException();
-			public IUserManagerService CreateUserManagerService() => throw new NotSupportedException();
-			public IUserManagerService CreateUserManagerService(ClientConfiguration configuration) => throw new NotSupportedException();
-			public IWorkspaceService CreateWorkspaceService() => throw new NotSupportedException();
-			public IFileShareService CreateFileShareService(int fileShareId) => throw new NotSupportedException();
-			public IInstanceSettingService CreateInstanceSettingService() => throw new NotSupportedException();
 		}
+
+		protected override TransferPathResult OnExecute(TransferPath path, CancellationToken token)
+		{
+			var result = new TransferPathResult { Path = path, StartTime = DateTime.Now };
+			if (!this.FileSystemService.FileExists(path.SourcePath))
+			{
+				this.RegisterIssue(new TransferIssue { Attributes = IssueAttributes.FileNotFound | this.GetWarningErrorAttribute(), Path = path, Message = "missing" });
+				result.Status = TransferPathStatus.FileNotFound;
+			}
+			else
+			{
+				string target = Path.Combine(path.TargetPath, Path.GetFileName(path.SourcePath));
+				this.FileSystemService.CreateDirectory(path.TargetPath);
+				this.FileSystemService.CopyFile(path.SourcePath, target, this.OverwriteFiles);
+				result.BytesTransferred = this.FileSystemService.GetFileLength(target);
+				this.JobService.Statistics.TotalTransferredBytes += result.BytesTransferred;
+				result.Status = TransferPathStatus.Successful;
+			}
+
+			result.EndTime = DateTime.Now;
+			return result;
+		}
+	}
+
+	/// <summary>
+	/// The server's services, which this example runs without: the job's data-rate look-ups pass the
+	/// configured rates unchanged, and nothing else is looked up.
+	/// </summary>
+	public sealed class NoServerServiceFactory : IRelativityServiceFactory, ITargetRateValidator, ITargetRateThrottler
+	{
+		public RelativityConnectionInfo ConnectionInfo { get; } = new RelativityConnectionInfo();
+		public int MaxRetryAttempts { get; set; }
+		public double TimeoutSeconds { get; set; }
+		public IPathValidationProvider PathValidationProvider { get; } = new PathValidationProvider();
+		public ITargetRateValidator CreateTargetRateValidator() => this;
+		public ITargetRateThrottler CreateTargetRateThrottler() => this;
+		public void Validate(int minRateMbps, int targetRateMbps) { }
+		public void Validate(ClientConfiguration configuration) { }
+		public void ThrottleToMaxAllowedValue(ClientConfiguration configuration) { }
+		public int ThrottleToMaxAllowedValue(int targetRateMbps) => targetRateMbps;
+		public ICredentialService CreateCredentialService() => throw new NotSupportedException();
+		public IApmMetricsService CreateApmMetricsService() => throw new NotSupportedException();
+		public IInstanceDetailsService CreateInstanceDetailsService() => throw new NotSupportedException();
+		public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service) => throw new NotSupportedException();
+		public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service, ClientConfiguration configuration) => throw new NotSupportedException();
+		public IResourcePoolService CreateResourcePoolService() => throw new NotSupportedException();
+		public IResourceServerService CreateResourceServerService() => throw new NotSupportedException();
+		public IUserManagerService CreateUserManagerService() => throw new NotSupportedException();
+		public IUserManagerService CreateUserManagerService(ClientConfiguration configuration) => throw new NotSupportedException();
+		public IWorkspaceService CreateWorkspaceService() => throw new NotSupportedException();
+		public IFileShareService CreateFileShareService(int fileShareId) => throw new NotSupportedException();
+		public IInstanceSettingService CreateInstanceSettingService() => throw new NotSupportedException();
 	}
 }

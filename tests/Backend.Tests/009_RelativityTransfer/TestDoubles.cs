@@ -34,31 +34,4 @@ namespace Backend.Tests.RelativityTransfer
 			}
 		}
 	}
-
-	/// <summary>The server's service factory for a job that looks nothing up: rates pass unchanged.</summary>
-	internal sealed class LocalServiceFactory : IRelativityServiceFactory, ITargetRateValidator, ITargetRateThrottler
-	{
-		public RelativityConnectionInfo ConnectionInfo => new RelativityConnectionInfo();
-		public int MaxRetryAttempts { get; set; }
-		public double TimeoutSeconds { get; set; }
-		public IPathValidationProvider PathValidationProvider { get; } = new PathValidationProvider();
-		public ITargetRateValidator CreateTargetRateValidator() => this;
-		public ITargetRateThrottler CreateTargetRateThrottler() => this;
-		public void Validate(int minRateMbps, int targetRateMbps) { }
-		public void Validate(ClientConfiguration configuration) { }
-		public void ThrottleToMaxAllowedValue(ClientConfiguration configuration) { }
-		public int ThrottleToMaxAllowedValue(int targetRateMbps) => targetRateMbps;
-		public ICredentialService CreateCredentialService() => throw new NotSupportedException();
-		public IApmMetricsService CreateApmMetricsService() => throw new NotSupportedException();
-		public IInstanceDetailsService CreateInstanceDetailsService() => throw new NotSupportedException();
-		public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service) => throw new NotSupportedException();
-		public IRelativityManagerService CreateRelativityManagerService(IUserManagerService service, ClientConfiguration configuration) => throw new NotSupportedException();
-		public IResourcePoolService CreateResourcePoolService() => throw new NotSupportedException();
-		public IResourceServerService CreateResourceServerService() => throw new NotSupportedException();
-		public IUserManagerService CreateUserManagerService() => throw new NotSupportedException();
-		public IUserManagerService CreateUserManagerService(ClientConfiguration configuration) => throw new NotSupportedException();
-		public IWorkspaceService CreateWorkspaceService() => throw new NotSupportedException();
-		public IFileShareService CreateFileShareService(int fileShareId) => throw new NotSupportedException();
-		public IInstanceSettingService CreateInstanceSettingService() => throw new NotSupportedException();
-	}
 }

@@ -6,6 +6,7 @@ namespace Backend.Tests.RelativityTransfer
 	using System.Linq;
 	using System.Threading;
 	using Relativity.Transfer;
+	using TransferExample;
 	using Xunit;
 
 	public class TransferEngineTests : IDisposable
@@ -38,7 +39,7 @@ namespace Backend.Tests.RelativityTransfer
 
 			ITransferResult result;
 			var service = new TransferJobService(request, configuration, log, CancellationToken.None);
-			using (var job = new TransferEngineJob(log, request, service, configuration, new LocalServiceFactory(), new CopyCommand(log, request, service, configuration)))
+			using (var job = new TransferEngineJob(log, request, service, configuration, new NoServerServiceFactory(), new CopyCommand(log, request, service, configuration)))
 			{
 				job.StartAsync().Wait();
 				job.AddPaths(request.Paths);
@@ -61,35 +62,6 @@ namespace Backend.Tests.RelativityTransfer
 			string path = Path.Combine(this.root, "src", name);
 			File.WriteAllText(path, text);
 			return path;
-		}
-
-		private sealed class CopyCommand : TransferPathCommandBase
-		{
-			public CopyCommand(ITransferLog log, ITransferRequest request, ITransferJobService service, ClientConfiguration configuration)
-				: base(log, request, service, ServiceObjectLocator.GetService<IFileSystemService>(), configuration)
-			{
-			}
-
-			protected override TransferPathResult OnExecute(TransferPath path, CancellationToken token)
-			{
-				var result = new TransferPathResult { Path = path, StartTime = DateTime.Now };
-				if (!this.FileSystemService.FileExists(path.SourcePath))
-				{
-					this.RegisterIssue(new TransferIssue { Attributes = IssueAttributes.FileNotFound | this.GetWarningErrorAttribute(), Path = path, Message = "missing" });
-					result.Status = TransferPathStatus.FileNotFound;
-				}
-				else
-				{
-					string target = Path.Combine(path.TargetPath, Path.GetFileName(path.SourcePath));
-					this.FileSystemService.CopyFile(path.SourcePath, target, this.OverwriteFiles);
-					result.BytesTransferred = this.FileSystemService.GetFileLength(target);
-					this.JobService.Statistics.TotalTransferredBytes += result.BytesTransferred;
-					result.Status = TransferPathStatus.Successful;
-				}
-
-				result.EndTime = DateTime.Now;
-				return result;
-			}
 		}
 	}
 }
