@@ -39,17 +39,6 @@ namespace Relativity.Transfer
 			return value != null && int.TryParse(Convert.ToString(value, CultureInfo.InvariantCulture), NumberStyles.Integer, CultureInfo.InvariantCulture, out int parsed) ? parsed : defaultValue;
 		}
 
-		public static long GetInt64Value(this IDictionary<string, object> dictionary, string key, long defaultValue)
-		{
-			object value = GetValue(dictionary, key);
-			if (value is long l)
-			{
-				return l;
-			}
-
-			return value != null && long.TryParse(Convert.ToString(value, CultureInfo.InvariantCulture), NumberStyles.Integer, CultureInfo.InvariantCulture, out long parsed) ? parsed : defaultValue;
-		}
-
 		public static double GetDoubleValue(this IDictionary<string, object> dictionary, string key, double defaultValue)
 		{
 			object value = GetValue(dictionary, key);
