@@ -5,6 +5,6 @@ namespace Relativity.Services.Field
 	/// </summary>
 	public class FieldMetadata: FieldRef
 	{
-		public Relativity.Services.FieldType FieldType { get; set; }
+		public Relativity.Services.Objects.DataContracts.FieldType FieldType { get; set; }
 	}
 }

@@ -12,6 +12,7 @@ namespace Relativity.Services.Client
 	using Relativity.Services.User;
 	using Relativity.Services.Workspace;
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	/// <summary>
 	/// Client maps its members to storage through DataLocation entries, which all pass 5 in the

@@ -1,6 +1,7 @@
 namespace Relativity.Services.Client
 {
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	/// <summary>
 	/// Reference to a client by artifact ID and name, mapped to the same source as Client.

@@ -4,6 +4,7 @@ namespace Relativity.Services.Folder
 	using System.Collections.Generic;
 
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 	using Relativity.Services.User;
 
 	[PDVMagic]

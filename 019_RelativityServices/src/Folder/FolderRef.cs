@@ -1,6 +1,7 @@
 namespace Relativity.Services.Folder
 {
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	[PDVMagic]
 	public class FolderRef

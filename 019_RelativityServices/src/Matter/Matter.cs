@@ -3,6 +3,7 @@ namespace Relativity.Services.Matter
 	using System;
 
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 	using Relativity.Services.Choice;
 	using Relativity.Services.Client;
 	using Relativity.Services.User;

@@ -1,6 +1,7 @@
 namespace Relativity.Services.Matter
 {
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	public class MatterRef
 	{

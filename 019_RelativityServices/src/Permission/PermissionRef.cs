@@ -4,6 +4,7 @@ namespace Relativity.Services.Permission
 	using System.Diagnostics;
 
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	[DebuggerDisplay("{" + nameof(Name) + "} " + "PermissionID" + ":{" + nameof(PermissionID) + "} " + "ArtifactTypeID" + ":{" + nameof(ArtifactType) + "." + nameof(ArtifactType.ID) + "} " + "PermissionType" + ":{" + nameof(PermissionType) + "." + nameof(PermissionType.ID) + "}")]
 	[System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Maintainability", "CA1501")]

@@ -1,6 +1,7 @@
 namespace Relativity.Services.ResourcePool
 {
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	public class ResourcePoolRef
 	{

@@ -5,6 +5,7 @@ namespace Relativity.Services.ResourceServer
 
 	using Choice = Relativity.Services.Choice;
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 	using User = Relativity.Services.User;
 
 	#region AgentServer

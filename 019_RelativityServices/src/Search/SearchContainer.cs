@@ -3,6 +3,7 @@ namespace Relativity.Services.Search
     using System;
     using System.Diagnostics.CodeAnalysis;
     using Kepler.Services;
+    using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
     using User = Relativity.Services.User;
 
     #region Location

@@ -3,6 +3,7 @@ namespace Relativity.Services.Search
     using System.Diagnostics.CodeAnalysis;
     using Kepler.Exceptions;
     using Kepler.Services;
+    using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
     #region Location
 

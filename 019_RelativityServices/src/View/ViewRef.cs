@@ -6,6 +6,7 @@ namespace Relativity.Services.View
 
 	using Kepler;
 	using Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	using Relativity.Services;
 

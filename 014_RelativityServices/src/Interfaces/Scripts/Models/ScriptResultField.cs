@@ -6,6 +6,6 @@ namespace Relativity.Services.Interfaces.Scripts.Models
     public class ScriptResultField
     {
         public string Name { get; set; }
-        public FieldType FieldType { get; set; }
+        public Objects.DataContracts.FieldType FieldType { get; set; }
     }
 }
