@@ -9,6 +9,7 @@ namespace Relativity.Services.Client
 	using Relativity.Services.Group;
 	using Relativity.Services.Matter;
 	using Relativity.Services.Search;
+	using Relativity.Services.ServiceProxy;
 	using Relativity.Services.User;
 	using Relativity.Services.Workspace;
 	using Relativity.Kepler.Services;
