@@ -1,20 +1,10 @@
 namespace Relativity.Services
 {
-	using System.Collections.Generic;
-
 	/// <summary>
-	/// One page of the results of a Query; QueryToken fetches the next pages (QuerySubsetAsync).
+	/// Base of the older managers' query result sets (FolderResultSet, ClientQueryResultSet, …);
+	/// nothing in the tree reads a member of one, so it holds none.
 	/// </summary>
 	public class QueryResultSet<T>
 	{
-		public bool Success { get; set; }
-
-		public string Message { get; set; }
-
-		public int TotalCount { get; set; }
-
-		public string QueryToken { get; set; }
-
-		public List<T> Results { get; set; } = new List<T>();
 	}
 }

@@ -114,8 +114,6 @@ namespace Relativity.Services
 	public class MonthOfCondition : FieldCondition
 	{
 		public MonthOfConditionEnum Operator { get; set; }
-
-		public List<Search.Month> Value { get; set; }
 	}
 
 	public class TextCondition : FieldCondition
