@@ -17,12 +17,12 @@ namespace Backend.Tests.Part005
 		[Fact]
 		public void ServiceException_RoundTripsThroughTheFormatterWithItsDetails()
 		{
-			var fault = new ConflictException("taken", new InvalidOperationException("inner"));
+			var fault = new ServiceException("taken", new InvalidOperationException("inner"));
 			var stream = new MemoryStream();
 			new BinaryFormatter().Serialize(stream, fault);
 			stream.Position = 0;
 
-			var back = Assert.IsType<ConflictException>(new BinaryFormatter().Deserialize(stream));
+			var back = Assert.IsType<ServiceException>(new BinaryFormatter().Deserialize(stream));
 
 			Assert.Equal("taken", back.Message);
 			Assert.Equal("inner", Assert.IsType<InvalidOperationException>(back.ErrorDetails).Message);
