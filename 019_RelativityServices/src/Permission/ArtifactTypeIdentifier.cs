@@ -1,21 +1,13 @@
 namespace Relativity.Services.Permission
 {
 	using System;
-	using System.Collections.Generic;
 
 	/// <summary>
 	/// The artifact type a permission applies to. Two identifiers are equal when their IDs are.
 	/// </summary>
 	public class ArtifactTypeIdentifier : IEquatable<ArtifactTypeIdentifier>
 	{
-		public ArtifactTypeIdentifier()
-		{
-			this.Guids = new List<Guid>();
-		}
-
 		public int ID { get; set; }
-
-		public List<Guid> Guids { get; set; }
 
 		public bool Equals(ArtifactTypeIdentifier other)
 		{
