@@ -9,9 +9,11 @@ namespace Relativity.Services.Client
 	using Relativity.Services.Group;
 	using Relativity.Services.Matter;
 	using Relativity.Services.Search;
+	using Relativity.Services.ServiceProxy;
 	using Relativity.Services.User;
 	using Relativity.Services.Workspace;
 	using Relativity.Kepler.Services;
+	using FieldType = Relativity.Services.Objects.DataContracts.FieldType;
 
 	/// <summary>
 	/// Client maps its members to storage through DataLocation entries, which all pass 5 in the
