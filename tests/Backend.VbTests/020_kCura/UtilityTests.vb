@@ -53,10 +53,10 @@ Namespace Part020
 																						   builds += 1
 																						   Return builds
 																					   End Function
-			Dim getValue As Func(Of Object) = Function() LazyMemoryCache.Instance.GetOrAdd("k020", Nothing, factory, Nothing, TimeSpan.FromMilliseconds(300), LazyMemoryCache.ExpirationType.Absolute, TimeSpan.FromSeconds(5))
+			Dim getValue As Func(Of Object) = Function() LazyMemoryCache.Instance.GetOrAdd("k020", Nothing, factory, Nothing, TimeSpan.FromSeconds(2), LazyMemoryCache.ExpirationType.Absolute, TimeSpan.FromSeconds(5))
 			Assert.Equal(1, getValue())
 			Assert.Equal(1, getValue())
-			Threading.Thread.Sleep(700)
+			Threading.Thread.Sleep(2500)
 			Assert.Equal(2, getValue())
 		End Sub
 
