@@ -610,9 +610,7 @@ namespace Fentaza.Relativity.Client
 			{
 				try
 				{
-					// an image load file has no header line: its first line is record 1
-					bool hasHeader = action == Action.Import;
-					int lineNumber = hasHeader ? 0 : 1;
+					int lineNumber = action == Action.ImageImport ? 1 : 0; // an .opt has no header line
 					using (StreamWriter sw = new StreamWriter(loadfileErrorLinesFileInfo.OpenCreate()))
 					{
 						using (StreamReader sr = new StreamReader(loadfileFileInfo.OpenRead()))
@@ -620,7 +618,7 @@ namespace Fentaza.Relativity.Client
 							while (!sr.EndOfStream)
 							{
 								string line = sr.ReadLine();
-								if ((hasHeader && lineNumber == 0) || loadfileLineIdsWithErrors.Contains(lineNumber))
+								if (lineNumber == 0 || loadfileLineIdsWithErrors.Contains(lineNumber))
 								{
 									sw.WriteLine(line);
 								}

@@ -2,31 +2,18 @@
 // .ImageImportBulkArtifactJob): Execute reads one page a row (Bates number, document identifier,
 // image file) and adds the page to its document in the workspace store (see Workspace.cs).
 using System;
-using System.Collections;
 using System.Data;
 using System.IO;
 using System.Linq;
 
 namespace kCura.Relativity.DataReaderClient
 {
-    public class ImageImportSettings
+    public class ImageImportSettings : ImportSettingsBase
     {
         public string BatesNumberField { get; set; }
         public string DocumentIdentifierField { get; set; }
         public string FileLocationField { get; set; }
         public bool CopyFilesToDocumentRepository { get; set; }
-        public int CaseArtifactId { get; set; }
-        public int DestinationFolderArtifactID { get; set; }
-        public bool ExtractedTextFieldContainsFilePath { get; set; }
-        public int MaximumErrorCount { get; set; } = int.MaxValue;
-        public NativeFileCopyModeEnum NativeFileCopyMode { get; set; }
-        public OverwriteModeEnum OverwriteMode { get; set; }
-        /// <summary>The field the document identifiers are values of, when above 0.</summary>
-        public int IdentityFieldId { get; set; }
-        public string RelativityUsername { get; set; }
-        public string RelativityPassword { get; set; }
-        public bool SendEmailOnLoadCompletion { get; set; }
-        public string WebServiceURL { get; set; }
     }
 
     public class ImageImportDataSource
@@ -34,36 +21,12 @@ namespace kCura.Relativity.DataReaderClient
         public DataTable SourceData { get; set; }
     }
 
-    public class ImageImportBulkArtifactJob : IImportNotifier
+    public class ImageImportBulkArtifactJob : ImportJobBase<ImageImportSettings>
     {
-        public delegate void OnMessageEventHandler(Status status);
-        public delegate void OnErrorEventHandler(IDictionary row);
-
-        public event OnMessageEventHandler OnMessage;
-        public event OnErrorEventHandler OnError;
-        public event IImportNotifier.OnFatalExceptionEventHandler OnFatalException;
-
-        public ImageImportSettings Settings { get; } = new ImageImportSettings();
         public ImageImportDataSource SourceData { get; } = new ImageImportDataSource();
 
-        private readonly JobReport report = new JobReport();
-
-        public void Execute()
+        internal override void Run(Workspace workspace)
         {
-            try
-            {
-                Run();
-            }
-            catch (Exception e)
-            {
-                report.FatalException = e;
-                OnFatalException?.Invoke(report);
-            }
-        }
-
-        private void Run()
-        {
-            Workspace workspace = Workspace.Open(Settings.WebServiceURL, Settings.RelativityUsername, Settings.RelativityPassword, Settings.CaseArtifactId);
             WorkspaceField keyField = Settings.IdentityFieldId > 0 ? workspace.FieldById(Settings.IdentityFieldId) : workspace.IdentifierField;
             DataTable table = SourceData.SourceData;
             int line = 0;
@@ -115,16 +78,11 @@ namespace kCura.Relativity.DataReaderClient
                 }
                 if (message != null)
                 {
-                    report.ErrorRows.Add(new JobReport.RowError { LineNumber = line, Identifier = identifier, Message = message });
-                    if (report.ErrorRows.Count > Settings.MaximumErrorCount)
-                    {
-                        throw new InvalidOperationException("The job stopped after more than " + Settings.MaximumErrorCount + " errors");
-                    }
-                    OnError?.Invoke(new Hashtable { { "Line Number", line }, { "Message", message }, { "Identifier", identifier } });
+                    Error(line, identifier, message);
                 }
-                OnMessage?.Invoke(new Status("Processed page " + bates + " of " + identifier));
+                Message("Processed page " + bates + " of " + identifier);
             }
-            OnMessage?.Invoke(new Status("Imported " + loaded + " of " + line + " page(s); " + report.ErrorRows.Count + " error(s)"));
+            Message("Imported " + loaded + " of " + line + " page(s); " + report.ErrorRows.Count + " error(s)");
         }
     }
 }

@@ -27,19 +27,22 @@ namespace kCura.Relativity.ImportAPI
         public ImportBulkArtifactJob NewNativeDocumentImportJob()
         {
             var job = new ImportBulkArtifactJob();
-            job.Settings.WebServiceURL = webServiceUrl;
-            job.Settings.RelativityUsername = userName;
-            job.Settings.RelativityPassword = password;
+            SignIn(job.Settings);
             return job;
         }
 
         public ImageImportBulkArtifactJob NewImageImportJob()
         {
             var job = new ImageImportBulkArtifactJob();
-            job.Settings.WebServiceURL = webServiceUrl;
-            job.Settings.RelativityUsername = userName;
-            job.Settings.RelativityPassword = password;
+            SignIn(job.Settings);
             return job;
+        }
+
+        private void SignIn(ImportSettingsBase settings)
+        {
+            settings.WebServiceURL = webServiceUrl;
+            settings.RelativityUsername = userName;
+            settings.RelativityPassword = password;
         }
     }
 }

@@ -3,7 +3,6 @@
 // document in the workspace store (see Workspace.cs), copying natives and reading extracted text
 // files; each rejected row raises OnError, a failure of the whole job raises OnFatalException.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
@@ -11,22 +10,10 @@ using System.Text;
 
 namespace kCura.Relativity.DataReaderClient
 {
-    public class ImportSettings
+    public class ImportSettings : ImportSettingsBase
     {
         public int ArtifactTypeId { get; set; }
-        public int CaseArtifactId { get; set; }
-        public int DestinationFolderArtifactID { get; set; }
         public Encoding ExtractedTextEncoding { get; set; } = Encoding.UTF8;
-        public bool ExtractedTextFieldContainsFilePath { get; set; }
-        public int MaximumErrorCount { get; set; } = int.MaxValue;
-        public NativeFileCopyModeEnum NativeFileCopyMode { get; set; }
-        public OverwriteModeEnum OverwriteMode { get; set; }
-        public string RelativityUsername { get; set; }
-        public string RelativityPassword { get; set; }
-        public bool SendEmailOnLoadCompletion { get; set; }
-        public string WebServiceURL { get; set; }
-        /// <summary>The field documents are found by, when above 0.</summary>
-        public int IdentityFieldId { get; set; }
         /// <summary>The field documents are found by, when IdentityFieldId is not set.</summary>
         public string SelectedIdentifierFieldName { get; set; }
         public string FolderPathSourceFieldName { get; set; }
@@ -38,36 +25,12 @@ namespace kCura.Relativity.DataReaderClient
         public IDataReader SourceData { get; set; }
     }
 
-    public class ImportBulkArtifactJob : IImportNotifier
+    public class ImportBulkArtifactJob : ImportJobBase<ImportSettings>
     {
-        public delegate void OnMessageEventHandler(Status status);
-        public delegate void OnErrorEventHandler(IDictionary row);
-
-        public event OnMessageEventHandler OnMessage;
-        public event OnErrorEventHandler OnError;
-        public event IImportNotifier.OnFatalExceptionEventHandler OnFatalException;
-
-        public ImportSettings Settings { get; } = new ImportSettings();
         public ImportDataSource SourceData { get; } = new ImportDataSource();
 
-        private readonly JobReport report = new JobReport();
-
-        public void Execute()
+        internal override void Run(Workspace workspace)
         {
-            try
-            {
-                Run();
-            }
-            catch (Exception e)
-            {
-                report.FatalException = e;
-                OnFatalException?.Invoke(report);
-            }
-        }
-
-        private void Run()
-        {
-            Workspace workspace = Workspace.Open(Settings.WebServiceURL, Settings.RelativityUsername, Settings.RelativityPassword, Settings.CaseArtifactId);
             IDataReader reader = SourceData.SourceData;
             WorkspaceField keyField = Settings.IdentityFieldId > 0 ? workspace.FieldById(Settings.IdentityFieldId)
                 : string.IsNullOrEmpty(Settings.SelectedIdentifierFieldName) ? workspace.IdentifierField
@@ -196,21 +159,6 @@ namespace kCura.Relativity.DataReaderClient
                 Message("Processed row " + line + " (" + identifier + ")");
             }
             Message("Imported " + loaded + " of " + line + " row(s); " + report.ErrorRows.Count + " error(s)");
-        }
-
-        private void Message(string message)
-        {
-            OnMessage?.Invoke(new Status(message));
-        }
-
-        private void Error(int line, string identifier, string message)
-        {
-            report.ErrorRows.Add(new JobReport.RowError { LineNumber = line, Identifier = identifier, Message = message });
-            if (report.ErrorRows.Count > Settings.MaximumErrorCount)
-            {
-                throw new InvalidOperationException("The job stopped after more than " + Settings.MaximumErrorCount + " errors");
-            }
-            OnError?.Invoke(new Hashtable { { "Line Number", line }, { "Message", message }, { "Identifier", identifier } });
         }
     }
 }
