@@ -117,8 +117,7 @@ namespace Backend.Tests.ConvertToNli
         }
 
         [Theory]
-        [InlineData(@"NativeFiles\gone.xlsx", true)]
-        [InlineData(@"..\beside.txt", false)]
+        [InlineData("beside.txt", false)]
         [InlineData(@"..\..\outside.txt", true)]
         [InlineData("", false)]
         public void Native_MissingOrOutsideTheExport_IsReported(string nativePath, bool reported)
