@@ -1,7 +1,7 @@
 Namespace Config
 	''' <summary>
 	''' One settings section. Its values live in the shared Collection; a subclass fills them in
-	''' UpdateValues, which runs when a value is first read.
+	''' UpdateValues.
 	''' </summary>
 	Public MustInherit Class Dictionary
 		Inherits DictionaryBase
@@ -15,12 +15,6 @@ Namespace Config
 		End Sub
 
 		Protected MustOverride Sub UpdateValues()
-
-		Protected Overrides Function OnGet(ByVal key As Object, ByVal currentValue As Object) As Object
-			If _valuesCollection.SectionHash(_sectionName) Is Nothing Then UpdateValues()
-			Dim section As Hashtable = CType(_valuesCollection.SectionHash(_sectionName), Hashtable)
-			Return If(section Is Nothing, Nothing, section(key))
-		End Function
 
 	End Class
 End Namespace

@@ -9,7 +9,7 @@ Namespace Utility
 		''' </summary>
 		Public Shared Function GenerateHashForStream(ByVal stream As System.IO.Stream) As String
 			Using algorithm As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create()
-				Return BitConverter.ToString(algorithm.ComputeHash(stream)).Replace("-", String.Empty)
+				Return Strings.GetHashStringFromHashBytes(algorithm.ComputeHash(stream))
 			End Using
 		End Function
 

@@ -70,22 +70,27 @@ Namespace Part020
 			Assert.NotEqual(fixedTime, SystemTime.Instance.Now())
 		End Sub
 
-		' K8: settings values read through the config manager fall back to their defaults.
-		<Theory>
-		<InlineData("7", 7)>
-		<InlineData("seven", 3)>
-		<InlineData(Nothing, 3)>
-		Public Sub SafeInt32Setting(value As String, expected As Integer)
-			Dim settings As New Hashtable From {{"n", value}}
-			Assert.Equal(expected, kCura.Config.Manager.GetSafeInt32Value(settings, "n", 3))
+		' K8: the data layer's settings are read through the config manager; a value that is no
+		' number, or none, gives the default.
+		<Fact>
+		Public Sub DataLayerSettings()
+			kCura.Data.RowDataGateway.Config.MockConfigurationValue("NumberOfTriesOnDeadlock", "7")
+			kCura.Data.RowDataGateway.Config.MockConfigurationValue("NumberOfTriesOnTimeout", "seven")
+			Assert.Equal(7, kCura.Data.RowDataGateway.Config.NumberOfTriesOnDeadlock)
+			Assert.Equal(5, kCura.Data.RowDataGateway.Config.NumberOfTriesOnTimeout)
+			Assert.Equal(3, kCura.Data.RowDataGateway.Config.NumberOfTriesOnAzureSqlTransientError)
 		End Sub
 
+		' K10: the data layer's connection string gets this machine as workstation and no persisted
+		' security info; with none set or configured, asking for it is refused.
 		<Fact>
-		Public Sub ConnectionStringGetsWorkstation()
-			Dim result As New System.Data.SqlClient.SqlConnectionStringBuilder(kCura.Config.Config.EnsureAppNameInConnectionString("Data Source=s;Initial Catalog=d;workstation id=localhost;persist security info=True"))
+		Public Sub DataLayerConnectionString()
+			kCura.Data.RowDataGateway.Config.SetConnectionString("Data Source=s;Initial Catalog=d;workstation id=localhost;persist security info=True")
+			Dim result As New System.Data.SqlClient.SqlConnectionStringBuilder(kCura.Data.RowDataGateway.Config.ConnectionString)
 			Assert.Equal(Environment.MachineName, result.WorkstationID)
 			Assert.False(result.PersistSecurityInfo)
-			Assert.Equal("", kCura.Config.Config.EnsureAppNameInConnectionString(""))
+			kCura.Data.RowDataGateway.Config.SetConnectionString("")
+			Assert.Throws(Of kCura.Config.ConfigurationException)(Function() kCura.Data.RowDataGateway.Config.ConnectionString)
 		End Sub
 
 	End Class

@@ -1258,8 +1258,7 @@ Namespace Data.RowDataGateway
 		''' Only the first row is converted, as in ExecuteSqlStatementAsObject.
 		''' </summary>
 		Public Overrides Async Function ExecuteQueryAsObjectAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Threading.CancellationToken, Task(Of T))) As Task(Of T)
-			Dim list As List(Of T) = Await ExecuteQueryAsListAsync(query, converter, 1)
-			Return list.FirstOrDefault()
+			Return (Await ReadQueryAsListAsync(query, AddressOf ExecuteQueryAsReaderAsync, AddressOf ReleaseConnection, converter, 1)).FirstOrDefault()
 		End Function
 
 		Public Overrides Function ExecuteQueryAsListAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Task(Of T))) As Task(Of List(Of T))
@@ -1267,23 +1266,7 @@ Namespace Data.RowDataGateway
 		End Function
 
 		Public Overrides Function ExecuteQueryAsListAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Threading.CancellationToken, Task(Of T))) As Task(Of List(Of T))
-			Return ExecuteQueryAsListAsync(query, converter, Integer.MaxValue)
-		End Function
-
-		Private Overloads Async Function ExecuteQueryAsListAsync(Of T)(ByVal query As QueryInformation, ByVal converter As Func(Of IDataReader, Threading.CancellationToken, Task(Of T)), ByVal maxRows As Integer) As Task(Of List(Of T))
-			Dim result As New List(Of T)
-			Try
-				Using reader As SqlDataReader = Await ExecuteQueryAsReaderAsync(query)
-					Do While reader IsNot Nothing AndAlso result.Count < maxRows AndAlso Await reader.ReadAsync(query.CancellationToken)
-						result.Add(Await converter(reader, query.CancellationToken))
-					Loop
-				End Using
-			Catch ex As Exception
-				Throw New ExecuteSQLStatementFailedException("SQL Statement Failed:" & Environment.NewLine & query.Statement, ex)
-			Finally
-				ReleaseConnection()
-			End Try
-			Return result
+			Return ReadQueryAsListAsync(query, AddressOf ExecuteQueryAsReaderAsync, AddressOf ReleaseConnection, converter, Integer.MaxValue)
 		End Function
 
 		Public Overrides Async Function ExecuteBulkCopyAsync(ByVal dataTable As DataTable, ByVal bulkCopyParameters As SqlBulkCopyParameters, ByVal cancelToken As Threading.CancellationToken) As Task

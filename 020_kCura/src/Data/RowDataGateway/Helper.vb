@@ -137,6 +137,26 @@ END"
 		Return executor.RunQuery()
 	End Function
 
+	''' <summary>
+	''' Context's and AsyncContext's ExecuteQueryAsObjectAsync and ExecuteQueryAsListAsync: up to
+	''' maxRows rows of the context's reader through the converter, then the connection released.
+	''' </summary>
+	Friend Async Function ReadQueryAsListAsync(Of T)(query As QueryInformation, readerAsync As Func(Of QueryInformation, Task(Of SqlDataReader)), releaseConnection As Action, converter As Func(Of IDataReader, Threading.CancellationToken, Task(Of T)), maxRows As Integer) As Task(Of List(Of T))
+		Dim result As New List(Of T)
+		Try
+			Using reader As SqlDataReader = Await readerAsync(query)
+				Do While reader IsNot Nothing AndAlso result.Count < maxRows AndAlso Await reader.ReadAsync(query.CancellationToken)
+					result.Add(Await converter(reader, query.CancellationToken))
+				Loop
+			End Using
+		Catch ex As Exception
+			Throw New ExecuteSQLStatementFailedException("SQL Statement Failed:" & Environment.NewLine & query.Statement, ex)
+		Finally
+			releaseConnection()
+		End Try
+		Return result
+	End Function
+
 	Public Function IsDeadLock(ByVal ex As Exception) As Boolean
 		Const defaultValue As Boolean = False
 

@@ -562,8 +562,7 @@ Namespace Data.RowDataGateway.Async
         ''' Only the first row is converted; with no rows the result is the default of T.
         ''' </summary>
         Public Async Function ExecuteQueryAsObjectAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, CancellationToken, Task(Of T))) As Task(Of T) Implements IAsyncContext.ExecuteQueryAsObjectAsync
-            Dim list As List(Of T) = Await ExecuteQueryAsListAsync(query, converter, 1)
-            Return list.FirstOrDefault()
+            Return (Await ReadQueryAsListAsync(query, AddressOf ExecuteQueryAsReaderAsync, AddressOf ReleaseConnection, converter, 1)).FirstOrDefault()
         End Function
 
         Public Function ExecuteQueryAsListAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, Task(Of T))) As Task(Of List(Of T)) Implements IAsyncContext.ExecuteQueryAsListAsync
@@ -571,23 +570,7 @@ Namespace Data.RowDataGateway.Async
         End Function
 
         Public Function ExecuteQueryAsListAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, CancellationToken, Task(Of T))) As Task(Of List(Of T)) Implements IAsyncContext.ExecuteQueryAsListAsync
-            Return ExecuteQueryAsListAsync(query, converter, Integer.MaxValue)
-        End Function
-
-        Private Async Function ExecuteQueryAsListAsync(Of T)(query As QueryInformation, converter As Func(Of IDataReader, CancellationToken, Task(Of T)), maxRows As Integer) As Task(Of List(Of T))
-            Dim result As New List(Of T)
-            Try
-                Using reader As SqlDataReader = Await ExecuteQueryAsReaderAsync(query)
-                    Do While reader IsNot Nothing AndAlso result.Count < maxRows AndAlso Await reader.ReadAsync(query.CancellationToken)
-                        result.Add(Await converter(reader, query.CancellationToken))
-                    Loop
-                End Using
-            Catch ex As System.Exception
-                Throw New ExecuteSQLStatementFailedException("SQL Statement Failed:" & Environment.NewLine & query.Statement, ex)
-            Finally
-                ReleaseConnection()
-            End Try
-            Return result
+            Return ReadQueryAsListAsync(query, AddressOf ExecuteQueryAsReaderAsync, AddressOf ReleaseConnection, converter, Integer.MaxValue)
         End Function
 
 #End Region
