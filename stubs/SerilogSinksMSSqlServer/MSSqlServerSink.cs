@@ -1,5 +1,6 @@
-// Stand-in for the SQL Server sink package (Serilog.Sinks.MSSqlServer): no served version has the
-// constructor part 023 calls. Inserts each batch into [schema].[table] with parameters: the
+// Stand-in for the SQL Server sink package (Serilog.Sinks.MSSqlServer): no served version fits
+// (3.0.46 is built on Serilog 1 without the schema argument, 5.5.0 does not restore, 10.0.1 needs
+// Serilog 4 and is no ILogEventSink). Inserts each batch into [schema].[table] with parameters: the
 // identity column is left to the server; Message, MessageTemplate, Level, TimeStamp, Exception
 // and Properties (as JSON) are written. The table must exist (part 023 never asks to create it).
 using System;

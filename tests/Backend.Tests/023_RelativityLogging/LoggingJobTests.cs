@@ -42,12 +42,14 @@ namespace Backend.Tests.RelativityLogging
 		private static bool WaitFor(Func<bool> done)
 		{
 			var watch = Stopwatch.StartNew();
-			while (!done() && watch.Elapsed < TimeSpan.FromSeconds(20))
+			// A read that meets the sink's writer holding the file is tried again.
+			Func<bool> tried = () => { try { return done(); } catch (IOException) { return false; } };
+			while (!tried() && watch.Elapsed < TimeSpan.FromSeconds(20))
 			{
 				Thread.Sleep(200);
 			}
 
-			return done();
+			return tried();
 		}
 
 		[Fact]
@@ -58,12 +60,24 @@ namespace Backend.Tests.RelativityLogging
 			listener.Start();
 			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
 			var received = new StringBuilder();
+			// The sink connects once per batch, so the events may come over more than one connection.
 			var reader = new Thread(() =>
 			{
-				using (TcpClient client = listener.AcceptTcpClient())
-				using (var text = new StreamReader(client.GetStream()))
+				try
 				{
-					lock (received) { received.Append(text.ReadToEnd()); }
+					while (true)
+					{
+						using (TcpClient client = listener.AcceptTcpClient())
+						using (var text = new StreamReader(client.GetStream()))
+						{
+							string got = text.ReadToEnd();
+							lock (received) { received.Append(got); }
+						}
+					}
+				}
+				catch (Exception)
+				{
+					// the listener was stopped
 				}
 			}) { IsBackground = true };
 			reader.Start();
