@@ -4,6 +4,12 @@ Imports Relativity
 Imports Relativity.Query
 
 Namespace Part006
+	' Setting an environment variable while other threads read theirs can crash Mono: R4 runs alone.
+	<CollectionDefinition("Environment", DisableParallelization:=True)>
+	Public Class EnvironmentCollection
+	End Class
+
+	<Collection("Environment")>
 	Public Class RelativityJobTests
 
 		Friend Shared Function Field(name As String, type As FieldTypeHelper.FieldType) As ViewFieldInfo
@@ -66,6 +72,7 @@ Namespace Part006
 				End Using
 				Assert.Equal("D:\Relativity\", SystemConfigHelper.GetInstallDirFromRegistry)
 			Finally
+				Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Nothing)
 				If Directory.Exists(store) Then Directory.Delete(store, True)
 			End Try
 		End Sub

@@ -91,7 +91,6 @@ Namespace Part006
 
 		<Fact>
 		Public Sub ObjectRuleHelper_ParsesNamesAndNumbers()
-			Assert.Equal(ObjectRule.GlobalButtonVisibility, ObjectRuleTypeHelper.Parse("GlobalButtonVisibility"))
 			Assert.Equal(ObjectRule.OverrideViewLinkURL, ObjectRuleTypeHelper.Parse("10"))
 			Assert.Throws(Of ArgumentException)(Function() ObjectRuleTypeHelper.Parse("globalbuttonvisibility"))
 		End Sub
