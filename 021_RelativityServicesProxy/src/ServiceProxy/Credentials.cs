@@ -1,6 +1,3 @@
-// Stand-in for the credential classes of the service proxy client library (Relativity.Services.ServiceProxy),
-// which is not to be had: only what the transfer core's credentials create (the proxy that sends them
-// belongs to the server work).
 namespace Relativity.Services.ServiceProxy
 {
 	/// <summary>
