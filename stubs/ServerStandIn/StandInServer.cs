@@ -1,0 +1,123 @@
+// Stand-in for the web-service server (REST services and the legacy SOAP WebAPI), which cannot be had here.
+// It listens on localhost and answers the routes the project's code calls; each area of routes is in a file
+// of its own (a partial of this class) and works on the data folder given at the start.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Net;
+using System.Text;
+using System.Threading;
+
+namespace ServerStandIn
+{
+	/// <summary>
+	/// The server: routes are matched on the verb and the path (case-insensitive, without the query).
+	/// </summary>
+	public partial class StandInServer : IDisposable
+	{
+		private readonly HttpListener listener = new HttpListener();
+		private readonly Dictionary<string, Action<HttpListenerContext>> routes =
+			new Dictionary<string, Action<HttpListenerContext>>(StringComparer.OrdinalIgnoreCase);
+
+		public StandInServer(int port, string dataFolder)
+		{
+			this.Port = port;
+			this.DataFolder = Path.GetFullPath(dataFolder);
+			Directory.CreateDirectory(this.DataFolder);
+			this.MapRoutes();
+			this.listener.Prefixes.Add($"http://localhost:{port}/");
+		}
+
+		public string DataFolder { get; }
+
+		public int Port { get; }
+
+		public Uri BaseAddress => new Uri($"http://localhost:{this.Port}/");
+
+		/// <summary>
+		/// Each area's file adds its routes here.
+		/// </summary>
+		partial void MapRoutes();
+
+		public void Map(string verb, string path, Action<HttpListenerContext> handler)
+		{
+			this.routes[verb + " " + path.TrimEnd('/')] = handler;
+		}
+
+		public void Start()
+		{
+			this.listener.Start();
+			new Thread(this.Listen) { IsBackground = true }.Start();
+		}
+
+		public void Dispose()
+		{
+			this.listener.Close();
+		}
+
+		public static void Reply(HttpListenerContext context, int status, string body, string contentType = "application/json")
+		{
+			byte[] bytes = Encoding.UTF8.GetBytes(body ?? string.Empty);
+			context.Response.StatusCode = status;
+			context.Response.ContentType = contentType;
+			context.Response.ContentLength64 = bytes.Length;
+			context.Response.OutputStream.Write(bytes, 0, bytes.Length);
+			context.Response.Close();
+		}
+
+		public static string ReadBody(HttpListenerContext context)
+		{
+			using (var reader = new StreamReader(context.Request.InputStream, Encoding.UTF8))
+			{
+				return reader.ReadToEnd();
+			}
+		}
+
+		private void Listen()
+		{
+			while (this.listener.IsListening)
+			{
+				HttpListenerContext context;
+				try
+				{
+					context = this.listener.GetContext();
+				}
+				catch (Exception)
+				{
+					return;
+				}
+
+				ThreadPool.QueueUserWorkItem(_ => this.Handle(context));
+			}
+		}
+
+		private void Handle(HttpListenerContext context)
+		{
+			string key = context.Request.HttpMethod + " " + context.Request.Url.AbsolutePath.TrimEnd('/');
+			Console.WriteLine(key);
+			try
+			{
+				if (this.routes.TryGetValue(key, out var handler))
+				{
+					handler(context);
+				}
+				else
+				{
+					Reply(context, 404, "{\"Message\":\"No route: " + key + "\"}");
+				}
+			}
+			catch (Exception exception)
+			{
+				Console.WriteLine(exception);
+				try
+				{
+					Reply(context, 500, Newtonsoft.Json.JsonConvert.SerializeObject(new { Message = exception.Message, ErrorType = exception.GetType().FullName }));
+				}
+				catch (Exception)
+				{
+					// the reply was already sent
+				}
+			}
+		}
+	}
+}
