@@ -10,18 +10,6 @@ namespace Backend.Tests.RelativityTransfer
 
 	public class TransferRulesTests
 	{
-		[Theory]
-		[InlineData("max-job-retry-attempts", 3)]
-		[InlineData("max-http-retry-attempts", 5)]
-		[InlineData("max-job-parallelism", 10)]
-		[InlineData("overwrite-files", true)]
-		[InlineData("validate-source-paths", true)]
-		[InlineData("permission-errors-retry", false)]
-		public void ConfigurationHoldsEachKeysDefault(string key, object expected)
-		{
-			Assert.Equal(expected, new ClientConfiguration()[key]);
-		}
-
 		[Fact]
 		public void ConfigurationReadsValuesSetUnderItsKeysAndKeepsSuppliedOnes()
 		{

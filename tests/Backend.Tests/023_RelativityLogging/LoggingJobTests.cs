@@ -139,6 +139,26 @@ namespace Backend.Tests.RelativityLogging
 			Assert.Empty(MemoryMessages("L3"));
 		}
 
+		[Fact]
+		public void L3_ReloadReachesEveryLoggerBuiltOnTheConfiguration()
+		{
+			var configuration = new LogConfiguration
+			{
+				LoggingEnabled = true,
+				Sinks = new List<Sink> { new MemorySinkConfig("Mem") },
+				Rules = new List<Rule> { new Rule(null, "*", "*", "*", new List<string> { "Mem" }, LoggingLevel.Information) }
+			};
+			ILog first = LogFactory.GetLogger(new LoggerOptions { System = "L3a" }, configuration);
+			ILog second = LogFactory.GetLogger(new LoggerOptions { System = "L3b" }, configuration);
+
+			configuration.LoggingEnabled = false;
+			configuration.ReloadConfig();
+			first.LogError("not written");
+			second.LogError("not written");
+
+			Assert.Empty(MemoryMessages("L3a").Concat(MemoryMessages("L3b")));
+		}
+
 		[Theory]
 		[InlineData("", "/no/such/folder/logging.xml")]
 		[InlineData("not a connection string", "")]

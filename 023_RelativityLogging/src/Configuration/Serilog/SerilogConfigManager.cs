@@ -33,7 +33,7 @@ namespace Relativity.Logging.Configuration.Serilog
 		{
 			this._serilogConfiguration = new SerilogLogConfiguration(this._options.Application, this._options.SubSystem, this._options.System);
 			this.Update();
-			this._configuration.DoUpdate = this.Update;
+			this._configuration.DoUpdate += this.Update;
 			return this._serilogConfiguration;
 		}
 
