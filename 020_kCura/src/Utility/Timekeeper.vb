@@ -14,6 +14,7 @@ Namespace Utility
 		Public Sub ClearAll()
 			If (Not _logAllEvents) Then Return
 			For Each tempItem As ConcurrentDictionary(Of Int32, Entry) In _dict.Values()
+				tempItem.Clear()
 			Next
 		End Sub
 

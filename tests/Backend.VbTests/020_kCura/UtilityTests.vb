@@ -70,6 +70,22 @@ Namespace Part020
 			Assert.NotEqual(fixedTime, SystemTime.Instance.Now())
 		End Sub
 
+		' K7: ClearAll empties every key's timings, so the next report counts from zero.
+		<Fact>
+		Public Sub TimekeeperClearAllEmptiesTheTimings()
+			kCura.Utility.Config.ConfigSettings("LogAllEvents") = "True"
+			Dim keeper As New Timekeeper()
+			kCura.Utility.Config.ConfigSettings("LogAllEvents") = "False"
+			keeper.MarkStart("load")
+			keeper.MarkEnd("load")
+			keeper.ClearAll()
+			Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString()) & Path.DirectorySeparatorChar
+			System.IO.Directory.CreateDirectory(folder)
+			keeper.GenerateCsvReportItemsAsRows("", folder)
+			Assert.Equal("""load"",""0"",""0""", System.IO.File.ReadAllLines(System.IO.Directory.GetFiles(folder)(0))(1))
+			System.IO.Directory.Delete(folder, True)
+		End Sub
+
 		' K8: the data layer's settings are read through the config manager; a value that is no
 		' number, or none, gives the default.
 		<Fact>
