@@ -1247,6 +1247,7 @@ Namespace Data.RowDataGateway
 		End Function
 
 		Public Overrides Function ExecuteQueryAsScalarAsync(Of T)(ByVal query As QueryInformation) As Task(Of T)
+			If query.ExecuteAsStroedProcedure Then Return ExecuteQueryAsObjectAsync(Of T)(query, Function(reader As IDataReader) Task.FromResult(CType(reader(0), T)))
 			Return Task.FromResult(ExecuteSqlStatementAsScalar(Of T)(query.Statement, GetSqlParameters(query), query.TimeOut))
 		End Function
 
