@@ -108,7 +108,7 @@ Namespace Crypto.DataProtection
 				End If
 
 				'copy the data from unmanaged memory to a managed array
-				cipherText = New Byte(cipherTextBlob.cbData) {}
+				cipherText = New Byte(cipherTextBlob.cbData - 1) {}
 				Marshal.Copy(cipherTextBlob.pbData, cipherText, 0, cipherTextBlob.cbData)
 			Catch ex As Exception
 				Throw New Exception("Exception encrypting.", ex)
@@ -207,7 +207,7 @@ Namespace Crypto.DataProtection
 					Throw New DataProtectionException(errmsg, ex)
 				End If
 				'return the decrypted data
-				plainText = New Byte(plainTextBlob.cbData) {}
+				plainText = New Byte(plainTextBlob.cbData - 1) {}
 				Marshal.Copy(plainTextBlob.pbData, plainText, 0, plainTextBlob.cbData)
 
 			Catch ex As Exception

@@ -110,10 +110,9 @@ Namespace Utility.CertificateGenerator
 
 			Dim privateKeyDirectory As String = String.Format("{0}\Microsoft\Crypto\RSA\MachineKeys", allUsersAppDataRoot)
 			Dim allFilesInDirectory As String() = System.IO.Directory.GetFiles(privateKeyDirectory)
-			' Only the first Length - 1 characters of the name are matched, so its last character
-			' never takes part. SingleOrDefault throws if two files share the suffix, and
+			' SingleOrDefault throws if two files share the suffix, and
 			' FindFullPrivateKeyFileName then returns Nothing.
-			Dim desiredFile As String = allFilesInDirectory.SingleOrDefault(Function(file As String) file.EndsWith(keyFileName.Substring(0, keyFileName.Length - 1)))
+			Dim desiredFile As String = allFilesInDirectory.SingleOrDefault(Function(file As String) file.EndsWith(keyFileName))
 			If (Not String.IsNullOrWhiteSpace(desiredFile)) Then
 				Return privateKeyDirectory
 			End If
@@ -126,7 +125,7 @@ Namespace Utility.CertificateGenerator
 			If (allUserDirectories.Length > 0) Then
 				For Each userDirectory As String In allUserDirectories
 					allFilesInDirectory = System.IO.Directory.GetFiles(userDirectory)
-					desiredFile = allFilesInDirectory.SingleOrDefault(Function(file As String) file.EndsWith(keyFileName.Substring(0, keyFileName.Length - 1)))
+					desiredFile = allFilesInDirectory.SingleOrDefault(Function(file As String) file.EndsWith(keyFileName))
 					If (Not String.IsNullOrWhiteSpace(desiredFile)) Then
 						Return userDirectory
 					End If
@@ -165,10 +164,8 @@ Namespace Utility.CertificateGenerator
 						data = Marshal.AllocHGlobal(cbData)
 						If (CryptGetProvParam(cryptProv, CryptGetProvParamType.PP_UNIQUE_CONTAINER, data, cbData, 0)) Then
 							'copy found bytes into an array
-							bytes = New Byte(cbData) {}
-							' The array holds cbData + 1 bytes, but only the first cbData are read
-							' into the string. For example, cbData = 40 gives a 41-byte array and
-							' a 40-character name.
+							bytes = New Byte(cbData - 1) {}
+							' cbData counts the name's terminating NUL, which the string leaves out.
 							Marshal.Copy(data, bytes, 0, cbData)
 							'create a string with them (not unicode since text file contains just ASCII)
 							pszPrivKeyFileName = Encoding.ASCII.GetString(bytes, 0, bytes.Length - 1)
