@@ -1,7 +1,7 @@
 Namespace Config
 	''' <summary>
 	''' One settings section. Its values live in the shared Collection; a subclass fills them in
-	''' UpdateValues.
+	''' UpdateValues, and Refresh copies them in as this dictionary's entries.
 	''' </summary>
 	Public MustInherit Class Dictionary
 		Inherits DictionaryBase
@@ -15,6 +15,19 @@ Namespace Config
 		End Sub
 
 		Protected MustOverride Sub UpdateValues()
+
+		''' <summary>
+		''' Reads the section's values again and holds them as this dictionary's entries.
+		''' </summary>
+		Public Sub Refresh()
+			UpdateValues()
+			Me.InnerHashtable.Clear()
+			Dim values As Hashtable = TryCast(_valuesCollection.SectionHash(_sectionName), Hashtable)
+			If values Is Nothing Then Return
+			For Each entry As DictionaryEntry In values
+				Me.InnerHashtable(entry.Key) = entry.Value
+			Next
+		End Sub
 
 	End Class
 End Namespace

@@ -3,18 +3,37 @@ Imports System.Configuration
 Namespace Config
 	''' <summary>
 	''' Reads settings sections from the application's config file. A section declared there with
-	''' System.Configuration.DictionarySectionHandler reads back as an IDictionary.
+	''' System.Configuration.DictionarySectionHandler reads back as an IDictionary. When the data
+	''' layer has a connection string, the section's values in the database's Configuration table
+	''' (this machine's, else the shared ones) stand over the file's.
 	''' </summary>
 	Public NotInheritable Class Manager
+
+		Private Shared ReadOnly _values As New Collection()
+		Private Shared ReadOnly _dictionaryFactory As IConfigDictionaryFactory = New SqlServerDictionaryFactory()
 
 		Private Sub New()
 		End Sub
 
 		''' <summary>
-		''' Nothing when the config file has no such section.
+		''' Nothing when neither the config file nor the database has such a section.
 		''' </summary>
 		Public Shared Function GetConfig(ByVal sectionName As String) As IDictionary
-			Return TryCast(ConfigurationManager.GetSection(sectionName), IDictionary)
+			Dim settings As IDictionary = TryCast(ConfigurationManager.GetSection(sectionName), IDictionary)
+			If String.IsNullOrEmpty(Data.RowDataGateway.ConnectionString.Instance.BuildConnectionString()) Then Return settings
+			Dim stored As IDictionary
+			SyncLock _values
+				stored = _dictionaryFactory.GetDictionary(sectionName, _values)
+			End SyncLock
+			If stored.Count = 0 Then Return settings
+			Dim merged As New Hashtable(StringComparer.OrdinalIgnoreCase)
+			For Each source As IDictionary In {settings, stored}
+				If source Is Nothing Then Continue For
+				For Each entry As DictionaryEntry In source
+					merged(entry.Key) = entry.Value
+				Next
+			Next
+			Return merged
 		End Function
 
 		Public Shared Function GetValue(ByVal settings As IDictionary, ByVal key As String, ByVal defaultValue As Object) As Object
