@@ -2,22 +2,30 @@
 // It listens on localhost and answers the routes the project's code calls; each area of routes is in a file
 // of its own (a partial of this class) and works on the data folder given at the start.
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
+using System.Reflection;
 using System.Net;
 using System.Text;
 using System.Threading;
+using Relativity.Services.Exceptions;
 
 namespace ServerStandIn
 {
 	/// <summary>
-	/// The server: routes are matched on the verb and the path (case-insensitive, without the query).
+	/// The server: routes are matched on the verb and the path (case-insensitive, without the query); a path segment
+	/// written {name} matches any segment, read by the handler through <see cref="RouteValue"/>. An exception a handler
+	/// throws is the reply's fault: the status of its FaultCode attribute (else 500) and {Message, ErrorType} as body.
 	/// </summary>
 	public partial class StandInServer : IDisposable
 	{
 		private readonly HttpListener listener = new HttpListener();
 		private readonly Dictionary<string, Action<HttpListenerContext>> routes =
 			new Dictionary<string, Action<HttpListenerContext>>(StringComparer.OrdinalIgnoreCase);
+		private static readonly ConcurrentDictionary<HttpListenerContext, Dictionary<string, string>> RouteValues =
+			new ConcurrentDictionary<HttpListenerContext, Dictionary<string, string>>();
 
 		public StandInServer(int port, string dataFolder)
 		{
@@ -65,6 +73,19 @@ namespace ServerStandIn
 			context.Response.Close();
 		}
 
+		public static void ReplyJson(HttpListenerContext context, object value)
+		{
+			Reply(context, 200, Newtonsoft.Json.JsonConvert.SerializeObject(value));
+		}
+
+		/// <summary>
+		/// The path segment that stood where the route has {name}.
+		/// </summary>
+		public static string RouteValue(HttpListenerContext context, string name)
+		{
+			return RouteValues.TryGetValue(context, out var values) && values.TryGetValue(name, out var value) ? Uri.UnescapeDataString(value) : null;
+		}
+
 		public static string ReadBody(HttpListenerContext context)
 		{
 			using (var reader = new StreamReader(context.Request.InputStream, Encoding.UTF8))
@@ -97,7 +118,8 @@ namespace ServerStandIn
 			Console.WriteLine(key);
 			try
 			{
-				if (this.routes.TryGetValue(key, out var handler))
+				Action<HttpListenerContext> handler = this.routes.TryGetValue(key, out var exact) ? exact : this.MatchTemplate(context, key);
+				if (handler != null)
 				{
 					handler(context);
 				}
@@ -111,13 +133,53 @@ namespace ServerStandIn
 				Console.WriteLine(exception);
 				try
 				{
-					Reply(context, 500, Newtonsoft.Json.JsonConvert.SerializeObject(new { Message = exception.Message, ErrorType = exception.GetType().FullName }));
+					var status = exception.GetType().GetCustomAttribute<FaultCodeAttribute>(true)?.StatusCode ?? HttpStatusCode.InternalServerError;
+					Reply(context, (int)status, Newtonsoft.Json.JsonConvert.SerializeObject(new { Message = exception.Message, ErrorType = exception.GetType().FullName }));
 				}
 				catch (Exception)
 				{
 					// the reply was already sent
 				}
 			}
+			finally
+			{
+				RouteValues.TryRemove(context, out _);
+			}
+		}
+
+		private Action<HttpListenerContext> MatchTemplate(HttpListenerContext context, string key)
+		{
+			string[] segments = key.Split('/');
+			foreach (var route in this.routes.Where(route => route.Key.Contains("{")))
+			{
+				string[] template = route.Key.Split('/');
+				if (template.Length != segments.Length)
+				{
+					continue;
+				}
+
+				var values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+				bool matches = true;
+				for (int i = 0; i < template.Length && matches; i++)
+				{
+					if (template[i].StartsWith("{") && template[i].EndsWith("}"))
+					{
+						values[template[i].Trim('{', '}')] = segments[i];
+					}
+					else
+					{
+						matches = string.Equals(template[i], segments[i], StringComparison.OrdinalIgnoreCase);
+					}
+				}
+
+				if (matches)
+				{
+					RouteValues[context] = values;
+					return route.Value;
+				}
+			}
+
+			return null;
 		}
 	}
 }
