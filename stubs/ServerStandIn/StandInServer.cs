@@ -56,11 +56,13 @@ namespace ServerStandIn
 		{
 			this.listener.Start();
 			new Thread(this.Listen) { IsBackground = true }.Start();
+			this.StartSignalR();
 		}
 
 		public void Dispose()
 		{
 			this.listener.Close();
+			this.signalR?.Dispose();
 		}
 
 		public static void Reply(HttpListenerContext context, int status, string body, string contentType = "application/json")

@@ -1,5 +1,7 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Threading.Tasks;
@@ -81,6 +83,30 @@ namespace Backend.Tests.Part021
 		}
 
 		[Fact]
+		public async Task S2_CallWithProgress_GoesThroughTheHubAndBringsProgressResultOrFault()
+		{
+			this.server.MapHub("Backend.Tests.Part021.Things.V1.IThingsModule/Thing Service", "CountAsync", call =>
+			{
+				int upTo = (int)call.Arguments[0];
+				if (upTo < 0)
+				{
+					throw new ValidationException("negative");
+				}
+
+				Enumerable.Range(1, upTo).ToList().ForEach(i => call.Report(i));
+				return Enumerable.Range(1, upTo).Sum();
+			});
+			var progress = new Reports();
+			var factory = new ServiceFactory(new ServiceFactorySettings(new Uri(this.server.BaseAddress, "/relativity.rest/api/"), new UsernamePasswordCredentials("ann", "pw")));
+			using (IThingService service = factory.CreateProxy<IThingService>())
+			{
+				Assert.Equal(6, await service.CountAsync(3, progress));
+				Assert.Equal(new[] { 1, 2, 3 }, progress.Seen);
+				Assert.Equal("negative", (await Assert.ThrowsAsync<ValidationException>(() => service.CountAsync(-1, progress))).Message);
+			}
+		}
+
+		[Fact]
 		public async Task Faults_OfUnknownTypeOrWithoutBody_AreServiceExceptions()
 		{
 			this.server.Map("GET", "/api/Things.Module/v1/things/{thingID}/{name}", context => StandInServer.Reply(context, 403, "{\"Message\":\"no\",\"ErrorType\":\"Nowhere.NoSuchException\"}"));
@@ -123,5 +149,18 @@ namespace Backend.Tests.Part021.Things.V1
 		[HttpPost]
 		[Route("~/other/{thingID:int}")]
 		Task<int> PostAsync(int thingID, Thing thing);
+
+		[HttpPost]
+		Task<int> CountAsync(int upTo, IProgress<int> progress);
+	}
+
+	public class Reports : IProgress<int>
+	{
+		public List<int> Seen { get; } = new List<int>();
+
+		public void Report(int value)
+		{
+			this.Seen.Add(value);
+		}
 	}
 }
