@@ -1,5 +1,6 @@
 // Stand-in for the server's SignalR host of long-running calls: the served SignalR server self-hosted over OWIN's
-// HttpListener host at <restPath>signalr. Any hub name is taken; a call on it goes to the handler each area maps with
+// HttpListener host at <restPath>signalr. Any hub name is taken (the server's own hub manager stands in for
+// SignalR's, which refuses the dotted names the client builds, "{namespace}.{module}/{service}"); a call on it goes to the handler each area maps with
 // MapHub(hub, method, handler), run after the call has its ticket; the handler's progress, result or fault go back to
 // the caller as onProgress, onResult and onError. "{method}_Cancel" with the ticket cancels the call.
 using System;
