@@ -1,5 +1,4 @@
 using Relativity.DataTransfer.Nodes;
-using Relativity.Transfer.Enumeration.Infrastructure;
 using Relativity.Transfer.Enumeration.Interfaces;
 using System;
 using System.IO;

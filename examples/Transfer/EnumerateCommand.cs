@@ -1,0 +1,107 @@
+// Example of the transfer core's path enumeration: a local folder tree is enumerated into batches of paths
+// (the enumeration orchestrator over the native node enumerators, with the path-size filter, statistics and the
+// batch aggregator), then once more by the legacy enumerator; the batch files both write are printed.
+namespace TransferExample
+{
+	using System;
+	using System.IO;
+	using System.Linq;
+	using System.Threading;
+	using Relativity.DataTransfer.Nodes;
+	using Relativity.Transfer;
+	using Relativity.Transfer.Enumeration;
+	using Relativity.Transfer.Enumeration.Adapters;
+	using Relativity.Transfer.Enumeration.Batches;
+	using Relativity.Transfer.Enumeration.Filters;
+	using Relativity.Transfer.Enumeration.Native;
+
+	public static class EnumerateCommand
+	{
+		public static int Run(string[] args)
+		{
+			if (args.Length < 3)
+			{
+				Console.WriteLine("usage: Transfer.exe enumerate <folder> <batchFolder> [maxFilesPerBatch] [maxBytesPerBatch] [targetPath]");
+				return 1;
+			}
+
+			int maxFiles = args.Length > 3 ? int.Parse(args[3]) : GlobalSettings.Instance.MaxFilesPerBatch;
+			long maxBytes = args.Length > 4 ? long.Parse(args[4]) : GlobalSettings.Instance.MaxBytesPerBatch;
+			string target = args.Length > 5 ? args[5] : "/target";
+			string batchFolder = Path.GetFullPath(args[2]);
+			ITransferLog log = new NullTransferLog();
+
+			// The orchestrator: enumerated nodes pass the filter, are counted, then batched into JSON files.
+			string orchestratorBatches = Directory.CreateDirectory(Path.Combine(batchFolder, "orchestrator")).FullName;
+			INode source = NodeFor(Path.GetFullPath(args[1]));
+			INode targetNode = NodeFor(target);
+			var parameters = new BatchingParameters(source, targetNode, (IDirectory)NodeFor(orchestratorBatches), TransferDirection.Upload);
+			var aggregator = new BatchAggregator(parameters, new SynchronousHandler<SerializedBatch>(b => { }), log, new JsonFileSerializer(), maxFiles, maxBytes);
+			EnumerationStatistic statistic = null;
+			var provider = new EnumerationWithBatches(
+				new EnumerationWithStatistics(
+					new EnumerationWithFilters(
+						new ParallelEnumerator(new NodeEnumerableFactory(new CachedNodeFactory(), NativeMethodsFactory.Create(), log), log),
+						new INodeFilter[] { new R1PathSizeFilter(new[] { source }, (IDirectory)targetNode) },
+						new SynchronousHandler<EnumerationIssue>(i => Console.WriteLine($"left out: {i.Path}: {i.Message}"))),
+					new SynchronousHandler<EnumerationStatistic>(s => statistic = s)),
+				aggregator,
+				log);
+			try
+			{
+				new EnumerationOrchestrator(provider, new[] { source }).ExecuteEnumerate(CancellationToken.None);
+			}
+			catch (EnumerationException e)
+			{
+				Console.WriteLine($"enumeration failed: {e.GetType().Name}: {e.Message}");
+				return 2;
+			}
+
+			Console.WriteLine($"orchestrator: {statistic?.TotalFiles ?? 0} files, {statistic?.TotalBytes ?? 0} bytes, {statistic?.TotalEmptyDirectories ?? 0} empty directories");
+			PrintBatches(orchestratorBatches);
+
+			// The legacy enumerator, its batch limits taken from the global settings.
+			GlobalSettings.Instance.MaxFilesPerBatch = maxFiles;
+			GlobalSettings.Instance.MaxBytesPerBatch = maxBytes;
+			string legacyBatches = Directory.CreateDirectory(Path.Combine(batchFolder, "legacy")).FullName;
+			var fileSystem = new FileSystemService();
+			var validation = new PathValidationProvider();
+			validation.Register(new PathLengthValidator(new ClientLimits(), fileSystem, log));
+			var context = new PathEnumeratorContext(args[1], target) { Option = PathEnumeratorOption.AllDirectories };
+			context.Configuration.TransferEmptyDirectories = true;
+#pragma warning disable CS0618 // the legacy enumerator is marked obsolete
+			SerializedPathsResult result = new LocalPathEnumerator(fileSystem, validation, log).SerializeAsync(legacyBatches, context).Result;
+#pragma warning restore CS0618
+			Console.WriteLine($"legacy: {result.TotalFileCount} files, {result.TotalByteCount} bytes, {result.Batches.Count} batches");
+			foreach (ErrorPath error in result.ErrorPaths)
+			{
+				Console.WriteLine($"left out: {error.Path}: {error.Reason}");
+			}
+
+			PrintBatches(legacyBatches);
+			return 0;
+		}
+
+		/// <summary>A node for a local path: a drive, then a directory node for each folder of the path.</summary>
+		private static INode NodeFor(string path)
+		{
+			string root = Path.GetPathRoot(path);
+			INode node = new DriveNode(root, NodeContext.Local);
+			foreach (string name in path.Substring(root.Length).Split(new[] { '/', '\\' }, StringSplitOptions.RemoveEmptyEntries))
+			{
+				node = new DirectoryNode(name, node, DateTime.MinValue);
+			}
+
+			return node;
+		}
+
+		private static void PrintBatches(string folder)
+		{
+			foreach (string file in Directory.GetFiles(folder, "transfer-batch-*.json").OrderBy(f => f.Length).ThenBy(f => f, StringComparer.Ordinal))
+			{
+				Console.WriteLine($"== {Path.GetFileName(file)}");
+				Console.WriteLine(File.ReadAllText(file));
+			}
+		}
+	}
+}
