@@ -60,18 +60,30 @@ namespace TransferExample
 			Console.WriteLine($"orchestrator: {statistic?.TotalFiles ?? 0} files, {statistic?.TotalBytes ?? 0} bytes, {statistic?.TotalEmptyDirectories ?? 0} empty directories");
 			PrintBatches(orchestratorBatches);
 
-			// The legacy enumerator, its batch limits taken from the global settings.
+			// The legacy enumerator, its batch limits taken from the global settings; paths over the client's
+			// length limit are left out rather than failing the search.
 			GlobalSettings.Instance.MaxFilesPerBatch = maxFiles;
 			GlobalSettings.Instance.MaxBytesPerBatch = maxBytes;
+			GlobalSettings.Instance.SkipTooLongPaths = true;
 			string legacyBatches = Directory.CreateDirectory(Path.Combine(batchFolder, "legacy")).FullName;
 			var fileSystem = new FileSystemService();
 			var validation = new PathValidationProvider();
 			validation.Register(new PathLengthValidator(new ClientLimits(), fileSystem, log));
 			var context = new PathEnumeratorContext(args[1], target) { Option = PathEnumeratorOption.AllDirectories };
 			context.Configuration.TransferEmptyDirectories = true;
+			SerializedPathsResult result;
+			try
+			{
 #pragma warning disable CS0618 // the legacy enumerator is marked obsolete
-			SerializedPathsResult result = new LocalPathEnumerator(fileSystem, validation, log).SerializeAsync(legacyBatches, context).Result;
+				result = new LocalPathEnumerator(fileSystem, validation, log).SerializeAsync(legacyBatches, context).GetAwaiter().GetResult();
 #pragma warning restore CS0618
+			}
+			catch (Exception e) when (e is ArgumentException || e is IOException)
+			{
+				Console.WriteLine($"legacy enumeration failed: {e.GetType().Name}: {e.Message}");
+				return 2;
+			}
+
 			Console.WriteLine($"legacy: {result.TotalFileCount} files, {result.TotalByteCount} bytes, {result.Batches.Count} batches");
 			foreach (ErrorPath error in result.ErrorPaths)
 			{
