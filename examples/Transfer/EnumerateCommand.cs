@@ -74,9 +74,7 @@ namespace TransferExample
 			SerializedPathsResult result;
 			try
 			{
-#pragma warning disable CS0618 // the legacy enumerator is marked obsolete
 				result = new LocalPathEnumerator(fileSystem, validation, log).SerializeAsync(legacyBatches, context).GetAwaiter().GetResult();
-#pragma warning restore CS0618
 			}
 			catch (Exception e) when (e is ArgumentException || e is IOException)
 			{

@@ -254,7 +254,7 @@ void *FindFirstFileW(const uint16_t *pattern, find_data *data)
 	/* "." and ".." first, as on NTFS (a drive root has neither), then the names in order. */
 	int capacity = 16, dots = 0;
 	handle->names = malloc(sizeof(char *) * capacity);
-	int is_root = *handle->directory == 0;
+	int is_root = *handle->directory == 0 || strcmp(handle->directory, "/") == 0;
 	if (!is_root && fnmatch(name_pattern, ".", 0) == 0) {
 		handle->names[handle->count++] = strdup(".");
 		handle->names[handle->count++] = strdup("..");

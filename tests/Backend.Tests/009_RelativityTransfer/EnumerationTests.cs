@@ -15,12 +15,13 @@ namespace Backend.Tests.RelativityTransfer
 	using Relativity.Transfer.Enumeration.Native;
 	using Xunit;
 
-#pragma warning disable CS0618 // the legacy enumerator is marked obsolete
 
 	/// <summary>
 	/// Job X2: local folder trees enumerated into batches of paths (the native enumeration runs on the kernel32
-	/// stand-in of stubs/Kernel32). The tests that change GlobalSettings restore it, and run one after another.
+	/// stand-in of stubs/Kernel32). Some tests change GlobalSettings and restore it: the class runs apart from
+	/// all other tests, which read those settings.
 	/// </summary>
+	[Collection("GlobalSettings")]
 	public sealed class EnumerationTests : IDisposable
 	{
 		private readonly string root = Path.Combine(Path.GetTempPath(), "enumeration-" + Guid.NewGuid().ToString("N"));
@@ -209,5 +210,11 @@ namespace Backend.Tests.RelativityTransfer
 
 			public void Dispose() => this.records.Dispose();
 		}
+	}
+
+	/// <summary>The tests that change GlobalSettings: run apart from all others.</summary>
+	[CollectionDefinition("GlobalSettings", DisableParallelization = true)]
+	public sealed class GlobalSettingsCollection
+	{
 	}
 }
