@@ -82,13 +82,13 @@ namespace Relativity.Transfer.FileShare
 					var workspace = await this.workspaceService.GetWorkspaceAsync(token).ConfigureAwait(false);
 					if (workspace == null)
 					{
-						throw new TransferException(string.Format(CultureInfo.InvariantCulture, FileShareStrings.UnableToRetrieveWorkspaceExceptionMessage, this.workspaceService.ConnectionInfo.WorkspaceId), isFatal: true);
+						throw new TransferException(string.Format(CultureInfo.InvariantCulture, FileShareStrings.UnableToRetrieveWorkspaceExceptionMessage, this.workspaceService.ConnectionInfo.WorkspaceId), fatal: true);
 					}
 					// For a default path \\server\share and artifact id 1234567 the result is
 					// \\server\share\EDDS1234567.
 					if (string.IsNullOrEmpty(workspace.DefaultFileShareUncPath))
 					{
-						throw new TransferException(string.Format(CultureInfo.InvariantCulture, FileShareStrings.DefaultFileShareRepoHasNotBeenDefinedExceptionMessage, this.workspaceService.ConnectionInfo.WorkspaceId), isFatal: true);
+						throw new TransferException(string.Format(CultureInfo.InvariantCulture, FileShareStrings.DefaultFileShareRepoHasNotBeenDefinedExceptionMessage, this.workspaceService.ConnectionInfo.WorkspaceId), fatal: true);
 					}
 
 					// combine with default unc conventions
