@@ -44,10 +44,10 @@ namespace Relativity.Transfer.FileShare
 			// Auto-configuration must run first because it fills the FileShareUncPath used on the
 			// next line.
 			await this.AutoConfigureAsync(token).ConfigureAwait(false);
-			// Keeps everything up to and including the last backslash, which is the parent folder:
-			// \\server\share\EDDS1234567 gives \\server\share\. A path without a backslash gives
-			// an empty string.
-			this.fileShareUncPath = this.clientConfiguration.FileShareUncPath.Substring(0, this.clientConfiguration.FileShareUncPath.LastIndexOf("\\", StringComparison.Ordinal) + 1);
+			// Keeps everything up to and including the last separator (a backslash, or this system's
+			// own), which is the parent folder: \\server\share\EDDS1234567 gives \\server\share\. A path
+			// without a separator gives an empty string.
+			this.fileShareUncPath = this.clientConfiguration.FileShareUncPath.Substring(0, this.clientConfiguration.FileShareUncPath.LastIndexOfAny(new[] { '\\', System.IO.Path.DirectorySeparatorChar }) + 1);
 		}
 
 		protected override Task TestUploadAsync(CancellationToken token)

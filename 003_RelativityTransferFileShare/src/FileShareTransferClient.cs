@@ -4,8 +4,6 @@ using System.Runtime.Caching;
 using System.Threading;
 using System.Threading.Tasks;
 using Polly;
-using Relativity.Transfer.FileShare.Constants;
-using Relativity.Transfer.MutableConfigurations;
 
 namespace Relativity.Transfer.FileShare
 {
