@@ -8,7 +8,6 @@ namespace Relativity.Transfer
     using Polly;
 
     using Relativity.Services.ServiceProxy;
-    using Relativity.Transfer.Services;
 
     /// <summary>
     /// Represent the interface for retrieving Relativity instance settings.

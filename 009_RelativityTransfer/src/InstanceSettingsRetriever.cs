@@ -12,7 +12,6 @@ namespace Relativity.Transfer
 
     using Relativity.Services.ServiceProxy;
     using Relativity.Transfer.Resources;
-    using Relativity.Transfer.Services;
 
     /// <summary>
     /// Coordinates calls to the relativity manager and rest client where caching support is needed.

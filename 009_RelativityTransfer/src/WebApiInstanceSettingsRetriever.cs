@@ -12,7 +12,6 @@ namespace Relativity.Transfer
 
     using Relativity.Services.ServiceProxy;
     using Relativity.Transfer.Resources;
-    using Relativity.Transfer.Services;
 
     /// <summary>
     /// Represent the web api implementation for retrieving Relativity instance settings.

@@ -6,6 +6,9 @@ using Relativity.Transfer.Resources;
 
 namespace Relativity.Transfer.Kepler
 {
+	// The proxy's factory, not the transfer core's ServiceFactory of the enclosing namespace.
+	using ServiceFactory = Relativity.Services.ServiceProxy.ServiceFactory;
+
 	/// <summary>
 	/// Represents base class for Relativity Core APIs integration.
 	/// </summary>
