@@ -47,7 +47,8 @@ namespace Relativity.Transfer.FileShare
 			try
 			{
 				int files;
-				if (path.PathAttributes.HasFlag(TransferPathAttributes.Directory))
+				// Only an upload's paths get their attributes from the job, so a download's source folder is found here.
+				if (path.PathAttributes.HasFlag(TransferPathAttributes.Directory) || this.FileSystemService.DirectoryExists(path.SourcePath))
 				{
 					if (!this.configuration.CopyDirectories)
 					{

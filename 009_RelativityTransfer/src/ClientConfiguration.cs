@@ -322,7 +322,9 @@ namespace Relativity.Transfer
 				throw new ArgumentNullException(nameof(properties));
 			}
 
-			foreach (var item in properties)
+			// A copy of the entries is read, so a configuration can be copied into itself (a client's
+			// auto-configuration copies its settings back into the configuration they came from).
+			foreach (var item in properties.ToList())
 			{
 				if (overwrite || !this.ContainsKey(item.Key))
 				{

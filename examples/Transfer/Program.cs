@@ -12,6 +12,12 @@ namespace TransferExample
 	{
 		public static int Main(string[] args)
 		{
+			switch (args.Length > 0 ? args[0] : string.Empty)
+			{
+				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
+				case "fs-check": return FileShareCommands.Check(args);
+			}
+
 			if (args.Length < 3 || args[0] != "copy")
 			{
 				Console.WriteLine("usage: Transfer.exe copy <targetFolder> <file>...");
