@@ -12,6 +12,12 @@ namespace TransferExample
 	{
 		public static int Main(string[] args)
 		{
+			switch (args.Length > 0 ? args[0] : null)
+			{
+				case "workspace": case "storage": case "settings": case "lookups": case "login": case "staging": case "apm": case "check":
+					return ServerCommands.Run(args);
+			}
+
 			if (args.Length < 3 || args[0] != "copy")
 			{
 				Console.WriteLine("usage: Transfer.exe copy <targetFolder> <file>...");
