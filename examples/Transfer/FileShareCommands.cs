@@ -1,5 +1,6 @@
 // The file share client (part 003) found through the plug-in service (part 017): uploads files and folders
-// into a file share that is a folder of this machine, downloads them back, and checks the connection.
+// into a workspace's file share (a folder of this machine, as the server or its stand-in names it), downloads them
+// back, and checks the connection.
 namespace TransferExample
 {
 	using System;
@@ -11,33 +12,38 @@ namespace TransferExample
 
 	public static class FileShareCommands
 	{
+		private const string Usage = @"usage: Transfer.exe <command> <url> <user> <password> <workspaceId> ...
+  fs-upload <file or folder>...            copies the paths into the workspace's file share
+  fs-download <targetFolder> <name>...     copies the file share's files or folders (names relative to it) into the folder
+  fs-check [<fileShareUncPath>]            support check (auto-configuration, diagnostics) and connection check";
+
 		/// <summary>
-		/// fs-upload &lt;fileShare&gt; &lt;file or folder&gt;...: copies the paths into the file share's folder.
-		/// fs-download &lt;fileShare&gt; &lt;targetFolder&gt; &lt;name&gt;...: copies the file share's files or folders (names
-		/// relative to the file share) into the target folder.
+		/// fs-upload and fs-download: a job of the file share client between this machine's folders and the
+		/// workspace's file share (the auto-configured UNC path).
 		/// </summary>
 		public static int Transfer(string[] args)
 		{
 			bool upload = args[0] == "fs-upload";
-			if (args.Length < (upload ? 3 : 4))
+			if (args.Length < (upload ? 6 : 7))
 			{
-				Console.WriteLine("usage: Transfer.exe fs-upload <fileShare> <file or folder>...");
-				Console.WriteLine("       Transfer.exe fs-download <fileShare> <targetFolder> <name>...");
+				Console.WriteLine(Usage);
 				return 1;
 			}
 
-			string fileShare = Path.GetFullPath(args[1]);
-			string target = upload ? fileShare : Path.GetFullPath(args[2]);
 			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
 			{
-				ITransferClient client = FindClient(plugins, fileShare);
+				ITransferClient client = FindClient(plugins, args, null);
+				ISupportCheckResult support = client.SupportCheckAsync().Result;
+				string fileShare = ((FileShareClientConfiguration)client.Configuration).FileShareUncPath;
+				Console.WriteLine($"file share {fileShare}: supported {support.IsSupported} {support.ErrorMessage}");
+				string target = upload ? fileShare : Path.GetFullPath(args[5]);
 				var context = new TransferContext();
 				context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message} ({e.Issue.Attributes})");
 				ITransferRequest request = upload ? TransferRequest.ForUploadJob(target, context) : TransferRequest.ForDownloadJob(target, context);
 				request.SubmitApmMetrics = false;
 				using (ITransferJob job = client.CreateJobAsync(request).Result)
 				{
-					foreach (string name in args.Skip(upload ? 2 : 3))
+					foreach (string name in args.Skip(upload ? 5 : 6))
 					{
 						string source = upload ? Path.GetFullPath(name) : Path.Combine(fileShare, name);
 						try
@@ -58,23 +64,22 @@ namespace TransferExample
 		}
 
 		/// <summary>
-		/// fs-check &lt;fileShare&gt;: the client's support check (auto-configuration, then the diagnostics'
-		/// write test) and its connection check, printing the check's messages.
+		/// fs-check: the client's support check (auto-configuration, then the diagnostics' write test) and its
+		/// connection check, printing the check's messages; an explicit UNC path overrides the workspace's.
 		/// </summary>
 		public static int Check(string[] args)
 		{
-			if (args.Length < 2)
+			if (args.Length < 5)
 			{
-				Console.WriteLine("usage: Transfer.exe fs-check <fileShare>");
+				Console.WriteLine(Usage);
 				return 1;
 			}
 
 			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
 			{
-				ITransferClient client = FindClient(plugins, Path.GetFullPath(args[1]));
+				ITransferClient client = FindClient(plugins, args, args.Length > 5 ? Path.GetFullPath(args[5]) : null);
 				ISupportCheckResult support = client.SupportCheckAsync().Result;
-				Console.WriteLine($"support: {support.IsSupported} {support.ErrorMessage}");
-				Console.WriteLine($"fileshare-unc-path: {((IDictionary<string, object>)client.Configuration)["fileshare-unc-path"]}");
+				Console.WriteLine($"file share {((FileShareClientConfiguration)client.Configuration).FileShareUncPath}: supported {support.IsSupported} {support.ErrorMessage}");
 				var diagnostics = new DiagnosticsContext();
 				diagnostics.DiagnosticMessage += (s, e) =>
 				{
@@ -90,14 +95,18 @@ namespace TransferExample
 		}
 
 		/// <summary>
-		/// Finds the installed clients through the plug-in service and takes the file share client, set to the
-		/// given file share (the UNC setting); the connection is the admin workspace's, which needs no server.
-		/// The plug-in service's container owns the client and disposes of it with itself.
+		/// Finds the installed clients through the plug-in service and takes the file share client for the
+		/// connection given by the arguments. The plug-in service's container owns the client and disposes of it.
 		/// </summary>
-		private static ITransferClient FindClient(TransferClientPluginService plugins, string fileShare)
+		private static ITransferClient FindClient(TransferClientPluginService plugins, string[] args, string fileShareUncPath)
 		{
-			var connection = new RelativityConnectionInfo(new Uri("http://localhost/"), new BasicAuthenticationCredential("user", "password"), Workspace.AdminWorkspaceId);
-			var configuration = new FileShareClientConfiguration { FileShareUncPath = fileShare, FileNotFoundErrorsRetry = false };
+			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
+			var configuration = new FileShareClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1 };
+			if (fileShareUncPath != null)
+			{
+				configuration.FileShareUncPath = fileShareUncPath;
+			}
+
 			List<Lazy<ITransferClient, ITransferClientMetadata>> clients = plugins.Search(connection, configuration).ToList();
 			Console.WriteLine("clients: " + string.Join(", ", clients.Select(x => $"{x.Metadata.Name} ({x.Metadata.DisplayName})")));
 			ITransferClientMetadata chosen = new TransferClientStrategy(new[] { WellKnownTransferClient.FileShare }).GetSortedCandidates(connection, clients.Select(x => x.Metadata)).First();

@@ -12,8 +12,10 @@ namespace TransferExample
 	{
 		public static int Main(string[] args)
 		{
-			switch (args.Length > 0 ? args[0] : string.Empty)
+			switch (args.Length > 0 ? args[0] : null)
 			{
+				case "workspace": case "storage": case "settings": case "lookups": case "login": case "staging": case "apm": case "check":
+					return ServerCommands.Run(args);
 				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
 				case "fs-check": return FileShareCommands.Check(args);
 			}
