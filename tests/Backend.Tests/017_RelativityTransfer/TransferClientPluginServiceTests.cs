@@ -1,0 +1,33 @@
+namespace Backend.Tests.RelativityTransferClient
+{
+	using System;
+	using System.Linq;
+	using Backend.Tests.RelativityTransfer;
+	using Relativity.Transfer;
+	using Relativity.Transfer.FileShare;
+	using Xunit;
+
+	/// <summary>Job X3: the plug-in service finds the built clients in the program's folder and a strategy chooses one.</summary>
+	public class TransferClientPluginServiceTests
+	{
+		[Fact]
+		public void FindsTheFileShareClientWithItsAttributesMetadataAndTheStrategyChoosesIt()
+		{
+			var connection = new RelativityConnectionInfo(new Uri("http://localhost:1/"), new BasicAuthenticationCredential("u", "p"), 1000001);
+			using (var plugins = new TransferClientPluginService(new ListLog()))
+			{
+				Lazy<ITransferClient, ITransferClientMetadata>[] found = plugins.Search(connection, new FileShareClientConfiguration()).ToArray();
+				ITransferClientMetadata chosen = new TransferClientStrategy("FileShare;Http").GetSortedCandidates(connection, found.Select(x => x.Metadata)).First();
+
+				Assert.Equal("File-Share", chosen.Name);
+				Assert.Equal("Direct", chosen.DisplayName);
+				Assert.Equal("0315D6C7-FF07-41E2-9C25-16573FC6B9DE", chosen.Id);
+				Assert.Equal(TransferClientAttributes.FileSystem | TransferClientAttributes.HighSpeed, chosen.Attributes);
+				Assert.StartsWith("File-Share mode is significantly faster", chosen.Description);
+				ITransferClient client = found.Single(x => x.Metadata == chosen).Value;
+				Assert.Equal(WellKnownTransferClient.FileShare, client.Client);
+				Assert.Equal(connection, client.ConnectionInfo);
+			}
+		}
+	}
+}
