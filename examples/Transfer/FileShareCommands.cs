@@ -15,7 +15,8 @@ namespace TransferExample
 		private const string Usage = @"usage: Transfer.exe <command> <url> <user> <password> <workspaceId> ...
   fs-upload <file or folder>...            copies the paths into the workspace's file share
   fs-download <targetFolder> <name>...     copies the file share's files or folders (names relative to it) into the folder
-  fs-check [<fileShareUncPath>]            support check (auto-configuration, diagnostics) and connection check";
+  fs-check [<fileShareUncPath>]            support check (auto-configuration, diagnostics) and connection check
+Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's configuration.";
 
 		/// <summary>
 		/// fs-upload and fs-download: a job of the file share client between this machine's folders and the
@@ -24,6 +25,8 @@ namespace TransferExample
 		public static int Transfer(string[] args)
 		{
 			bool upload = args[0] == "fs-upload";
+			string[] settings = args.Where(x => x.Contains("=")).ToArray();
+			args = args.Where(x => !x.Contains("=")).ToArray();
 			if (args.Length < (upload ? 6 : 7))
 			{
 				Console.WriteLine(Usage);
@@ -32,7 +35,7 @@ namespace TransferExample
 
 			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
 			{
-				ITransferClient client = FindClient(plugins, args, null);
+				ITransferClient client = FindClient(plugins, args, null, settings);
 				ISupportCheckResult support = client.SupportCheckAsync().Result;
 				string fileShare = ((FileShareClientConfiguration)client.Configuration).FileShareUncPath;
 				Console.WriteLine($"file share {fileShare}: supported {support.IsSupported} {support.ErrorMessage}");
@@ -69,6 +72,8 @@ namespace TransferExample
 		/// </summary>
 		public static int Check(string[] args)
 		{
+			string[] settings = args.Where(x => x.Contains("=")).ToArray();
+			args = args.Where(x => !x.Contains("=")).ToArray();
 			if (args.Length < 5)
 			{
 				Console.WriteLine(Usage);
@@ -77,7 +82,7 @@ namespace TransferExample
 
 			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
 			{
-				ITransferClient client = FindClient(plugins, args, args.Length > 5 ? Path.GetFullPath(args[5]) : null);
+				ITransferClient client = FindClient(plugins, args, args.Length > 5 ? Path.GetFullPath(args[5]) : null, settings);
 				ISupportCheckResult support = client.SupportCheckAsync().Result;
 				Console.WriteLine($"file share {((FileShareClientConfiguration)client.Configuration).FileShareUncPath}: supported {support.IsSupported} {support.ErrorMessage}");
 				var diagnostics = new DiagnosticsContext();
@@ -98,13 +103,18 @@ namespace TransferExample
 		/// Finds the installed clients through the plug-in service and takes the file share client for the
 		/// connection given by the arguments. The plug-in service's container owns the client and disposes of it.
 		/// </summary>
-		private static ITransferClient FindClient(TransferClientPluginService plugins, string[] args, string fileShareUncPath)
+		private static ITransferClient FindClient(TransferClientPluginService plugins, string[] args, string fileShareUncPath, string[] settings)
 		{
 			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
 			var configuration = new FileShareClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1 };
 			if (fileShareUncPath != null)
 			{
 				configuration.FileShareUncPath = fileShareUncPath;
+			}
+
+			foreach (string setting in settings)
+			{
+				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
 			}
 
 			List<Lazy<ITransferClient, ITransferClientMetadata>> clients = plugins.Search(connection, configuration).ToList();
