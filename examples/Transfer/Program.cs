@@ -16,6 +16,10 @@ namespace TransferExample
 			{
 				case "enumerate":
 					return EnumerateCommand.Run(args);
+				case "workspace": case "storage": case "settings": case "lookups": case "login": case "staging": case "apm": case "check":
+					return ServerCommands.Run(args);
+				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
+				case "fs-check": return FileShareCommands.Check(args);
 			}
 
 			if (args.Length < 3 || args[0] != "copy")

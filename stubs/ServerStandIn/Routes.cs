@@ -8,6 +8,9 @@ namespace ServerStandIn
 		partial void MapRoutes()
 		{
 			this.MapInstanceSettingRoutes();
+			this.MapWorkspaceRoutes();
+			this.MapStagingRoutes();
+			this.MapLegacyWebApiRoutes();
 		}
 	}
 }
