@@ -7,7 +7,6 @@ namespace Relativity.DataTransfer.Legacy.SDK.ImportExport.V1
 	/// <summary>
 	/// The legacy import/export service of a workspace's file storage, called through the service proxy.
 	/// </summary>
-	[ServiceModule("Legacy Data Transfer Module")]
 	[WebService("File IO Service")]
 	[ServiceAudience(Audience.Private)]
 	[RoutePrefix("workspaces/{workspaceID:int}/file-io")]

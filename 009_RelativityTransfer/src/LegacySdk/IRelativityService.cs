@@ -8,7 +8,6 @@ namespace Relativity.DataTransfer.Legacy.SDK.ImportExport.V1
 	/// <summary>
 	/// The legacy import/export service of the instance's configuration, called through the service proxy.
 	/// </summary>
-	[ServiceModule("Legacy Data Transfer Module")]
 	[WebService("Relativity Service")]
 	[ServiceAudience(Audience.Private)]
 	[RoutePrefix("relativity")]
