@@ -189,6 +189,19 @@ namespace Backend.Tests.RelativityTransfer
 		}
 
 		[Fact]
+		public async Task LegacyWebApi_LogsInAgainAndRetries_WhenTheServerAsksForANewLogin()
+		{
+			var configuration = new ClientConfiguration { MaxHttpRetryAttempts = 1 };
+			using (IUserManagerService users = this.Factory().CreateUserManagerWebApiService(configuration))
+			using (IRelativityManagerService manager = this.Factory().CreateRelativityManagerWebApiService(users, configuration))
+			{
+				// No login yet: the first call is refused, and the retry runs after logging in.
+				Assert.Equal(2, (await manager.GetInstanceSettingsAsync(CancellationToken.None)).Count());
+				Assert.False(string.IsNullOrEmpty(users.DistributedToken));
+			}
+		}
+
+		[Fact]
 		public async Task S7_LegacyServicesThroughTheProxy_ReadSettingsAndTheBulkLoadShare()
 		{
 			using (var manager = new RelativityManagerKeplerService(this.Connection(), this.Configuration(), this.log))
