@@ -82,6 +82,9 @@ namespace Backend.Tests.RelativityTransfer
 
 		public void Dispose()
 		{
+			// The transfer cache keys look-ups by host: a later test given the same port starts afresh.
+			string host = this.server.BaseAddress.ToString().ToUpperInvariant();
+			TransferCache.Default.Where(x => x.Key.Contains("." + host)).Select(x => x.Key).ToList().ForEach(x => TransferCache.Default.Remove(x));
 			this.server.Dispose();
 			Directory.Delete(this.folder, true);
 		}
