@@ -5,17 +5,10 @@ namespace Relativity.Transfer
 	/// </summary>
 	public abstract class RemotePathResolverBase : IRemotePathResolver
 	{
-		protected RemotePathResolverBase()
-			: this(ServiceObjectLocator.GetService<IFileSystemService>())
-		{
-		}
-
-		protected RemotePathResolverBase(IFileSystemService fileSystemService)
-		{
-			this.FileSystemService = fileSystemService;
-		}
-
-		protected IFileSystemService FileSystemService { get; }
+		/// <summary>
+		/// The process's file-system service; the resolvers reach it through the type (it is static).
+		/// </summary>
+		protected static IFileSystemService FileSystemService => ServiceObjectLocator.GetService<IFileSystemService>();
 
 		public string ResolvePath(string path)
 		{

@@ -1,7 +1,7 @@
 using Relativity.Transfer.AzureBlob.Resources;
-using Microsoft.WindowsAzure.Storage;
-using Microsoft.WindowsAzure.Storage.Blob;
-using Microsoft.WindowsAzure.Storage.DataMovement;
+using Microsoft.Azure.Storage;
+using Microsoft.Azure.Storage.Blob;
+using Microsoft.Azure.Storage.DataMovement;
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -130,7 +130,7 @@ namespace Relativity.Transfer.AzureBlob
 			}
 
 			// Byte level progress is published through the DML progress handler.
-			this.azureTransferContext.ProgressHandler = new Progress<TransferStatus>(status =>
+			this.azureTransferContext.ProgressHandler = new Progress<Microsoft.Azure.Storage.DataMovement.TransferStatus>(status =>
 			{
 				var percentComplete = TransferHelper.CalculateByteLevelProgress(path.Bytes, status.BytesTransferred);
 				this.PublishLargeFileProgress(path, status.BytesTransferred, path.Bytes, percentComplete);
@@ -255,7 +255,7 @@ namespace Relativity.Transfer.AzureBlob
 					}
 				}
 			}
-			catch (Microsoft.WindowsAzure.Storage.DataMovement.TransferException)
+			catch (Microsoft.Azure.Storage.DataMovement.TransferException)
 			{
 				// This is a fatal error that should be handled upstream.
 				throw;

@@ -7,9 +7,9 @@ namespace Relativity.Transfer.AzureFiles
 	using System.IO;
 	using System.Threading;
 	using System.Threading.Tasks;
-	using Microsoft.WindowsAzure.Storage;
-	using Microsoft.WindowsAzure.Storage.DataMovement;
-	using Microsoft.WindowsAzure.Storage.File;
+	using Microsoft.Azure.Storage;
+	using Microsoft.Azure.Storage.DataMovement;
+	using Microsoft.Azure.Storage.File;
 	using TransferException = Relativity.Transfer.TransferException;
 
 	/// <summary>
@@ -238,7 +238,7 @@ namespace Relativity.Transfer.AzureFiles
 					throw;
 				}
 			}
-			catch (Microsoft.WindowsAzure.Storage.DataMovement.TransferException)
+			catch (Microsoft.Azure.Storage.DataMovement.TransferException)
 			{
 				// Top level will handle these errors correctly.
 				throw;
