@@ -447,7 +447,7 @@ namespace Relativity.Transfer
                         this.jobService.Statistics.JobError = true;
                         // The error message comes from the first inner exception when one exists,
                         // otherwise from the aggregate itself.
-                        this.jobService.Statistics.JobErrorMessage = flatten.InnerException != null ? flatten.InnerException.Message : flatten.Message;
+                        this.ErrorMessage = this.jobService.Statistics.JobErrorMessage = flatten.InnerException != null ? flatten.InnerException.Message : flatten.Message;
                         this.log.LogTransferError(e, this.request, "Transfer Engine - Failed to execute all commands.");
                     }
                     catch (TransferException e)
@@ -455,7 +455,7 @@ namespace Relativity.Transfer
                         this.jobService.Statistics.EndTime = DateTime.Now;
                         this.Status = e.Fatal ? TransferStatus.Fatal : TransferStatus.Failed;
                         this.jobService.Statistics.JobError = true;
-                        this.jobService.Statistics.JobErrorMessage = e.Message;
+                        this.ErrorMessage = this.jobService.Statistics.JobErrorMessage = e.Message;
                         this.log.LogTransferError(e, this.request, "Transfer Engine - Failed to execute all commands.");
                     }
                     catch (System.Exception e)
@@ -463,7 +463,7 @@ namespace Relativity.Transfer
                         this.jobService.Statistics.EndTime = DateTime.Now;
                         this.Status = TransferStatus.Failed;
                         this.jobService.Statistics.JobError = true;
-                        this.jobService.Statistics.JobErrorMessage = e.Message;
+                        this.ErrorMessage = this.jobService.Statistics.JobErrorMessage = e.Message;
                         this.log.LogTransferError(e, this.request, "Transfer Engine - Failed to execute all commands.");
                         // Non-fatal exceptions are swallowed here because no caller observes this
                         // task; only fatal ones are rethrown.
