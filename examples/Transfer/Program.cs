@@ -18,6 +18,7 @@ namespace TransferExample
 					return ServerCommands.Run(args);
 				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
 				case "fs-check": return FileShareCommands.Check(args);
+				case "az-upload": case "az-download": case "az-list": case "az-create": return AzureCommands.Run(args);
 			}
 
 			if (args.Length < 3 || args[0] != "copy")

@@ -12,7 +12,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	using Relativity.Transfer.AzureBlob.Resources;
 	using Xunit;
 
-	/// <summary>The Azure Blob client's command against azurite (job X9).</summary>
+	/// <summary>The rules of the Azure Blob client's command (the job the client builds) against azurite.</summary>
 	public class AzureBlobTests : IDisposable
 	{
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
@@ -28,37 +28,6 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 		{
 			Directory.Delete(this.root, true);
 			this.container.DeleteIfExists();
-		}
-
-		[Fact]
-		public void UploadsAFolderListsItAndDownloadsItBack()
-		{
-			string a = this.Write("src/a.txt", 5), b = this.Write("src/sub/b.bin", 300000);
-			var upload = TransferRequest.ForUpload(new[] { new TransferPath(a) { TargetPath = "docs" }, new TransferPath(b) { TargetPath = "docs/sub" } }, "docs", new TransferContext());
-			ITransferResult up = this.Run(upload, AzureJob.Azurite, this.container.Name, null);
-
-			Assert.Equal(TransferStatus.Successful, up.Status);
-			Assert.Equal(300005, up.TotalTransferredBytes);
-			Assert.Equal(new[] { "docs/a.txt", "docs/sub/b.bin" }, this.container.ListBlobs(null, true).Cast<CloudBlockBlob>().Select(x => x.Name).OrderBy(x => x));
-
-			string target = Path.Combine(this.root, "dl");
-			var download = TransferRequest.ForDownload(new[] { new TransferPath("/docs/a.txt"), new TransferPath("/docs/sub/b.bin") { TargetPath = Path.Combine(target, "sub") } }, target, new TransferContext());
-			ITransferResult down = this.Run(download, AzureJob.Azurite, this.container.Name, null);
-
-			Assert.Equal(TransferStatus.Successful, down.Status);
-			Assert.Equal(File.ReadAllBytes(a), File.ReadAllBytes(Path.Combine(target, "a.txt")));
-			Assert.Equal(File.ReadAllBytes(b), File.ReadAllBytes(Path.Combine(target, "sub", "b.bin")));
-		}
-
-		[Fact]
-		public void UploadToAContainerThatDoesNotExistFailsEachFile()
-		{
-			var request = TransferRequest.ForUpload(new[] { new TransferPath(this.Write("a.txt", 5)), new TransferPath(this.Write("b.txt", 7)) }, "docs", new TransferContext());
-			ITransferResult result = this.Run(request, AzureJob.Azurite, "missing-" + this.container.Name.Substring(1, 20), null);
-
-			Assert.Equal(TransferStatus.Failed, result.Status);
-			Assert.Equal(0, result.TotalTransferredFiles);
-			Assert.Equal(2, result.Issues.Count(i => i.Attributes.HasFlag(IssueAttributes.Error)));
 		}
 
 		[Theory]

@@ -1,0 +1,133 @@
+// The Azure Blob client (part 010) found through the plug-in service (part 017): uploads files and folders into a
+// blob container (azurite here), lists the container, and downloads a blob folder back. The workspace (its default
+// file share maps UNC target paths onto blob paths) comes from the server or its stand-in.
+namespace TransferExample
+{
+	using System;
+	using System.Collections.Generic;
+	using System.IO;
+	using System.Linq;
+	using Microsoft.Azure.Storage;
+	using Microsoft.Azure.Storage.Blob;
+	using Relativity.Transfer;
+	using Relativity.Transfer.AzureBlob;
+
+	public static class AzureCommands
+	{
+		private const string Usage = @"usage: Transfer.exe <command> <url> <user> <password> <workspaceId> <connectionString>|<containerSasUri> <container> ...
+  az-upload <targetPath> <file or folder>...     uploads into the container under the target path (a blob folder, or a UNC path under the workspace's file share)
+  az-download <targetFolder> <blobFolder>        downloads the blobs under the folder, keeping their subfolders
+       Transfer.exe az-list <connectionString>|<containerSasUri> <container>   lists the container's blobs
+       Transfer.exe az-create <connectionString> <container>                   creates the container (the client does not)";
+
+		public static int Run(string[] args)
+		{
+			if (args.Length < (args[0] == "az-list" || args[0] == "az-create" ? 3 : 9))
+			{
+				Console.WriteLine(Usage);
+				return 1;
+			}
+
+			if (args[0] == "az-create")
+			{
+				Console.WriteLine(Container(args[1], args[2]).CreateIfNotExists() ? "created" : "exists");
+				return 0;
+			}
+
+			if (args[0] == "az-list")
+			{
+				foreach (CloudBlockBlob blob in Container(args[1], args[2]).ListBlobs(null, true).OfType<CloudBlockBlob>())
+				{
+					Console.WriteLine($"{blob.Name} {blob.Properties.Length}");
+				}
+
+				return 0;
+			}
+
+			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
+			{
+				var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
+				var configuration = new ClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
+				configuration[args[5].StartsWith("http", StringComparison.OrdinalIgnoreCase) ? "azure-blob-sas-uri" : "azure-storage-account-connection-string"] = args[5];
+				configuration["azure-blob-container-name"] = args[6];
+				Lazy<ITransferClient, ITransferClientMetadata> found = plugins.Search(connection, configuration).First(x => x.Metadata.Client == WellKnownTransferClient.AzureBlob);
+				ITransferClient client = found.Value;
+				Console.WriteLine($"client: {found.Metadata.DisplayName}");
+				var context = new TransferContext();
+				context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message} ({e.Issue.Attributes})");
+				bool upload = args[0] == "az-upload";
+				ITransferRequest request = upload ? TransferRequest.ForUploadJob(args[7], context) : TransferRequest.ForDownloadJob(Path.GetFullPath(args[7]), context);
+				request.SubmitApmMetrics = false;
+				List<TransferPath> paths = upload ? UploadPaths(client, configuration, args[7], args.Skip(8)) : DownloadPaths(Container(args[5], args[6]), Path.GetFullPath(args[7]), args[8]);
+				using (ITransferJob job = client.CreateJobAsync(request).Result)
+				{
+					job.AddPaths(paths);
+					ITransferResult result = job.CompleteAsync().Result;
+					Console.WriteLine($"status {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.TotalFilesNotFound} not found, {result.TotalFailedFiles} failed, {result.Issues.Count} issues");
+					return result.Status == TransferStatus.Successful ? 0 : 2;
+				}
+			}
+		}
+
+		/// <summary>Each file, and each folder's files through the client's local enumerator (keeping their subfolders under the target).</summary>
+		private static List<TransferPath> UploadPaths(ITransferClient client, ClientConfiguration configuration, string targetPath, IEnumerable<string> sources)
+		{
+			var paths = new List<TransferPath>();
+			foreach (string source in sources.Select(Path.GetFullPath))
+			{
+#pragma warning disable 618
+				var context = new PathEnumeratorContext(configuration, source, targetPath, PathEnumeratorOption.AllDirectories) { PreserveFolders = true };
+				paths.AddRange(client.CreatePathEnumerator(true).EnumerateAsync(context).Result.Paths);
+#pragma warning restore 618
+			}
+
+			return paths;
+		}
+
+		/// <summary>The blobs under the folder; the client downloads a blob path into the path's target folder.</summary>
+		private static List<TransferPath> DownloadPaths(CloudBlobContainer container, string targetFolder, string blobFolder)
+		{
+			string prefix = blobFolder.Trim('/');
+			return container.ListBlobs(prefix.Length == 0 ? null : prefix + "/", true).OfType<CloudBlockBlob>().Select(blob =>
+			{
+				string relative = Path.GetDirectoryName(blob.Name.Substring(prefix.Length).TrimStart('/')) ?? string.Empty;
+				return new TransferPath("/" + blob.Name) { TargetPath = Path.Combine(targetFolder, relative) };
+			}).ToList();
+		}
+
+		private static CloudBlobContainer Container(string storage, string container)
+		{
+			return storage.StartsWith("http", StringComparison.OrdinalIgnoreCase)
+				? new CloudBlobContainer(new Uri(storage))
+				: CloudStorageAccount.Parse(storage).CreateCloudBlobClient().GetContainerReference(container);
+		}
+
+		/// <summary>The client's log: prints warnings, errors and the report the job writes when it ends.</summary>
+		private sealed class ConsoleLog : ITransferLog
+		{
+			public bool IsEnabled { get; set; } = true;
+			public void Dispose() { }
+			public void LogVerbose(string m, params object[] v) { }
+			public void LogVerbose(Exception e, string m, params object[] v) { }
+			public void LogDebug(string m, params object[] v) { }
+			public void LogDebug(Exception e, string m, params object[] v) { }
+			public void LogInformation(string m, params object[] v) => Print(m, false);
+			public void LogInformation(Exception e, string m, params object[] v) => Print(m, false);
+			public void LogWarning(string m, params object[] v) => Print(m, true);
+			public void LogWarning(Exception e, string m, params object[] v) => Print(m, true);
+			public void LogError(string m, params object[] v) => Print(m, true);
+			public void LogError(Exception e, string m, params object[] v) => Print(m, true);
+			public void LogFatal(string m, params object[] v) => Print(m, true);
+			public void LogFatal(Exception e, string m, params object[] v) => Print(m, true);
+
+			private static void Print(string message, bool always)
+			{
+				if (always || message.StartsWith("Transfer Report", StringComparison.Ordinal))
+				{
+					int end = message.IndexOf(" [Job", StringComparison.Ordinal);
+					Console.WriteLine(end > 0 ? message.Substring(0, end) : "log: " + message);
+				}
+			}
+		}
+	}
+}
