@@ -24,7 +24,6 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 		[Theory]
 		[InlineData(null, "share", nameof(AzureFilesStrings.AzureStorageAccountInfoNotProvidedErrorMessage))]
-		[InlineData(AzureJob.Azurite, null, nameof(AzureFilesStrings.AzureFileShareNameNotProvidedErrorMessage))]
 		[InlineData("AccountName=x;Nonsense", "share", nameof(AzureFilesStrings.InvalidStorageAccountErrorMessage))]
 		public void SettingsAreCheckedBeforeAnyFile(string connectionString, string shareName, string message)
 		{

@@ -1,0 +1,63 @@
+namespace Backend.Tests.RelativityTransferAzureFiles
+{
+	using System;
+	using System.IO;
+	using System.Linq;
+	using System.Net;
+	using System.Net.Sockets;
+	using Backend.Tests.RelativityTransfer;
+	using Relativity.Transfer;
+	using Relativity.Transfer.AzureFiles;
+	using Relativity.Transfer.AzureFiles.Resources;
+	using ServerStandIn;
+	using Xunit;
+
+	/// <summary>
+	/// Job X10 as far as it runs here (no Azure Files emulator): the client found through the plug-in service builds
+	/// its job for a workspace of the server's stand-in, and the job's command checks its settings before any file.
+	/// </summary>
+	public sealed class AzureFilesClientTests : IDisposable
+	{
+		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
+		private readonly StandInServer server;
+		private readonly TransferClientPluginService plugins = new TransferClientPluginService(new ListLog());
+
+		public AzureFilesClientTests()
+		{
+			Directory.CreateDirectory(this.root);
+			File.WriteAllText(Path.Combine(this.root, "instance.json"), "{ \"Users\": [ { \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" } ], \"Workspaces\": [ { \"Case Artifact ID\": 1018, \"Name\": \"Files\", \"Default File Location\": \"\\\\\\\\files\\\\share\\\\Files\" } ] }");
+			var listener = new TcpListener(IPAddress.Loopback, 0);
+			listener.Start();
+			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+			listener.Stop();
+			this.server = new StandInServer(port, this.root);
+			this.server.Start();
+		}
+
+		public void Dispose()
+		{
+			this.plugins.Dispose();
+			this.server.Dispose();
+			Directory.Delete(this.root, true);
+		}
+
+		[Fact]
+		public void TheFoundClientsJobChecksItsSettingsBeforeAnyFile()
+		{
+			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), 1018);
+			var settings = new ClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
+			settings[AzureFilesClientConfigurationKeys.StorageAccountConnectionString] = "DefaultEndpointsProtocol=https;AccountName=demo;AccountKey=ZGVtbw==";
+			Lazy<ITransferClient, ITransferClientMetadata> found = this.plugins.Search(connection, settings).Single(x => x.Metadata.Client == WellKnownTransferClient.AzureFiles);
+			var request = TransferRequest.ForUploadJob(@"\\files\share\Files\EDDS1018");
+			request.SubmitApmMetrics = false;
+
+			using (ITransferJob job = found.Value.CreateJobAsync(request).Result)
+			{
+				var e = Assert.Throws<TransferException>(() => job.AddPath(new TransferPath(Path.Combine(this.root, "instance.json"))));
+				Assert.Equal(AzureFilesStrings.AzureFileShareNameNotProvidedErrorMessage, e.Message);
+			}
+
+			Assert.Equal("Azure Files", found.Metadata.DisplayName);
+		}
+	}
+}
