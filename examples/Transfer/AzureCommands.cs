@@ -61,10 +61,19 @@ namespace TransferExample
 				List<TransferPath> paths = upload ? UploadPaths(client, configuration, args[7], args.Skip(8)) : DownloadPaths(Container(args[5], args[6]), Path.GetFullPath(args[7]), args[8]);
 				using (ITransferJob job = client.CreateJobAsync(request).Result)
 				{
-					job.AddPaths(paths);
-					ITransferResult result = job.CompleteAsync().Result;
-					Console.WriteLine($"status {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.TotalFilesNotFound} not found, {result.TotalFailedFiles} failed, {result.Issues.Count} issues");
-					return result.Status == TransferStatus.Successful ? 0 : 2;
+					try
+					{
+						job.AddPaths(paths);
+						ITransferResult result = job.CompleteAsync().Result;
+						Console.WriteLine($"status {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.TotalFilesNotFound} not found, {result.TotalFailedFiles} failed, {result.Issues.Count} issues");
+						return result.Status == TransferStatus.Successful ? 0 : 2;
+					}
+					catch (TransferException e)
+					{
+						// Settings the job's command refuses stop the job before any file.
+						Console.WriteLine($"job stopped{(e.Fatal ? " (fatal)" : string.Empty)}: {e.Message}");
+						return 2;
+					}
 				}
 			}
 		}
