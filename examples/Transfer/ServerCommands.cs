@@ -3,11 +3,10 @@
 namespace TransferExample
 {
 	using System;
-	using System.IO;
 	using System.Linq;
 	using System.Threading;
-	using System.Threading.Tasks;
 	using Relativity.Transfer;
+	using Relativity.Transfer.FileShare;
 	using Relativity.Transfer.WebApi;
 
 	public static class ServerCommands
@@ -168,71 +167,20 @@ namespace TransferExample
 			browse.Items.ToList().ForEach(x => Console.WriteLine($"  {x.PathType} {x.Path} {x.Size} bytes"));
 		}
 
+		/// <summary>
+		/// The host's DNS aliases, then the file share client's connection check on the workspace's file share (found
+		/// through the REST services): a test file into a folder beside it and back.
+		/// </summary>
 		private static int Check(RelativityConnectionInfo connection, ClientConfiguration configuration, ITransferLog log)
 		{
+			Console.WriteLine($"host {connection.Host.Host} aliases: {string.Join(",", new DnsService().GetAliases(connection.Host.Host))}");
 			var context = new DiagnosticsContext();
 			context.DiagnosticMessage += (s, e) => Console.WriteLine($"  {e.Message}");
-			using (var check = new ServerConnectionCheck(connection, configuration, log, context))
+			using (var check = new FileShareConnectionService(connection, configuration, ServiceObjectLocator.GetService<IFileSystemService>(), log, context))
 			{
 				IConnectionCheckResult result = check.ExecConnectionCheckAsync().Result;
 				Console.WriteLine($"connection check {(result.IsSuccessful ? "passed" : "failed: " + result.Message)}");
 				return result.IsSuccessful ? 0 : 2;
-			}
-		}
-
-		/// <summary>
-		/// Checks the connection to the workspace's default file share: finds the workspace through the REST services,
-		/// writes the test file into the share's folder and reads it back.
-		/// </summary>
-		private sealed class ServerConnectionCheck : ConnectionServiceBase
-		{
-			private string remoteFile;
-
-			public ServerConnectionCheck(RelativityConnectionInfo connection, ClientConfiguration configuration, ITransferLog log, DiagnosticsContext context)
-				: base(connection, configuration, ServiceObjectLocator.GetService<IFileSystemService>(), log, context)
-			{
-			}
-
-			public override Guid ClientId { get; } = new Guid("6E2B6C3A-2C35-4C47-9F0D-0D2B8E9A1C51");
-
-			public override string ClientDisplayName => "Server";
-
-			protected override async Task RunPreTestsAsync(CancellationToken token)
-			{
-				string host = this.ConnectionInfo.Host.Host;
-				this.AddClientInfoToHealthCheck("HostAliases", string.Join(",", new DnsService().GetAliases(host)));
-				this.WriteStatusMessage($"Getting workspace {this.ConnectionInfo.WorkspaceId} from {host}.");
-				Workspace workspace = await new ServiceFactory(this.ConnectionInfo, this.Configuration, this.Log).CreateWorkspaceService()
-					.GetWorkspaceAsync(this.ConnectionInfo.WorkspaceId, token).ConfigureAwait(false);
-				if (string.IsNullOrEmpty(workspace.DefaultFileShareUncPath))
-				{
-					throw new TransferException($"The workspace {workspace.ArtifactId} has no default file share.");
-				}
-
-				this.remoteFile = Path.Combine(workspace.DefaultFileShareUncPath, "ConnectionCheck", this.TempFileId + ".txt");
-				this.WriteStatusMessage($"Using file share {workspace.DefaultFileShareUncPath}.");
-			}
-
-			protected override Task TestUploadAsync(CancellationToken token)
-			{
-				this.FileSystemService.CreateDirectory(Path.GetDirectoryName(this.remoteFile));
-				this.FileSystemService.CopyFile(this.TempFile, this.remoteFile, true);
-				return Task.FromResult(true);
-			}
-
-			protected override Task TestDownloadAsync(CancellationToken token)
-			{
-				string local = Path.Combine(this.GetTempDirectory().Directory, Path.GetFileName(this.remoteFile));
-				this.FileSystemService.CopyFile(this.remoteFile, local, true);
-				bool same = File.ReadAllText(local) == File.ReadAllText(this.TempFile);
-				this.FileSystemService.DeleteFile(this.remoteFile);
-				if (!same)
-				{
-					throw new TransferException("The downloaded test file differs from the uploaded one.");
-				}
-
-				this.WriteStatusMessage("The connection check's test file was removed.");
-				return Task.FromResult(true);
 			}
 		}
 

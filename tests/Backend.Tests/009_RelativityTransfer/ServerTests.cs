@@ -12,6 +12,7 @@ namespace Backend.Tests.RelativityTransfer
 	using Newtonsoft.Json.Linq;
 	using Relativity.Transfer;
 	using Relativity.Transfer.Dto;
+	using Relativity.Transfer.FileShare;
 	using Relativity.Transfer.Kepler;
 	using Relativity.Transfer.WebApi;
 	using ServerStandIn;
@@ -215,13 +216,28 @@ namespace Backend.Tests.RelativityTransfer
 		}
 
 		[Fact]
-		public void S8_ConnectionCheck_PassesThroughTheWorkspaceShare_AndFailsWithBadCredentials()
+		public async Task S8_ConnectionCheck_PassesThroughTheWorkspaceShare_AndFailsWithBadCredentials()
 		{
-			string url = this.server.BaseAddress.ToString();
+			var messages = new List<string>();
+			var context = new DiagnosticsContext();
+			context.DiagnosticMessage += (s, e) => messages.Add(e.Message);
+			IConnectionCheckResult passed, failed;
+			// The workspace's file share, once found, is cached per host: the bad credentials go first.
+			using (var check = new FileShareConnectionService(this.Connection("wrong"), this.Configuration(), ServiceObjectLocator.GetService<IFileSystemService>(), this.log, context))
+			{
+				failed = await check.ExecConnectionCheckAsync();
+			}
 
-			Assert.Equal(0, TransferExample.ServerCommands.Run(new[] { "check", url, User, Password, "1015" }));
-			Assert.Equal(2, TransferExample.ServerCommands.Run(new[] { "check", url, User, "wrong", "1015" }));
-			Assert.DoesNotContain(Directory.GetFiles(this.Share, "*", SearchOption.AllDirectories), x => x.Contains("ConnectionCheck"));
+			using (var check = new FileShareConnectionService(this.Connection(), this.Configuration(), ServiceObjectLocator.GetService<IFileSystemService>(), this.log, context))
+			{
+				passed = await check.ExecConnectionCheckAsync();
+			}
+
+			Assert.True(passed.IsSuccessful, passed.Message);
+			Assert.Contains(messages, x => x.Contains("Created the temporary file " + this.Share));
+			Assert.Equal(new[] { "Temp" }, Directory.GetDirectories(this.Share).Select(Path.GetFileName));
+			Assert.False(failed.IsSuccessful);
+			Assert.Contains("401", failed.Message);
 		}
 
 		[Fact]
