@@ -88,7 +88,7 @@ namespace Relativity.Services.Proxy.RPC
 			this.httpClient.Dispose();
 		}
 
-		internal HttpRequestMessage BuildRequest(MethodInfo method, IDictionary<string, object> requestData)
+		private HttpRequestMessage BuildRequest(MethodInfo method, IDictionary<string, object> requestData)
 		{
 			HttpMethod verb = GetVerb(method);
 			var unused = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
