@@ -349,9 +349,8 @@ namespace Relativity.Transfer.Http
 
 			try
 			{
-				// Buffer is one byte larger than requested, and the last chunk can return fewer
-				// bytes than the buffer, so the array length can exceed the data read.
-				buffer = new byte[readLength + 1];
+				// The whole buffer is sent as the chunk, so it holds exactly the bytes requested.
+				buffer = new byte[readLength];
 				nread = sourceStream.Read(buffer, 0, readLength);
 				// Reports the real byte count back so the caller adds only bytes read.
 				readLength = nread;

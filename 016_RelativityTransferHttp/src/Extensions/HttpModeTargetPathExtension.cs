@@ -21,7 +21,7 @@ namespace Relativity.Transfer.Http.Extensions
 		/// Provided path has not been set.
 		/// </exception>
 		/// <exception cref="ArgumentException">
-		/// Provided path is not an upload path or has neither source path nor target file name.
+		/// Provided path is not a download path or has neither source path nor target file name.
 		/// </exception>
 		public static string BuildTargetPath(this TransferPath path)
 		{
@@ -30,8 +30,8 @@ namespace Relativity.Transfer.Http.Extensions
 				throw new ArgumentNullException(nameof(path));
 			}
 
-			// Only upload paths are accepted, because the result is a remote target location.
-			if (path.Direction != TransferDirection.Upload)
+			// Only download paths are accepted, because the result is the local target file.
+			if (path.Direction != TransferDirection.Download)
 			{
 				throw new ArgumentException();
 			}
