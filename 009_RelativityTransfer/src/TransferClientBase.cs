@@ -192,7 +192,13 @@ namespace Relativity.Transfer
 			this.disposed = true;
 		}
 
-		protected abstract Task OnAutoConfigAsync(CancellationToken token);
+		/// <summary>
+		/// Configures the client from the workspace just read; a client needing nothing more (HTTP) does not override it.
+		/// </summary>
+		protected virtual Task OnAutoConfigAsync(CancellationToken token)
+		{
+			return Task.CompletedTask;
+		}
 
 		protected abstract Task<ITransferJob> OnCreateJobAsync(ITransferRequest request, CancellationToken token);
 

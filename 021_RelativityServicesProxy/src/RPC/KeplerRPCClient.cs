@@ -13,6 +13,7 @@ using System.Threading.Tasks;
 using Newtonsoft.Json;
 
 using Relativity.Kepler.Services;
+using Relativity.Kepler.Transport;
 
 namespace Relativity.Services.Proxy.RPC
 {
@@ -52,34 +53,43 @@ namespace Relativity.Services.Proxy.RPC
 		{
 			CancellationToken token = requestData.Values.OfType<CancellationToken>().FirstOrDefault();
 			using (HttpRequestMessage request = this.BuildRequest(method, requestData))
-			using (HttpResponseMessage response = await this.httpClient.SendAsync(request, token).ConfigureAwait(false))
 			{
-				string body = response.Content == null ? string.Empty : await response.Content.ReadAsStringAsync().ConfigureAwait(false);
-				if (!response.IsSuccessStatusCode)
+				HttpResponseMessage response = await this.httpClient.SendAsync(request, HttpCompletionOption.ResponseHeadersRead, token).ConfigureAwait(false);
+				if (typeof(T) == typeof(IKeplerStream) && response.IsSuccessStatusCode)
 				{
-					ServiceExceptionWrapper fault = null;
-					try
-					{
-						fault = JsonConvert.DeserializeObject<ServiceExceptionWrapper>(body);
-					}
-					catch (JsonException)
-					{
-					}
-
-					if (string.IsNullOrEmpty(fault?.Message))
-					{
-						fault = new ServiceExceptionWrapper { ErrorType = fault?.ErrorType, Message = $"{(int)response.StatusCode} {response.ReasonPhrase}: {body}" };
-					}
-
-					throw ServiceExceptionWrapper.ToException(fault);
+					// A stream result is the reply's body itself, read by the caller and disposed with the stream.
+					return (T)(object)new KeplerResponseStream(response);
 				}
 
-				if (typeof(T) == typeof(NoKeplerResult) || string.IsNullOrWhiteSpace(body))
+				using (response)
 				{
-					return default(T);
-				}
+					string body = response.Content == null ? string.Empty : await response.Content.ReadAsStringAsync().ConfigureAwait(false);
+					if (!response.IsSuccessStatusCode)
+					{
+						ServiceExceptionWrapper fault = null;
+						try
+						{
+							fault = JsonConvert.DeserializeObject<ServiceExceptionWrapper>(body);
+						}
+						catch (JsonException)
+						{
+						}
 
-				return JsonConvert.DeserializeObject<T>(body, this.serializerSettings);
+						if (string.IsNullOrEmpty(fault?.Message))
+						{
+							fault = new ServiceExceptionWrapper { ErrorType = fault?.ErrorType, Message = $"{(int)response.StatusCode} {response.ReasonPhrase}: {body}" };
+						}
+
+						throw ServiceExceptionWrapper.ToException(fault);
+					}
+
+					if (typeof(T) == typeof(NoKeplerResult) || string.IsNullOrWhiteSpace(body))
+					{
+						return default(T);
+					}
+
+					return JsonConvert.DeserializeObject<T>(body, this.serializerSettings);
+				}
 			}
 		}
 
