@@ -1,3 +1,4 @@
+// The route areas of the stand-in; each area's file registers its own routes.
 namespace ServerStandIn
 {
 	public partial class StandInServer
@@ -8,6 +9,9 @@ namespace ServerStandIn
 		partial void MapRoutes()
 		{
 			this.MapInstanceSettingRoutes();
+			this.MapWorkspaceRoutes();
+			this.MapStagingRoutes();
+			this.MapLegacyWebApiRoutes();
 		}
 	}
 }
