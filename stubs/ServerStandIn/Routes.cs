@@ -12,6 +12,7 @@ namespace ServerStandIn
 			this.MapWorkspaceRoutes();
 			this.MapStagingRoutes();
 			this.MapLegacyWebApiRoutes();
+			this.MapFileIoRoutes();
 		}
 	}
 }

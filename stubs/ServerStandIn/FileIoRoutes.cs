@@ -1,0 +1,174 @@
+// Stand-in for the server's file I/O services that the HTTP transfer client (part 016) calls through the service
+// proxy: the legacy IFileIOService (a file written in chunks into a folder of the file share, the removal of a
+// half-written or temporary file, the space report of the workspace's default file share) and IWebDistributedService
+// (the download of a stored file by its GUID). The workspace's default file share is the UNCPath folder of the
+// file share server its "Default File Location" names in instance.json; a target folder must lie in the data folder.
+using System;
+using System.IO;
+using System.Linq;
+using System.Net;
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
+using Relativity.Services.Exceptions;
+
+namespace ServerStandIn
+{
+	public partial class StandInServer
+	{
+		private const string FileIoApi = "/relativity.rest/api/workspaces/{workspaceID}/file-io/";
+		private const string WebDistributedApi = "/relativity.rest/api/workspaces/{workspaceID}/web-distributed/";
+
+		public void MapFileIoRoutes()
+		{
+			this.Map("POST", FileIoApi + "begin-fill", c => this.FileIo(c, (data, request) => this.Fill(request, true)));
+			this.Map("POST", FileIoApi + "file-fill", c => this.FileIo(c, (data, request) => this.Fill(request, false)));
+			this.Map("POST", FileIoApi + "remove-fill", c => this.FileIo(c, (data, request) =>
+			{
+				File.Delete(Path.Combine(this.FileShareFolder((string)request["documentDirectory"]), (string)request["fileName"]));
+				return null;
+			}));
+			this.Map("POST", FileIoApi + "remove-temp-file", c => this.FileIo(c, (data, request) =>
+			{
+				File.Delete(Path.Combine(WorkspaceFileShare(data, c), (string)request["fileName"]));
+				return null;
+			}));
+			this.Map("POST", FileIoApi + "default-repository-space-report", c => this.FileIo(c, (data, request) => SpaceReport(WorkspaceFileShare(data, c))));
+			this.Map("POST", WebDistributedApi + "temp-file", c => this.Download(c, false));
+			this.Map("POST", WebDistributedApi + "native-file", c => this.Download(c, true));
+		}
+
+		/// <summary>
+		/// The local folder of a folder the client names: a local path in the data folder, or a UNC path
+		/// \\host\share\rest taken as the folder share\rest of the data folder.
+		/// </summary>
+		private string FileShareFolder(string path)
+		{
+			string[] parts = (path ?? string.Empty).Split(new[] { '\\', '/' }, StringSplitOptions.RemoveEmptyEntries);
+			string folder = path != null && path.StartsWith(@"\\", StringComparison.Ordinal)
+				? Path.Combine(new[] { this.DataFolder }.Concat(parts.Skip(1)).ToArray())
+				: Path.DirectorySeparatorChar + string.Join(Path.DirectorySeparatorChar.ToString(), parts);
+			folder = Path.GetFullPath(folder);
+			if (!(folder + Path.DirectorySeparatorChar).StartsWith(this.DataFolder + Path.DirectorySeparatorChar, StringComparison.Ordinal))
+			{
+				throw new UnauthorizedAccessException("The folder is not on the file share: " + path);
+			}
+
+			return folder;
+		}
+
+		/// <summary>
+		/// The folder of the workspace's default file share.
+		/// </summary>
+		private static string WorkspaceFileShare(InstanceData data, HttpListenerContext context)
+		{
+			int workspaceId = int.Parse(RouteValue(context, "workspaceID"));
+			JObject workspace = data.Workspaces.FirstOrDefault(x => (int)x["Case Artifact ID"] == workspaceId)
+				?? throw new ServiceException($"The workspace {workspaceId} does not exist.");
+			string location = (string)workspace["Default File Location"];
+			JObject server = data.ResourceServers.FirstOrDefault(x => string.Equals((string)x["Name"], location, StringComparison.OrdinalIgnoreCase)
+				|| string.Equals((string)x["UNCPath"], location, StringComparison.OrdinalIgnoreCase));
+			return (string)server?["UNCPath"] ?? throw new ServiceException($"The workspace {workspaceId} has no default file share.");
+		}
+
+		/// <summary>
+		/// A call of the authenticated user: its JSON arguments in, its result (if any) as JSON out.
+		/// </summary>
+		private void FileIo(HttpListenerContext context, Func<InstanceData, JObject, object> call)
+		{
+			InstanceData data = this.Authorized(context);
+			if (data != null)
+			{
+				object result = call(data, JObject.Parse(ReadBody(context)));
+				Reply(context, 200, result == null ? string.Empty : JsonConvert.SerializeObject(result));
+			}
+		}
+
+		/// <summary>
+		/// BeginFill writes the first chunk into a new file (replacing one of that name), FileFill appends the next
+		/// chunk to a file begun before; the answer names the file, or tells why it could not be written.
+		/// </summary>
+		private object Fill(JObject request, bool begin)
+		{
+			string fileName = (string)request["fileName"];
+			try
+			{
+				string folder = this.FileShareFolder((string)request["documentDirectory"]);
+				if (string.IsNullOrEmpty(fileName))
+				{
+					fileName = Guid.NewGuid().ToString();
+				}
+
+				string file = Path.Combine(folder, fileName);
+				if (begin)
+				{
+					Directory.CreateDirectory(folder);
+				}
+				else if (!File.Exists(file))
+				{
+					throw new FileNotFoundException("No file was begun under this name: " + fileName);
+				}
+
+				byte[] data = request["b"]?.Type == JTokenType.String ? Convert.FromBase64String((string)request["b"]) : new byte[0];
+				using (var stream = new FileStream(file, begin ? FileMode.Create : FileMode.Append, FileAccess.Write))
+				{
+					stream.Write(data, 0, data.Length);
+				}
+
+				return new { Success = true, Filename = fileName };
+			}
+			catch (Exception e) when (e is IOException || e is UnauthorizedAccessException)
+			{
+				return new { Success = false, Filename = fileName, ErrorMessage = e.Message, ErrorText = e.GetType().Name };
+			}
+		}
+
+		/// <summary>
+		/// Name and value rows of the drive holding the folder.
+		/// </summary>
+		private static string[][] SpaceReport(string folder)
+		{
+			var drive = new DriveInfo(Path.GetPathRoot(folder));
+			const double MegaByte = 1024 * 1024;
+			return new[]
+			{
+				new[] { "Repository", folder },
+				new[] { "Free Space", $"{drive.AvailableFreeSpace / MegaByte:0} MB" },
+				new[] { "Used Space", $"{(drive.TotalSize - drive.TotalFreeSpace) / MegaByte:0} MB" },
+				new[] { "Total Space", $"{drive.TotalSize / MegaByte:0} MB" }
+			};
+		}
+
+		/// <summary>
+		/// Streams a file named by its GUID: a temporary file from the workspace's default file share, a document's
+		/// native from anywhere below it.
+		/// </summary>
+		private void Download(HttpListenerContext context, bool native)
+		{
+			InstanceData data = this.Authorized(context);
+			if (data == null)
+			{
+				return;
+			}
+
+			string folder = WorkspaceFileShare(data, context);
+			string name = (string)JObject.Parse(ReadBody(context))["fileGuid"];
+			string file = native
+				? Directory.EnumerateFiles(folder, name, SearchOption.AllDirectories).FirstOrDefault()
+				: Path.Combine(folder, name);
+			if (file == null || !File.Exists(file))
+			{
+				throw new ConflictException("The file does not exist: " + name);
+			}
+
+			context.Response.StatusCode = 200;
+			context.Response.ContentType = "application/octet-stream";
+			context.Response.ContentLength64 = new FileInfo(file).Length;
+			using (FileStream stream = File.OpenRead(file))
+			{
+				stream.CopyTo(context.Response.OutputStream);
+			}
+
+			context.Response.Close();
+		}
+	}
+}
