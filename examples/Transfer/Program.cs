@@ -16,6 +16,8 @@ namespace TransferExample
 			{
 				case "workspace": case "storage": case "settings": case "lookups": case "login": case "staging": case "apm": case "check":
 					return ServerCommands.Run(args);
+				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
+				case "fs-check": return FileShareCommands.Check(args);
 			}
 
 			if (args.Length < 3 || args[0] != "copy")
