@@ -78,14 +78,16 @@ namespace Relativity.Transfer
 			return this.ConnectionCheckAsync(context, CancellationToken.None);
 		}
 
-		public Task<IConnectionCheckResult> ConnectionCheckAsync(DiagnosticsContext context, CancellationToken token)
+		public async Task<IConnectionCheckResult> ConnectionCheckAsync(DiagnosticsContext context, CancellationToken token)
 		{
 			if (context == null)
 			{
 				throw new ArgumentNullException(nameof(context));
 			}
 
-			return this.OnExecConnectionCheckAsync(context, token);
+			// The check works on the workspace the auto-configuration reads (the HTTP check uploads into its file share).
+			await this.AutoConfigAsync(token).ConfigureAwait(false);
+			return await this.OnExecConnectionCheckAsync(context, token).ConfigureAwait(false);
 		}
 
 		public Task<ITransferJob> CreateJobAsync(ITransferRequest request)

@@ -18,6 +18,7 @@ namespace TransferExample
 					return ServerCommands.Run(args);
 				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
 				case "fs-check": return FileShareCommands.Check(args);
+				case "http-upload": case "http-download": case "http-check": return HttpCommands.Run(args);
 			}
 
 			if (args.Length < 3 || args[0] != "copy")
