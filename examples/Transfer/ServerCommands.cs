@@ -18,6 +18,7 @@ namespace TransferExample
   settings [<section> <name>]            instance settings, cloud flag, max target rate; 'settings ... rate <mbps>' throttles a rate
   lookups                                resource pools and their servers, file share servers, credentials
   login [<workspaceId>]                  legacy WebAPI: log in, read the settings, the workspace's bulk-load share
+  kepler [<workspaceId>]                 the same through the legacy import/export services behind the REST API
   staging <fileShareId> list <path> | delete <path>...   staging file operations
   apm <metricName> <count>               submit an APM counter
   check <workspaceId>                    connection check with diagnostics messages";
@@ -45,6 +46,7 @@ namespace TransferExample
 					case "settings": Settings(factory, log, rest); break;
 					case "lookups": Lookups(factory); break;
 					case "login": Login(factory, connection, workspaceId); break;
+					case "kepler": Kepler(factory, workspaceId); break;
 					case "staging": Staging(factory, rest); break;
 					case "apm": factory.CreateApmMetricsService().SubmitCountAsync(new ApmMetric { Name = rest[0] }, long.Parse(rest[1])).Wait(); Console.WriteLine($"submitted {rest[0]} = {rest[1]}"); break;
 					case "check": return Check(connection, configuration, log);
@@ -133,6 +135,20 @@ namespace TransferExample
 					Console.WriteLine($"bulk-load share: {manager.GetBcpSharePathAsync(workspaceId, CancellationToken.None).Result}, valid: {manager.ValidateBcpShareAsync(workspaceId, CancellationToken.None).Result}");
 					BcpStorageReport report = manager.GetBcpShareStorageReportAsync(workspaceId, CancellationToken.None).Result;
 					Console.WriteLine($"drive {report.DriveName}: {report.TotalAvailableBytes} of {report.TotalBytes} bytes free");
+				}
+			}
+		}
+
+		private static void Kepler(ServiceFactory factory, int workspaceId)
+		{
+			using (IUserManagerService users = factory.CreateUserManagerService())
+			using (IRelativityManagerService manager = factory.CreateRelativityManagerService(users))
+			{
+				manager.GetInstanceSettingsAsync(CancellationToken.None).Result.ToList().ForEach(x => Console.WriteLine($"  {x.Section}/{x.Name} = {x.Value}"));
+				Console.WriteLine($"cloud instance: {manager.GetCloudInstanceAsync(CancellationToken.None).Result}");
+				if (workspaceId > 0)
+				{
+					Console.WriteLine($"bulk-load share: {manager.GetBcpSharePathAsync(workspaceId, CancellationToken.None).Result}");
 				}
 			}
 		}

@@ -15,8 +15,8 @@ namespace ServerStandIn
 {
 	public partial class StandInServer
 	{
-		private const string FileIoApi = "/relativity.rest/api/workspaces/{workspaceID}/file-io/";
-		private const string WebDistributedApi = "/relativity.rest/api/workspaces/{workspaceID}/web-distributed/";
+		private const string FileIoApi = "/relativity.rest/api/relativity-data-transfer-legacy/v1/workspaces/{workspaceID}/file-io/";
+		private const string WebDistributedApi = "/relativity.rest/api/relativity-data-transfer-legacy/v1/workspaces/{workspaceID}/web-distributed/";
 
 		public void MapFileIoRoutes()
 		{

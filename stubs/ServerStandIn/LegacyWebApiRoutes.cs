@@ -3,7 +3,8 @@
 // cookie session; a distributed authentication token for the session), RelativityManager (the instance settings
 // as a DataSet) and FileIO (a workspace's bulk-load share: the BCPPath folder of its first SQL server holding
 // one, its space report and whether it can be written). A call without a live session gets the fault the
-// clients log in again on (NeedToReLoginException).
+// clients log in again on (NeedToReLoginException). The RelativityManager and FileIO calls are also answered as the
+// legacy import/export REST services the service proxy calls (relativity-data-transfer-legacy/v1/...).
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -24,6 +25,7 @@ namespace ServerStandIn
 		private const string WebApiPath = "/RelativityWebAPI/";
 		private const string SoapNamespace = "http://tempuri.org/";
 		private const string SessionCookie = "WebApiSession";
+		private const string LegacyKeplerApi = "/relativity.rest/api/relativity-data-transfer-legacy/v1/";
 
 		// Open sessions: cookie value to user name.
 		private readonly ConcurrentDictionary<string, string> webApiSessions = new ConcurrentDictionary<string, string>();
@@ -33,6 +35,29 @@ namespace ServerStandIn
 			this.Map("POST", WebApiPath + "UserManager.asmx", c => this.Soap(c, this.UserManagerCall));
 			this.Map("POST", WebApiPath + "RelativityManager.asmx", c => this.Soap(c, this.RelativityManagerCall));
 			this.Map("POST", WebApiPath + "FileIO.asmx", c => this.Soap(c, this.FileIOCall));
+
+			// The same calls as legacy import/export services behind the REST API (the service proxy's routes).
+			this.Map("POST", LegacyKeplerApi + "relativity/rdc-configuration", c => this.WithData(c, data =>
+				ReplyJson(c, new { Success = true, Value = this.RdcConfiguration(data) })));
+			this.Map("POST", LegacyKeplerApi + "workspaces/{workspaceID}/file-io/bcp-share-path", c => this.WithData(c, data =>
+				ReplyJson(c, this.BcpFolder(int.Parse(RouteValue(c, "workspaceID"))))));
+		}
+
+		private DataSet RdcConfiguration(InstanceData data)
+		{
+			var table = new DataTable("Table");
+			table.Columns.Add("Section");
+			table.Columns.Add("Name");
+			table.Columns.Add("Value");
+			foreach (JObject setting in data.InstanceSettings)
+			{
+				table.Rows.Add((string)setting["Section"], (string)setting["Name"], (string)setting["Value"]);
+			}
+
+			var dataSet = new DataSet("NewDataSet");
+			dataSet.Tables.Add(table);
+			dataSet.AcceptChanges();
+			return dataSet;
 		}
 
 		/// <summary>
@@ -124,18 +149,7 @@ namespace ServerStandIn
 			}
 
 			this.SessionUser(context);
-			var table = new DataTable("Table");
-			table.Columns.Add("Section");
-			table.Columns.Add("Name");
-			table.Columns.Add("Value");
-			foreach (JObject setting in InstanceData.Load(this.DataFolder).InstanceSettings)
-			{
-				table.Rows.Add((string)setting["Section"], (string)setting["Name"], (string)setting["Value"]);
-			}
-
-			var dataSet = new DataSet("NewDataSet");
-			dataSet.Tables.Add(table);
-			dataSet.AcceptChanges();
+			DataSet dataSet = this.RdcConfiguration(InstanceData.Load(this.DataFolder));
 
 			// A DataSet travels as its schema followed by its diffgram.
 			writer.WriteStartElement("RetrieveRdcConfigurationResult", SoapNamespace);

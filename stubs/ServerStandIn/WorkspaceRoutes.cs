@@ -33,13 +33,8 @@ namespace ServerStandIn
 			this.Map("POST", RestApi + "Relativity.Telemetry.Services.Metrics.IMetricsModule/APM%20Manager/LogCountAsync", c => this.RecordMetric(c, "count"));
 			this.Map("POST", RestApi + "Relativity.Telemetry.Services.Metrics.IMetricsModule/APM%20Manager/LogTimerAsync", c => this.RecordMetric(c, "timer"));
 
-			// The per-workspace routes name the workspace in the path: one route for each workspace of instance.json.
-			foreach (JObject workspace in InstanceData.Load(this.DataFolder).Workspaces)
-			{
-				int id = (int)workspace["Case Artifact ID"];
-				this.Map("GET", $"/Relativity.REST/Workspace/{id}/FileShareResourceServers", c => this.WorkspaceServers(c, id, "FileShareResourceServers", s => new JObject { ["Artifact ID"] = s["ArtifactID"], ["Name"] = s["Name"] }));
-				this.Map("GET", $"/Relativity.REST/Workspace/{id}/SqlResourceServers", c => this.WorkspaceServers(c, id, "SqlResourceServers", s => s));
-			}
+			this.Map("GET", "/Relativity.REST/Workspace/{workspaceId}/FileShareResourceServers", c => this.WorkspaceServers(c, "FileShareResourceServers", s => new JObject { ["Artifact ID"] = s["ArtifactID"], ["Name"] = s["Name"] }));
+			this.Map("GET", "/Relativity.REST/Workspace/{workspaceId}/SqlResourceServers", c => this.WorkspaceServers(c, "SqlResourceServers", s => s));
 		}
 
 		private static bool IsFileShare(JObject server)
@@ -70,10 +65,11 @@ namespace ServerStandIn
 			});
 		}
 
-		private void WorkspaceServers(HttpListenerContext context, int workspaceId, string list, Func<JObject, object> shape)
+		private void WorkspaceServers(HttpListenerContext context, string list, Func<JObject, object> shape)
 		{
 			this.WithData(context, data =>
 			{
+				int workspaceId = int.Parse(RouteValue(context, "workspaceId"));
 				JObject workspace = data.Workspaces.FirstOrDefault(x => (int)x["Case Artifact ID"] == workspaceId);
 				if (workspace == null)
 				{

@@ -8,7 +8,6 @@ namespace Relativity.DataTransfer.Legacy.SDK.ImportExport.V1
 	/// <summary>
 	/// The legacy import/export service that downloads a workspace's files, called through the service proxy.
 	/// </summary>
-	[ServiceModule("Legacy Data Transfer Module")]
 	[WebService("Web Distributed Service")]
 	[ServiceAudience(Audience.Private)]
 	[RoutePrefix("workspaces/{workspaceID:int}/web-distributed")]
