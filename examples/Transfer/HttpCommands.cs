@@ -12,16 +12,21 @@ namespace TransferExample
 
 	public static class HttpCommands
 	{
-		private const string Usage = @"usage: Transfer.exe <command> <url> <user> <password> <workspaceId> ...
+		private static bool legacy;
+
+		private const string Usage = @"usage: Transfer.exe <command> [--legacy] <url> <user> <password> <workspaceId> ...
   http-upload <chunkBytes> <file or folder>...          uploads the files (a folder's files, all levels) into the workspace's file share, each under a new GUID
   http-download <targetFolder> <guid>[=<name>]...      downloads the file share's files of those GUIDs into the folder (as <name>, else the GUID)
-  http-check                                           connection check";
+  http-check                                           connection check
+--legacy talks to the legacy WebAPI (FileIO.asmx, the download handler) instead of the REST services";
 
 		/// <summary>
 		/// Runs the command; a failure of the job or the check (e.g. credentials the server refuses) is printed.
 		/// </summary>
 		public static int Run(string[] args)
 		{
+			legacy = args.Length > 1 && args[1] == "--legacy";
+			args = args.Where((x, i) => i != 1 || !legacy).ToArray();
 			try
 			{
 				return args[0] == "http-check" ? Check(args) : Transfer(args);
@@ -46,7 +51,7 @@ namespace TransferExample
 				return 1;
 			}
 
-			var configuration = new HttpClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
+			var configuration = new HttpClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0, UseLegacyWebApi = legacy };
 			if (upload)
 			{
 				configuration.HttpChunkSize = int.Parse(args[5]);
@@ -97,7 +102,7 @@ namespace TransferExample
 
 			using (var plugins = new TransferClientPluginService(new ErrorLog()))
 			{
-				ITransferClient client = FindClient(plugins, args, new HttpClientConfiguration { MaxHttpRetryAttempts = 1 });
+				ITransferClient client = FindClient(plugins, args, new HttpClientConfiguration { MaxHttpRetryAttempts = 1, UseLegacyWebApi = legacy });
 				var diagnostics = new DiagnosticsContext();
 				diagnostics.DiagnosticMessage += (s, e) =>
 				{
@@ -161,10 +166,15 @@ namespace TransferExample
 			public void LogInformation(Exception e, string m, params object[] v) { }
 			public void LogWarning(string m, params object[] v) { }
 			public void LogWarning(Exception e, string m, params object[] v) { }
-			public void LogError(string m, params object[] v) => Console.WriteLine("log: " + m);
-			public void LogError(Exception e, string m, params object[] v) => Console.WriteLine($"log: {m} ({e.GetType().Name}: {e.Message})");
-			public void LogFatal(string m, params object[] v) => Console.WriteLine("log: " + m);
-			public void LogFatal(Exception e, string m, params object[] v) => Console.WriteLine($"log: {m} ({e.GetType().Name}: {e.Message})");
+			public void LogError(string m, params object[] v) => Print(m, null);
+			public void LogError(Exception e, string m, params object[] v) => Print(m, e);
+			public void LogFatal(string m, params object[] v) => Print(m, null);
+			public void LogFatal(Exception e, string m, params object[] v) => Print(m, e);
+
+			private static void Print(string message, Exception e)
+			{
+				Console.WriteLine("log: " + message.Split('\n')[0].TrimEnd() + (e == null ? string.Empty : $" ({e.GetType().Name}: {e.Message})"));
+			}
 		}
 	}
 }

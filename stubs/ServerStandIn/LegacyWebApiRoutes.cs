@@ -161,6 +161,11 @@ namespace ServerStandIn
 		private void FileIOCall(HttpListenerContext context, string method, Dictionary<string, string> parameters, XmlWriter writer)
 		{
 			this.SessionUser(context);
+			if (this.HttpClientFileIOCall(method, parameters, writer))
+			{
+				return;
+			}
+
 			string bcpFolder = this.BcpFolder(int.Parse(parameters["caseContextArtifactID"]));
 			switch (method)
 			{

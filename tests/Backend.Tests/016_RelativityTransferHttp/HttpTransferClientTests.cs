@@ -50,8 +50,10 @@ namespace Backend.Tests.RelativityTransferHttp
 			Directory.Delete(this.root, true);
 		}
 
-		[Fact]
-		public void X6_UploadsAFolderInChunksAndDownloadsItBack()
+		[Theory]
+		[InlineData(false)]
+		[InlineData(true)]
+		public void X6_UploadsAFolderInChunksAndDownloadsItBack(bool legacyWebApi)
 		{
 			var sizes = new Dictionary<string, int> { ["empty.bin"] = 0, ["small.bin"] = 10, ["chunk.bin"] = 1000, [Path.Combine("sub", "large.bin")] = 2500 };
 			var random = new Random(17);
@@ -64,12 +66,12 @@ namespace Backend.Tests.RelativityTransferHttp
 			}
 
 			var names = new Dictionary<string, string>();
-			ITransferResult uploaded = this.Run(true, "Secret1234", sizes.Keys.Select(file =>
+			ITransferResult uploaded = this.Run(true, "Secret1234", legacyWebApi, sizes.Keys.Select(file =>
 			{
 				names[file] = Guid.NewGuid().ToString();
 				return new TransferPath(Path.Combine(this.root, "src", file)) { TargetFileName = names[file] };
 			}));
-			ITransferResult downloaded = this.Run(false, "Secret1234", sizes.Keys.Select(file =>
+			ITransferResult downloaded = this.Run(false, "Secret1234", legacyWebApi, sizes.Keys.Select(file =>
 			{
 				var path = new TransferPath(names[file]) { TargetFileName = Path.GetFileName(file) };
 				path.AddData(HttpTransferPathData.HttpTransferPathDataKey, new HttpTransferPathData { ArtifactId = -1, RemoteGuid = names[file] });
@@ -87,12 +89,16 @@ namespace Backend.Tests.RelativityTransferHttp
 		}
 
 		[Fact]
-		public void X6_AMissingSourceIsRefusedAndBadCredentialsFailTheJob()
+		public void X6_AMissingSourceIsRefusedOrNotFoundAndBadCredentialsFailTheJob()
 		{
-			ArgumentException refused = Assert.Throws<ArgumentException>(() => this.Run(true, "Secret1234", new[] { new TransferPath(Path.Combine(this.root, "missing.bin")) }));
-			AggregateException denied = Assert.Throws<AggregateException>(() => this.Run(true, "wrong", new TransferPath[0]));
+			ArgumentException refused = Assert.Throws<ArgumentException>(() => this.Run(true, "Secret1234", false, new[] { new TransferPath(Path.Combine(this.root, "missing.bin")) }));
+			var unknown = new TransferPath(Guid.NewGuid().ToString());
+			unknown.AddData(HttpTransferPathData.HttpTransferPathDataKey, new HttpTransferPathData { ArtifactId = -1, RemoteGuid = unknown.SourcePath });
+			ITransferResult notFound = this.Run(false, "Secret1234", false, new[] { unknown });
+			AggregateException denied = Assert.Throws<AggregateException>(() => this.Run(true, "wrong", false, new TransferPath[0]));
 
 			Assert.Equal("path", refused.ParamName);
+			Assert.Equal((TransferStatus.Failed, 1), (notFound.Status, notFound.TotalFilesNotFound));
 			Assert.Contains("401", denied.InnerException.Message);
 			Assert.Empty(Directory.GetFiles(this.FileShare));
 		}
@@ -167,11 +173,11 @@ namespace Backend.Tests.RelativityTransferHttp
 		/// <summary>
 		/// A job of the HTTP client for the paths: uploads into the workspace's file share, downloads into "back".
 		/// </summary>
-		private ITransferResult Run(bool upload, string password, IEnumerable<TransferPath> paths)
+		private ITransferResult Run(bool upload, string password, bool legacyWebApi, IEnumerable<TransferPath> paths)
 		{
 			using (var plugins = new TransferClientPluginService(new AssemblyCatalog(typeof(HttpClientConfiguration).Assembly), new ListLog()))
 			{
-				var configuration = new HttpClientConfiguration { HttpChunkSize = 1000, MaxHttpRetryAttempts = 0, MaxJobRetryAttempts = 0 };
+				var configuration = new HttpClientConfiguration { HttpChunkSize = 1000, MaxHttpRetryAttempts = 0, MaxJobRetryAttempts = 0, UseLegacyWebApi = legacyWebApi };
 				ITransferClient client = this.FindClient(plugins, password, configuration);
 				string target = upload ? this.FileShare : Path.Combine(this.root, "back");
 				ITransferRequest request = upload ? TransferRequest.ForUploadJob(target, new TransferContext()) : TransferRequest.ForDownloadJob(target, new TransferContext());
