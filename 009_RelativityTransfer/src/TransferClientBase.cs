@@ -78,14 +78,16 @@ namespace Relativity.Transfer
 			return this.ConnectionCheckAsync(context, CancellationToken.None);
 		}
 
-		public Task<IConnectionCheckResult> ConnectionCheckAsync(DiagnosticsContext context, CancellationToken token)
+		public async Task<IConnectionCheckResult> ConnectionCheckAsync(DiagnosticsContext context, CancellationToken token)
 		{
 			if (context == null)
 			{
 				throw new ArgumentNullException(nameof(context));
 			}
 
-			return this.OnExecConnectionCheckAsync(context, token);
+			// The check works on the workspace the auto-configuration reads (the HTTP check uploads into its file share).
+			await this.AutoConfigAsync(token).ConfigureAwait(false);
+			return await this.OnExecConnectionCheckAsync(context, token).ConfigureAwait(false);
 		}
 
 		public Task<ITransferJob> CreateJobAsync(ITransferRequest request)
@@ -192,7 +194,13 @@ namespace Relativity.Transfer
 			this.disposed = true;
 		}
 
-		protected abstract Task OnAutoConfigAsync(CancellationToken token);
+		/// <summary>
+		/// Configures the client from the workspace just read; a client needing nothing more (HTTP) does not override it.
+		/// </summary>
+		protected virtual Task OnAutoConfigAsync(CancellationToken token)
+		{
+			return Task.CompletedTask;
+		}
 
 		protected abstract Task<ITransferJob> OnCreateJobAsync(ITransferRequest request, CancellationToken token);
 

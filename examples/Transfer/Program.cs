@@ -21,6 +21,7 @@ namespace TransferExample
 				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
 				case "fs-check": return FileShareCommands.Check(args);
 				case "az-upload": case "az-download": case "az-list": case "az-create": return AzureCommands.Run(args);
+				case "http-upload": case "http-download": case "http-check": return HttpCommands.Run(args);
 			}
 
 			if (args.Length < 3 || args[0] != "copy")

@@ -1,3 +1,4 @@
+// The route areas of the stand-in; each area's file registers its own routes.
 namespace ServerStandIn
 {
 	public partial class StandInServer
@@ -11,6 +12,7 @@ namespace ServerStandIn
 			this.MapWorkspaceRoutes();
 			this.MapStagingRoutes();
 			this.MapLegacyWebApiRoutes();
+			this.MapFileIoRoutes();
 		}
 	}
 }
