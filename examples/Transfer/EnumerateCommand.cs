@@ -92,11 +92,11 @@ namespace TransferExample
 			return 0;
 		}
 
-		/// <summary>A node for a local path: a drive, then a directory node for each folder of the path.</summary>
+		/// <summary>A node for a local path: its root, then a directory node for each folder of the path.</summary>
 		private static INode NodeFor(string path)
 		{
 			string root = Path.GetPathRoot(path);
-			INode node = new DriveNode(root, NodeContext.Local);
+			INode node = new DirectoryNode(root, null, DateTime.MinValue);
 			foreach (string name in path.Substring(root.Length).Split(new[] { '/', '\\' }, StringSplitOptions.RemoveEmptyEntries))
 			{
 				node = new DirectoryNode(name, node, DateTime.MinValue);

@@ -21,7 +21,7 @@ namespace Relativity.DataTransfer.Nodes
 		public INode Parent { get; }
 
 		/// <inheritdoc />
-		public virtual NodeContext Context => this.Parent?.Context;
+		public NodeContext Context => this.Parent?.Context ?? NodeContext.Local;
 
 		/// <inheritdoc />
 		public virtual string AbsolutePath
@@ -33,7 +33,7 @@ namespace Relativity.DataTransfer.Nodes
 					return this.Name;
 				}
 
-				// A parent ending with a separator (a drive such as "C:\" or "/") is not given a second one.
+				// A parent ending with a separator (a root such as "C:\" or "/") is not given a second one.
 				return this.Parent.AbsolutePath.TrimEnd(PathConstants.WindowsSingleCharDirectorySeparator, PathConstants.UnixDirectorySeparator[0])
 					+ PathConstants.DirectorySeparatorAsString + this.Name;
 			}
@@ -48,11 +48,6 @@ namespace Relativity.DataTransfer.Nodes
 		public override int GetHashCode()
 		{
 			return this.AbsolutePath?.GetHashCode() ?? 0;
-		}
-
-		public override string ToString()
-		{
-			return this.AbsolutePath;
 		}
 	}
 }

@@ -6,7 +6,7 @@ namespace Relativity.DataTransfer.Nodes
 	public sealed class NodeContext
 	{
 		/// <summary>
-		/// The local file system of this machine.
+		/// The local file system of this machine, the context of every tree the enumeration builds.
 		/// </summary>
 		public static readonly NodeContext Local = new NodeContext();
 	}

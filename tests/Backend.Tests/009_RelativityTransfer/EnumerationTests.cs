@@ -182,7 +182,7 @@ namespace Backend.Tests.RelativityTransfer
 		private static INode NodeFor(string path)
 		{
 			string drive = Path.GetPathRoot(path);
-			INode node = new DriveNode(drive, NodeContext.Local);
+			INode node = new DirectoryNode(drive, null, DateTime.MinValue);
 			foreach (string name in path.Substring(drive.Length).Split(new[] { '/', '\\' }, StringSplitOptions.RemoveEmptyEntries))
 			{
 				node = new DirectoryNode(name, node, DateTime.MinValue);
