@@ -34,6 +34,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 			}
 
 			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
+			try
 			{
 				ITransferClient client = FindClient(plugins, args, null, settings);
 				ISupportCheckResult support = client.SupportCheckAsync().Result;
@@ -64,6 +65,12 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 					return result.Status == TransferStatus.Successful ? 0 : 2;
 				}
 			}
+			catch (AggregateException e) when (e.InnerException is TransferException)
+			{
+				// A workspace that does not exist or a wrong password stops the client's auto-configuration.
+				Console.WriteLine($"error: {e.InnerException.Message}");
+				return 2;
+			}
 		}
 
 		/// <summary>
@@ -81,6 +88,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 			}
 
 			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
+			try
 			{
 				ITransferClient client = FindClient(plugins, args, args.Length > 5 ? Path.GetFullPath(args[5]) : null, settings);
 				ISupportCheckResult support = client.SupportCheckAsync().Result;
@@ -96,6 +104,11 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				IConnectionCheckResult check = client.ConnectionCheckAsync(diagnostics).Result;
 				Console.WriteLine($"connection check: {(check.IsSuccessful ? "passed" : "failed " + check.Message)}");
 				return support.IsSupported && check.IsSuccessful ? 0 : 2;
+			}
+			catch (AggregateException e) when (e.InnerException is TransferException)
+			{
+				Console.WriteLine($"error: {e.InnerException.Message}");
+				return 2;
 			}
 		}
 
