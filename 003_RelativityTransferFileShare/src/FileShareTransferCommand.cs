@@ -23,7 +23,7 @@ namespace Relativity.Transfer.FileShare
 		public FileShareTransferCommand(ITransferLog log, ITransferRequest request, ITransferJobService jobService, IFileSystemService fileSystemService, FileShareClientConfiguration configuration)
 			: base(log, request, jobService, fileSystemService, configuration)
 		{
-			this.configuration = configuration ?? throw new ArgumentNullException(nameof(configuration));
+			this.configuration = configuration;
 			this.statusResolver = new FilesharePathStatusResolver(new PathStatusResolver(configuration));
 		}
 

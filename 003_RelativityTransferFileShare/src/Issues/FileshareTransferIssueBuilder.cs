@@ -23,8 +23,8 @@ namespace Relativity.Transfer.FileShare.Issues
 
 		public FileshareTransferIssueBuilder(IPathStatusChecker pathStatusChecker, IFilesharePathStatusResolver pathStatusResolver)
 		{
-			this.pathStatusChecker = pathStatusChecker ?? throw new ArgumentNullException(nameof(pathStatusChecker));
-			this.pathStatusResolver = pathStatusResolver ?? throw new ArgumentNullException(nameof(pathStatusResolver));
+			this.pathStatusChecker = pathStatusChecker;
+			this.pathStatusResolver = pathStatusResolver;
 		}
 
 		/// <inheritdoc />
@@ -37,12 +37,7 @@ namespace Relativity.Transfer.FileShare.Issues
 		/// <inheritdoc />
 		public IFileshareTransferIssueBuilder CreateFromException(TransferPath path, Exception exception)
 		{
-			if (exception == null)
-			{
-				throw new ArgumentNullException(nameof(exception));
-			}
-
-			this.TransferIssue.Message = path != null ? FileshareErrorHelper.GetErrorMessage(path, exception) : FileshareErrorHelper.GetErrorMessage(exception);
+			this.TransferIssue.Message = FileshareErrorHelper.GetErrorMessage(path, exception);
 			this.TransferIssue.Code = exception.HResult;
 			this.TransferIssue.IsRetryable = this.pathStatusChecker.IsRetrayable(this.pathStatusResolver.Resolve(exception));
 			this.TransferIssue.Path = path;

@@ -14,7 +14,7 @@ namespace Relativity.Transfer.FileShare.Paths
 
 		public FilesharePathStatusResolver(IPathStatusResolver pathStatusResolver)
 		{
-			this.pathStatusResolver = pathStatusResolver ?? throw new ArgumentNullException(nameof(pathStatusResolver));
+			this.pathStatusResolver = pathStatusResolver;
 		}
 
 		/// <inheritdoc />
@@ -24,15 +24,11 @@ namespace Relativity.Transfer.FileShare.Paths
 		}
 
 		/// <summary>
-		/// Order matters: the not-found and long-path exceptions derive from IOException.
+		/// Order matters: the not-found and long-path exceptions derive from IOException. The command handles
+		/// access errors and fatal exceptions itself: none reaches here.
 		/// </summary>
 		private static TransferPathStatus ResolveBasedOnException(Exception exception)
 		{
-			if (exception is UnauthorizedAccessException)
-			{
-				return TransferPathStatus.PermissionsError;
-			}
-
 			if (exception is FileNotFoundException || exception is DirectoryNotFoundException)
 			{
 				return TransferPathStatus.FileNotFound;
@@ -46,11 +42,6 @@ namespace Relativity.Transfer.FileShare.Paths
 
 			// A full disk fails every path that follows.
 			if (exception is IOException && FileshareErrorHelper.IsDiskFull(exception))
-			{
-				return TransferPathStatus.Fatal;
-			}
-
-			if (ExceptionHelper.IsFatalException(exception))
 			{
 				return TransferPathStatus.Fatal;
 			}

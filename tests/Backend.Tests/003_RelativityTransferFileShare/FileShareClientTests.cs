@@ -70,7 +70,9 @@ namespace Backend.Tests.RelativityTransferFileShare
 			Assert.Equal(TransferStatus.Failed, down.Status);
 			Assert.Equal(1, down.TotalFilesNotFound);
 			Assert.Equal(3000000 + 5 + 9, down.TotalTransferredBytes);
-			Assert.EndsWith("missing.txt", Assert.Single(issues).Path.SourcePath);
+			ITransferIssue issue = Assert.Single(issues);
+			Assert.EndsWith("missing.txt", issue.Path.SourcePath);
+			Assert.True(issue.Attributes.HasFlag(IssueAttributes.FileNotFound | IssueAttributes.Error));
 		}
 
 		[Fact]

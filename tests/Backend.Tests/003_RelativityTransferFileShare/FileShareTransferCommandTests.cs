@@ -57,24 +57,6 @@ namespace Backend.Tests.RelativityTransferFileShare
 		}
 
 		[Fact]
-		public void MissingSourceBecomesAPathIssueAndTheOtherPathsAreCopied()
-		{
-			string present = this.Write("present.txt", "here");
-			string missing = Path.Combine(this.root, "src", "missing.txt");
-			var issues = new List<ITransferIssue>();
-
-			ITransferResult result = this.Run(new FileShareClientConfiguration { FileNotFoundErrorsRetry = false, MaxJobRetryAttempts = 0 }, issues, new TransferPath(present), new TransferPath(missing));
-
-			Assert.Equal("here", File.ReadAllText(Path.Combine(this.Target, "present.txt")));
-			Assert.Equal(1, result.TotalTransferredFiles);
-			Assert.Equal(1, result.TotalFilesNotFound);
-			Assert.Equal(TransferStatus.Failed, result.Status);
-			ITransferIssue issue = Assert.Single(issues);
-			Assert.Equal(missing, issue.Path.SourcePath);
-			Assert.True(issue.Attributes.HasFlag(IssueAttributes.FileNotFound | IssueAttributes.Error));
-		}
-
-		[Fact]
 		public void RetryCopiesASourceThatAppearsAfterTheFirstAttempt()
 		{
 			string late = Path.Combine(this.root, "src", "late.txt");
