@@ -25,6 +25,13 @@ namespace TransferExample
 				return 1;
 			}
 
+			// The batches are built under a source folder (BatchingParameters takes no file).
+			if (File.Exists(args[1]))
+			{
+				Console.WriteLine($"{args[1]} is a file: enumerate takes a folder");
+				return 1;
+			}
+
 			int maxFiles = args.Length > 3 ? int.Parse(args[3]) : GlobalSettings.Instance.MaxFilesPerBatch;
 			long maxBytes = args.Length > 4 ? long.Parse(args[4]) : GlobalSettings.Instance.MaxBytesPerBatch;
 			string target = args.Length > 5 ? args[5] : "/target";
