@@ -8,7 +8,8 @@ using Xunit;
 
 namespace Backend.Tests.ConvertToNli
 {
-    /// <summary>ConvertToNli run through its Main, as the README starts it.</summary>
+    /// <summary>ConvertToNli run through its Main, as the README starts it (its console output read: no test runs beside it).</summary>
+    [Collection(Backend.Tests.RelativityTransfer.RunApartCollection.Name)]
     public class ConvertToNliTests : IDisposable
     {
         const string Header = "File_ID,Family_ID,Native_file_name,Doc_title,Email_subject,Compound_path,Export_native_path,Email_date_sent";

@@ -21,7 +21,7 @@ namespace Backend.Tests.RelativityTransfer
 	/// stand-in of stubs/Kernel32). Some tests change GlobalSettings and restore it: the class runs apart from
 	/// all other tests, which read those settings.
 	/// </summary>
-	[Collection("GlobalSettings")]
+	[Collection(RunApartCollection.Name)]
 	public sealed class EnumerationTests : IDisposable
 	{
 		private readonly string root = Path.Combine(Path.GetTempPath(), "enumeration-" + Guid.NewGuid().ToString("N"));
@@ -212,9 +212,10 @@ namespace Backend.Tests.RelativityTransfer
 		}
 	}
 
-	/// <summary>The tests that change GlobalSettings: run apart from all others.</summary>
-	[CollectionDefinition("GlobalSettings", DisableParallelization = true)]
-	public sealed class GlobalSettingsCollection
+	/// <summary>The tests that change process-wide state (GlobalSettings, the console's writer): run apart from all others.</summary>
+	[CollectionDefinition(Name, DisableParallelization = true)]
+	public sealed class RunApartCollection
 	{
+		public const string Name = "Run apart";
 	}
 }
