@@ -25,6 +25,13 @@ namespace TransferExample
 				return 1;
 			}
 
+			// The batches are built under a source folder (BatchingParameters takes no file).
+			if (File.Exists(args[1]))
+			{
+				Console.WriteLine($"{args[1]} is a file: enumerate takes a folder");
+				return 1;
+			}
+
 			int maxFiles = args.Length > 3 ? int.Parse(args[3]) : GlobalSettings.Instance.MaxFilesPerBatch;
 			long maxBytes = args.Length > 4 ? long.Parse(args[4]) : GlobalSettings.Instance.MaxBytesPerBatch;
 			string target = args.Length > 5 ? args[5] : "/target";
@@ -92,11 +99,11 @@ namespace TransferExample
 			return 0;
 		}
 
-		/// <summary>A node for a local path: a drive, then a directory node for each folder of the path.</summary>
+		/// <summary>A node for a local path: its root, then a directory node for each folder of the path.</summary>
 		private static INode NodeFor(string path)
 		{
 			string root = Path.GetPathRoot(path);
-			INode node = new DriveNode(root, NodeContext.Local);
+			INode node = new DirectoryNode(root, null, DateTime.MinValue);
 			foreach (string name in path.Substring(root.Length).Split(new[] { '/', '\\' }, StringSplitOptions.RemoveEmptyEntries))
 			{
 				node = new DirectoryNode(name, node, DateTime.MinValue);
