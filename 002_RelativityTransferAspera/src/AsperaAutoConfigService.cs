@@ -198,11 +198,11 @@ namespace Relativity.Transfer.Aspera
 				// throw fatally, so no credential is ever resolved for the admin workspace.
 				if (configuration.TargetFileShare != null && !string.IsNullOrEmpty(configuration.TargetFileShare.Error))
 				{
-					throw new TransferException(string.Format(CultureInfo.CurrentCulture, AsperaStrings.AsperaInvalidTargetFileShareAdminWorkspaceExceptionMessage, configuration.TargetFileShare.Error), isFatal: true);
+					throw new TransferException(string.Format(CultureInfo.CurrentCulture, AsperaStrings.AsperaInvalidTargetFileShareAdminWorkspaceExceptionMessage, configuration.TargetFileShare.Error), fatal: true);
 				}
 				else
 				{
-					throw new TransferException(AsperaStrings.AsperaTargetFileShareAndTransferCredentialNullAdminWorkspaceExceptionMessage, isFatal: true);
+					throw new TransferException(AsperaStrings.AsperaTargetFileShareAndTransferCredentialNullAdminWorkspaceExceptionMessage, fatal: true);
 				}
 			}
 
@@ -210,15 +210,15 @@ namespace Relativity.Transfer.Aspera
 			var workspace = await this.workspaceService.GetWorkspaceAsync(token).ConfigureAwait(false);
 			if (workspace == null)
 			{
-				throw new TransferException(string.Format(CultureInfo.CurrentCulture, AsperaStrings.AsperaTransferCredentialInvalidWorkspaceExceptionMessage, this.workspaceService.ConnectionInfo.WorkspaceId), isFatal: true);
+				throw new TransferException(string.Format(CultureInfo.CurrentCulture, AsperaStrings.AsperaTransferCredentialInvalidWorkspaceExceptionMessage, this.workspaceService.ConnectionInfo.WorkspaceId), fatal: true);
 			}
 
 			// get the transfer credential based on the file transfer hint
 			Credential transferCredential = null;
 			switch (configuration.FileTransferHint)
 			{
-				case DataTransfer.Core.FileTransferHint.Default:
-					// Only the default file share is consulted for the Default hint; a missing
+				case FileTransferHint.Natives:
+					// Only the default file share is consulted for the Natives hint; a missing
 					// share and a missing credential produce the same error.
 					if (workspace.DefaultFileShare != null && workspace.DefaultFileShare.AsperaCredential != null)
 					{
@@ -233,7 +233,7 @@ namespace Relativity.Transfer.Aspera
 					}
 
 					break;
-				case DataTransfer.Core.FileTransferHint.BulkLoad:
+				case FileTransferHint.BulkLoad:
 					// The primary SQL resource server wins; the distributed server is consulted
 					// only when the primary yields no credential.
 					if (workspace.PrimarySqlResourceServer?.AsperaCredential != null)

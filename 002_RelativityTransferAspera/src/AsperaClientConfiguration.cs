@@ -274,7 +274,7 @@ namespace Relativity.Transfer.Aspera
 		/// <summary>
 		/// Gets or sets the Aspera encryption cipher.
 		/// </summary>
-		[ConfigurationDoc("aspera-encryption-cipher", description: "The cipher used to encrypt all transferred data. Accepted values include: NONE|AES_128|AES_192|AES_256.", defaultValue: DefaultEncryptionCipher, values: "NONE|AES_128|AES_192|AES_256")]
+		[ConfigurationDoc("aspera-encryption-cipher", description: "The cipher used to encrypt all transferred data. Accepted values include: NONE|AES_128|AES_192|AES_256.", defaultValue: DefaultEncryptionCipher, choices: "NONE|AES_128|AES_192|AES_256")]
 		public string EncryptionCipher
 		{
 			get { return this.GetStringValue("aspera-encryption-cipher", DefaultEncryptionCipher); }
@@ -304,7 +304,7 @@ namespace Relativity.Transfer.Aspera
 		/// <summary>
 		/// Gets or sets the overwrite policy for existing files on the target paths (DIFFERENT|ALWAYS|DIFFERENT_AND_OLDER|NEVER|OLDER).
 		/// </summary>
-		[ConfigurationDoc("aspera-overwrite-policy", description: "The policy that determines whether to overwrite files at the target path. " + "The transfer job will fail when this option is disabled and target paths already exist.", defaultValue: DefaultOverwritePolicy, values: "DIFFERENT|ALWAYS|DIFFERENT_AND_OLDER|NEVER|OLDER")]
+		[ConfigurationDoc("aspera-overwrite-policy", description: "The policy that determines whether to overwrite files at the target path. " + "The transfer job will fail when this option is disabled and target paths already exist.", defaultValue: DefaultOverwritePolicy, choices: "DIFFERENT|ALWAYS|DIFFERENT_AND_OLDER|NEVER|OLDER")]
 		public string OverwritePolicy
 		{
 			get { return this.GetStringValue("aspera-overwrite-policy", DefaultOverwritePolicy); }
@@ -334,7 +334,7 @@ namespace Relativity.Transfer.Aspera
 		/// <summary>
 		/// Gets or sets the transfer rate policy (FAIR|FIXED|HIGH|LOW).
 		/// </summary>
-		[ConfigurationDoc("aspera-policy", description: "The default transfer rate and bandwidth policy. " + "Care must be taken when deviating from the default FAIR policy since it can cause significant transfer errors if an overly aggressive setting is used.", defaultValue: DefaultPolicy, values: "FAIR|FIXED|HIGH|LOW")]
+		[ConfigurationDoc("aspera-policy", description: "The default transfer rate and bandwidth policy. " + "Care must be taken when deviating from the default FAIR policy since it can cause significant transfer errors if an overly aggressive setting is used.", defaultValue: DefaultPolicy, choices: "FAIR|FIXED|HIGH|LOW")]
 		public string Policy
 		{
 			get { return this.GetStringValue("aspera-policy", DefaultPolicy); }
@@ -354,7 +354,7 @@ namespace Relativity.Transfer.Aspera
 		/// <summary>
 		/// Gets or sets the policy for resuming transfers (FILE_ATTRIBUTES|FULL_CHECKSUM|OFF|SPARSE_CHECKSUM). FILE_ATTRIBUTES Retry only when the file attributes don't match. FULL_CHECKSUM Retry only when each 10GB segment is complete Retry only when re-transmission checksums don't match source file checksums). SPARSE_CHECKSUM Retry only when around 128 * 10MB chunks are complete Retry only when re-transmission checksums don't match source file checksums. OFF (default) Never retry.
 		/// </summary>
-		[ConfigurationDoc("aspera-resume-check", description: "The resume policy for partially transferred files. " + "When specified, retry attempts can take longer if the dataset includes a large number of small files. " + "Accepted values include: FILE_ATTRIBUTES|FULL_CHECKSUM|OFF|SPARSE_CHECKSUM.", defaultValue: DefaultResumeCheck, values: "FILE_ATTRIBUTES|FULL_CHECKSUM|OFF|SPARSE_CHECKSUM")]
+		[ConfigurationDoc("aspera-resume-check", description: "The resume policy for partially transferred files. " + "When specified, retry attempts can take longer if the dataset includes a large number of small files. " + "Accepted values include: FILE_ATTRIBUTES|FULL_CHECKSUM|OFF|SPARSE_CHECKSUM.", defaultValue: DefaultResumeCheck, choices: "FILE_ATTRIBUTES|FULL_CHECKSUM|OFF|SPARSE_CHECKSUM")]
 		public string ResumeCheck
 		{
 			get { return this.GetStringValue("aspera-resume-check", DefaultResumeCheck); }

@@ -6,7 +6,6 @@ namespace Relativity.Transfer.Aspera
 	using System.Linq;
 	using System.Text;
 	using global::Aspera.Transfer;
-	using Polly;
 	using Relativity.Transfer.Aspera.Resources;
 
 	/// <summary>
