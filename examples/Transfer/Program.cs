@@ -12,6 +12,7 @@ namespace TransferExample
 	{
 		public static int Main(string[] args)
 		{
+			if (args.Length > 0 && args[0] == "aspera-upload") return AsperaCommands.Run(args);
 			if (args.Length < 3 || args[0] != "copy")
 			{
 				Console.WriteLine("usage: Transfer.exe copy <targetFolder> <file>...");

@@ -1,0 +1,174 @@
+namespace Relativity.Transfer.Aspera
+{
+	using System;
+	using System.Linq;
+	using System.Threading;
+	using Relativity.Transfer.Aspera.EventListeners;
+
+	/// <summary>
+	/// The Aspera client's part of a transfer job: it opens a persistent FASP session, adds each path to it and
+	/// waits for the path's file event; at the end it locks the session, waits for its stop and removes it.
+	/// </summary>
+	internal sealed class AsperaTransferCommand : TransferPathCommandBase
+	{
+		private readonly object syncRoot = new object();
+		private readonly AsperaClientConfiguration configuration;
+		private AsperaFaspProxy proxy;
+		private AsperaFaspService faspService;
+		private ListenerHandlerBase[] handlers;
+		private AsperaEventListener[] listeners;
+		private CancellationTokenSource listenerCancellation;
+		private CancellationTokenRegistration cancelRegistration;
+		private Guid sessionId;
+
+		public AsperaTransferCommand(ITransferLog log, ITransferRequest request, ITransferJobService jobService, IFileSystemService fileSystemService, AsperaClientConfiguration configuration)
+			: base(log, request, jobService, fileSystemService, configuration)
+		{
+			this.configuration = configuration ?? throw new ArgumentNullException(nameof(configuration));
+		}
+
+		private ListenerHandlerSession SessionHandler => (ListenerHandlerSession)this.handlers[0];
+
+		private ListenerHandlerTransferEvent TransferHandler => (ListenerHandlerTransferEvent)this.handlers[1];
+
+		private TimeSpan Timeout => TimeSpan.FromSeconds(this.configuration.HttpTimeoutSeconds);
+
+		/// <inheritdoc />
+		protected override void OnPreExecute(CancellationToken token)
+		{
+			this.StartSession(token);
+		}
+
+		/// <inheritdoc />
+		protected override TransferPathResult OnExecute(TransferPath path, CancellationToken token)
+		{
+			// A retry runs without PreExecute, so its first path opens the retry's session.
+			this.StartSession(token);
+			this.TransferHandler.Expect(path);
+			try
+			{
+				this.faspService.AddFile(this.sessionId, path);
+			}
+			catch (TransferException) when (this.SessionHandler.ErrorMessage != null)
+			{
+				this.ThrowSessionError();
+			}
+
+			return this.TransferHandler.WaitPath(path, token);
+		}
+
+		/// <inheritdoc />
+		protected override void OnPostExecute(CancellationToken token)
+		{
+			try
+			{
+				if (this.sessionId == Guid.Empty)
+				{
+					return;
+				}
+
+				if (this.SessionHandler.ErrorMessage == null)
+				{
+					// Locking tells the session that no more paths come: it stops once it has transferred them.
+					this.faspService.LockSession(this.sessionId);
+					this.SessionHandler.WaitStopJob(token, this.Timeout);
+				}
+
+				foreach (AsperaEventListener listener in this.listeners)
+				{
+					listener.StopListening(this.Timeout);
+				}
+
+				if (this.SessionHandler.ErrorMessage != null)
+				{
+					this.ThrowSessionError();
+				}
+			}
+			finally
+			{
+				this.EndSession();
+			}
+		}
+
+		private void StartSession(CancellationToken token)
+		{
+			lock (this.syncRoot)
+			{
+				if (this.sessionId != Guid.Empty)
+				{
+					return;
+				}
+
+				this.proxy = new AsperaFaspProxy(this.Log, this.configuration, this.FileSystemService);
+				this.faspService = new AsperaFaspService(this.Log, this.configuration, this.proxy, this.FileSystemService) { RetryCount = this.JobService.Statistics.RetryAttempt };
+				this.handlers = new[]
+				{
+					ListenerFactory.CreateSessionListener(this.Request, this.JobService, this.Log, this.configuration),
+					ListenerFactory.CreateTransferListener(this.Request, this.JobService, this.Log, this.configuration),
+					ListenerFactory.CreateStatisticsListener(this.Request, this.JobService, this.Log, this.configuration),
+				};
+
+				foreach (ListenerHandlerBase handler in this.handlers)
+				{
+					handler.RegisterIssue = this.RegisterIssue;
+				}
+
+				this.listenerCancellation = new CancellationTokenSource();
+				this.listeners = this.handlers.Select(x => new AsperaEventListener(this.listenerCancellation.Token, x)).ToArray();
+
+				// The session's own listener is given with the job, so it sees the session's first events.
+				Guid id = this.faspService.CreateAsperaJob(this.Request, this.listeners[0]);
+				this.proxy.AddJobListener(id, this.listeners[1]);
+				this.proxy.AddJobListener(id, this.listeners[2]);
+				this.proxy.DebugEnabled(this.configuration.FaspDebugEnabled);
+				this.sessionId = id;
+				this.cancelRegistration = token.Register(() => this.faspService.CancelJob(id, true, this.listeners[0]));
+				this.SessionHandler.WaitStartJob(token, this.Timeout);
+				if (this.SessionHandler.ErrorMessage != null)
+				{
+					this.EndSession();
+					this.ThrowSessionError();
+				}
+			}
+		}
+
+		private void ThrowSessionError()
+		{
+			throw new TransferException(this.SessionHandler.ErrorMessage, this.SessionHandler.GetTransferStatus() == TransferStatus.Fatal);
+		}
+
+		private void EndSession()
+		{
+			lock (this.syncRoot)
+			{
+				if (this.sessionId == Guid.Empty)
+				{
+					return;
+				}
+
+				this.cancelRegistration.Dispose();
+				if (this.faspService.JobExists(this.sessionId))
+				{
+					// A cancel has already removed the session otherwise.
+					this.proxy.RemoveJobListener(this.sessionId, this.listeners[1]);
+					this.proxy.RemoveJobListener(this.sessionId, this.listeners[2]);
+					this.faspService.RemoveJob(this.sessionId, this.listeners[0]);
+				}
+
+				this.listenerCancellation.Cancel();
+				foreach (AsperaEventListener listener in this.listeners)
+				{
+					listener.Dispose();
+				}
+
+				foreach (ListenerHandlerBase handler in this.handlers)
+				{
+					handler.Dispose();
+				}
+
+				this.proxy.Dispose();
+				this.sessionId = Guid.Empty;
+			}
+		}
+	}
+}
