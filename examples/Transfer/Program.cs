@@ -12,7 +12,15 @@ namespace TransferExample
 	{
 		public static int Main(string[] args)
 		{
-			if (args.Length > 0 && args[0] == "aspera-upload") return AsperaCommands.Run(args);
+			switch (args.Length > 0 ? args[0] : null)
+			{
+				case "workspace": case "storage": case "settings": case "lookups": case "login": case "staging": case "apm": case "check":
+					return ServerCommands.Run(args);
+				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
+				case "fs-check": return FileShareCommands.Check(args);
+				case "aspera-upload": return AsperaCommands.Run(args);
+			}
+
 			if (args.Length < 3 || args[0] != "copy")
 			{
 				Console.WriteLine("usage: Transfer.exe copy <targetFolder> <file>...");
