@@ -1,68 +1,100 @@
-// The Aspera client's jobs (part 002): the client is found by the plug-in discovery (part 017) among the
-// transfer assemblies beside this program, configured with explicit Aspera keys (the credential auto-config),
-// then uploads a folder to the Aspera host and, when asked, downloads it back. The FASP engine is the
-// stand-in stubs/AsperaTransfer, whose "remote" host is a folder of this machine named by a file: URL.
+// The Aspera client (part 002) found through the plug-in service (part 017): uploads a folder to the Aspera
+// host and downloads it back. The credential comes from explicit Aspera keys (the auto-config's aspera-host,
+// aspera-account-username and aspera-account-password settings). The FASP engine is the stand-in
+// stubs/AsperaTransfer, whose "remote" host is a folder of this machine named by a file: URL.
 namespace TransferExample
 {
 	using System;
+	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
 	using Relativity.Transfer;
 
 	public static class AsperaCommands
 	{
-		/// <summary>aspera-upload &lt;hostUrl&gt; &lt;user&gt; &lt;password&gt; &lt;remoteFolder&gt; &lt;localFolder&gt; [&lt;downloadFolder&gt;] [&lt;extraFile&gt;...]</summary>
+		private const string Usage = @"usage: Transfer.exe aspera-upload <url> <user> <password> <workspaceId> <remoteFolder> <localFolder> [<downloadFolder> [<remoteName>...]]
+    aspera-host=<file:///folder> aspera-account-username=<name> aspera-account-password=<password> [<setting>=<value>...]
+  uploads the local folder's files into the remote folder, then downloads them (and the named remote files) back";
+
+		/// <summary>
+		/// aspera-upload: a job of the Aspera client from the local folder to the remote folder, then, when a
+		/// download folder is given, one back from the remote folder.
+		/// </summary>
 		public static int Run(string[] args)
 		{
-			if (args.Length < 6)
+			string[] settings = args.Where(x => x.Contains("=")).ToArray();
+			args = args.Where(x => !x.Contains("=")).ToArray();
+			if (args.Length < 7)
 			{
-				Console.WriteLine("usage: Transfer.exe aspera-upload <hostUrl> <user> <password> <remoteFolder> <localFolder> [<downloadFolder>] [<extraFile>...]");
+				Console.WriteLine(Usage);
 				return 1;
 			}
 
-			// No server is asked more than once: its instance settings are optional (a failed look-up leaves the rates as set).
-			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 0 };
-			configuration["aspera-host"] = args[1];
-			configuration["aspera-account-username"] = args[2];
-			configuration["aspera-account-password"] = args[3];
-
-			// The server is not asked for a workspace: the admin workspace needs none, and the explicit keys give the credential.
-			var connectionInfo = new RelativityConnectionInfo(new Uri(Environment.GetEnvironmentVariable("RELATIVITY_URL") ?? "http://localhost:1/"), new BasicAuthenticationCredential("example", "example"), Workspace.AdminWorkspaceId);
-			var log = new NullTransferLog();
-			var plugins = new TransferClientPluginService(log);
-			var found = plugins.Search(connectionInfo, configuration).FirstOrDefault(x => x.Metadata.Client == WellKnownTransferClient.Aspera);
-			if (found == null)
+			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
+			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
+			foreach (string setting in settings)
 			{
-				Console.WriteLine("no Aspera client found beside the program");
-				return 3;
+				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
 			}
 
-			using (ITransferClient client = found.Value)
+			using (var plugins = new TransferClientPluginService(new AsperaLog()))
 			{
-				Console.WriteLine($"client {client.DisplayName} ({found.Metadata.Id}): {found.Metadata.Description}");
-				string remote = args[4];
-				string local = Path.GetFullPath(args[5]);
-				var upload = TransferRequest.ForUploadJob(remote, CreateContext());
-				upload.SubmitApmMetrics = false;
-				var files = Directory.GetFiles(local, "*", SearchOption.AllDirectories).Concat(args.Skip(7).Select(Path.GetFullPath));
-				upload.AddPaths(files.Select(file => new TransferPath(file) { TargetPath = remote.TrimEnd('/') + RelativeFolder(local, file) }).ToList());
+				Lazy<ITransferClient, ITransferClientMetadata> found = plugins.Search(connection, configuration).FirstOrDefault(x => x.Metadata.Client == WellKnownTransferClient.Aspera);
+				if (found == null)
+				{
+					Console.WriteLine("no Aspera client beside the program");
+					return 3;
+				}
 
-				int status = Print("upload", client.TransferAsync(upload).Result);
-				if (args.Length < 7)
+				ITransferClient client = found.Value;
+				Console.WriteLine($"client {found.Metadata.Name} ({found.Metadata.DisplayName}): {found.Metadata.Description}");
+				string remote = args[5].TrimEnd('/');
+				string local = Path.GetFullPath(args[6]);
+				List<TransferPath> uploaded = new List<TransferPath>();
+				int status = Run(client, TransferRequest.ForUploadJob(remote), Directory.GetFiles(local, "*", SearchOption.AllDirectories).Select(file => new TransferPath(file) { TargetPath = remote + RelativeFolder(local, file) }), uploaded);
+				if (args.Length < 8)
 				{
 					return status;
 				}
 
-				var download = TransferRequest.ForDownloadJob(Path.GetFullPath(args[6]), CreateContext());
-				download.SubmitApmMetrics = false;
-				download.AddPaths(upload.Paths.Where(x => File.Exists(x.SourcePath)).Select(x => new TransferPath
-				{
-					Direction = TransferDirection.Download,
-					SourcePath = x.TargetPath + "/" + Path.GetFileName(x.SourcePath),
-					TargetPath = Path.GetFullPath(args[6]) + RelativeFolder(local, x.SourcePath),
-				}).ToList());
+				string back = Path.GetFullPath(args[7]);
+				IEnumerable<TransferPath> downloads = uploaded.Select(x => new TransferPath { Direction = TransferDirection.Download, SourcePath = x.TargetPath + "/" + Path.GetFileName(x.SourcePath), TargetPath = back + RelativeFolder(local, x.SourcePath) })
+					.Concat(args.Skip(8).Select(name => new TransferPath { Direction = TransferDirection.Download, SourcePath = remote + "/" + name.TrimStart('/'), TargetPath = back }));
+				return Math.Max(status, Run(client, TransferRequest.ForDownloadJob(back), downloads, new List<TransferPath>()));
+			}
+		}
 
-				return Math.Max(status, Print("download", client.TransferAsync(download).Result));
+		private static int Run(ITransferClient client, ITransferRequest request, IEnumerable<TransferPath> paths, List<TransferPath> added)
+		{
+			request.SubmitApmMetrics = false;
+			request.Context = new TransferContext();
+			request.Context.TransferPathProgress += (s, e) =>
+			{
+				if (e.Result.Status != TransferPathStatus.Transferring)
+				{
+					Console.WriteLine($"  {e.Result.Status}: {e.Result.Path.SourcePath} ({e.Result.BytesTransferred} bytes)");
+				}
+			};
+			request.Context.TransferPathIssue += (s, e) => Console.WriteLine($"  issue {e.Issue.Code} ({e.Issue.Attributes}): {e.Issue.Path?.SourcePath}: {e.Issue.Message}");
+			Console.WriteLine($"{request.Direction} {request.TargetPath}");
+			using (ITransferJob job = client.CreateJobAsync(request).Result)
+			{
+				foreach (TransferPath path in paths)
+				{
+					try
+					{
+						job.AddPath(path);
+						added.Add(path);
+					}
+					catch (ArgumentException e)
+					{
+						Console.WriteLine($"refused {path.SourcePath}: {e.Message}");
+					}
+				}
+
+				ITransferResult result = job.CompleteAsync().Result;
+				Console.WriteLine($"status {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.TotalFilesNotFound} not found, {result.Issues.Count} issues");
+				return result.Status == TransferStatus.Successful ? 0 : 2;
 			}
 		}
 
@@ -73,24 +105,25 @@ namespace TransferExample
 			return folder.StartsWith(local, StringComparison.Ordinal) ? folder.Substring(local.Length).Replace('\\', '/') : string.Empty;
 		}
 
-		private static TransferContext CreateContext()
+		/// <summary>The client's log: prints its warnings and errors.</summary>
+		private sealed class AsperaLog : ITransferLog
 		{
-			var context = new TransferContext();
-			context.TransferPathProgress += (s, e) =>
-			{
-				if (e.Result.Status != TransferPathStatus.Transferring)
-				{
-					Console.WriteLine($"  {e.Result.Status}: {e.Result.Path.SourcePath} ({e.Result.BytesTransferred} bytes)");
-				}
-			};
-			context.TransferPathIssue += (s, e) => Console.WriteLine($"  issue {e.Issue.Code} [{e.Issue.Attributes}]: {e.Issue.Path?.SourcePath}: {e.Issue.Message}");
-			return context;
-		}
+			public bool IsEnabled { get; set; } = true;
+			public void Dispose() { }
+			public void LogVerbose(string m, params object[] v) { }
+			public void LogVerbose(Exception e, string m, params object[] v) { }
+			public void LogDebug(string m, params object[] v) { }
+			public void LogDebug(Exception e, string m, params object[] v) { }
+			public void LogInformation(string m, params object[] v) { }
+			public void LogInformation(Exception e, string m, params object[] v) { }
+			public void LogWarning(string m, params object[] v) => Print(m, null);
+			public void LogWarning(Exception e, string m, params object[] v) => Print(m, e);
+			public void LogError(string m, params object[] v) => Print(m, null);
+			public void LogError(Exception e, string m, params object[] v) => Print(m, e);
+			public void LogFatal(string m, params object[] v) => Print(m, null);
+			public void LogFatal(Exception e, string m, params object[] v) => Print(m, e);
 
-		private static int Print(string name, ITransferResult result)
-		{
-			Console.WriteLine($"{name} {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.TotalFilesNotFound} not found, {result.Issues.Count} issues");
-			return result.Status == TransferStatus.Successful ? 0 : 2;
+			private static void Print(string message, Exception e) => Console.WriteLine($"log: {message} {e?.Message}");
 		}
 	}
 }
