@@ -1,6 +1,6 @@
 // Stand-in for the FASP transfer SDK's sessions (Aspera.Transfer, not served): one job order carried
 // out by copying files between folders of this machine, raising the SDK's events as it goes. The error
-// codes are the engine's (4 no such file, 5 no permissions, 6 not a directory, 14 connection,
+// codes are the engine's (1 generic, 4 no such file, 5 no permissions, 6 not a directory, 14 connection,
 // 19 authentication, 28 user cancel, 35 disk read, 36 disk write).
 namespace Aspera.Transfer
 {
@@ -15,6 +15,7 @@ namespace Aspera.Transfer
 
 	internal class FaspSession
 	{
+		private const int GenericFaspProtocolError = 1;
 		private const int NoSuchFileError = 4;
 		private const int NoPermissionsError = 5;
 		private const int NotDirectoryError = 6;
@@ -179,6 +180,10 @@ namespace Aspera.Transfer
 			{
 				this.End();
 			}
+			catch (Exception e)
+			{
+				this.Fail(GenericFaspProtocolError, e.Message);
+			}
 		}
 
 		private void Copy(string source, string target)
@@ -199,15 +204,10 @@ namespace Aspera.Transfer
 			}
 
 			string directory = Path.GetDirectoryName(targetPath);
-			if (!Directory.Exists(directory))
+			if (!Directory.Exists(directory) && !this.order.Parameters.createDirs)
 			{
-				if (!this.order.Parameters.createDirs)
-				{
-					this.FileFailed(file, NotDirectoryError, $"The target folder does not exist: {directory}");
-					return;
-				}
-
-				Directory.CreateDirectory(directory);
+				this.FileFailed(file, NotDirectoryError, $"The target folder does not exist: {directory}");
+				return;
 			}
 
 			if (File.Exists(targetPath) && !this.Overwrite(sourcePath, targetPath))
@@ -227,6 +227,7 @@ namespace Aspera.Transfer
 			this.Raise(TransferEvent.Destination, file);
 			try
 			{
+				Directory.CreateDirectory(directory);
 				using (FileStream input = new FileStream(sourcePath, FileMode.Open, FileAccess.Read, FileShare.Read))
 				using (FileStream output = new FileStream(targetPath, FileMode.Create, FileAccess.Write))
 				{
