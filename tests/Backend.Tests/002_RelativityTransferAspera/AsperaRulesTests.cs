@@ -116,6 +116,15 @@ namespace Backend.Tests.RelativityTransferAspera
 		}
 
 		[Fact]
+		public void PathValidationRefusesTheEnginesWorkingFiles()
+		{
+			IPathValidationProvider provider = new AsperaPathValidationFactory(new ListLog(), new ClientConfiguration()).CreatePathValidationProvider();
+			Assert.Equal(PathValidationStatus.WrongFileType, provider.Validate(new TransferPath("/data/report.pdf.partial") { TargetPath = "/upload" }).Status);
+			Assert.Equal(PathValidationStatus.WrongFileType, provider.Validate(new TransferPath("/data/report.ASPX") { TargetPath = "/upload" }).Status);
+			Assert.True(provider.Validate(new TransferPath("/data/report.pdf") { TargetPath = "/upload" }).IsOk);
+		}
+
+		[Fact]
 		public void ConfBuilderWritesTheThreadCountsAndTheResumeSuffix()
 		{
 			string root = Path.Combine(Path.GetTempPath(), "i18-conf-" + Guid.NewGuid().ToString("N"));
