@@ -117,13 +117,34 @@ namespace Relativity.Transfer.Aspera
 				this.listeners = this.handlers.Select(x => new AsperaEventListener(this.listenerCancellation.Token, x)).ToArray();
 
 				// The session's own listener is given with the job, so it sees the session's first events.
-				Guid id = this.faspService.CreateAsperaJob(this.Request, this.listeners[0]);
+				Guid id;
+				try
+				{
+					id = this.faspService.CreateAsperaJob(this.Request, this.listeners[0]);
+				}
+				catch (Exception)
+				{
+					// No session to end: only the listeners' loops and the proxy are let go.
+					this.listenerCancellation.Cancel();
+					this.proxy.Dispose();
+					throw;
+				}
+
 				this.proxy.AddJobListener(id, this.listeners[1]);
 				this.proxy.AddJobListener(id, this.listeners[2]);
 				this.proxy.DebugEnabled(this.configuration.FaspDebugEnabled);
 				this.sessionId = id;
 				this.cancelRegistration = token.Register(() => this.faspService.CancelJob(id, true, this.listeners[0]));
-				this.SessionHandler.WaitStartJob(token, this.Timeout);
+				try
+				{
+					this.SessionHandler.WaitStartJob(token, this.Timeout);
+				}
+				catch (Exception)
+				{
+					this.EndSession();
+					throw;
+				}
+
 				if (this.SessionHandler.ErrorMessage != null)
 				{
 					this.EndSession();
