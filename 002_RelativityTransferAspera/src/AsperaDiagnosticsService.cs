@@ -462,7 +462,7 @@ namespace Relativity.Transfer.Aspera
 				// its own failures into -1, so those are retried too. There are 2 retries with
 				// waits of 2^1 = 2 and 2^2 = 4 seconds, so up to three runs and about 6 seconds of
 				// waiting in addition to the process timeouts.
-				Policy<int> policy = Policy.HandleResult<int>(x => x != SuccessfulExitCode)
+				AsyncPolicy<int> policy = Policy.HandleResult<int>(x => x != SuccessfulExitCode)
 					.Or<Exception>()
 					.WaitAndRetryAsync(
 						2,

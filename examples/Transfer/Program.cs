@@ -22,6 +22,7 @@ namespace TransferExample
 				case "fs-check": return FileShareCommands.Check(args);
 				case "az-upload": case "az-download": case "az-list": case "az-create": return AzureCommands.Run(args);
 				case "http-upload": case "http-download": case "http-check": return HttpCommands.Run(args);
+				case "aspera-upload": return AsperaCommands.Run(args);
 			}
 
 			if (args.Length < 3 || args[0] != "copy")

@@ -1,0 +1,129 @@
+// The Aspera client (part 002) found through the plug-in service (part 017): uploads a folder to the Aspera
+// host and downloads it back. The credential comes from explicit Aspera keys (the auto-config's aspera-host,
+// aspera-account-username and aspera-account-password settings). The FASP engine is the stand-in
+// stubs/AsperaTransfer, whose "remote" host is a folder of this machine named by a file: URL.
+namespace TransferExample
+{
+	using System;
+	using System.Collections.Generic;
+	using System.IO;
+	using System.Linq;
+	using Relativity.Transfer;
+
+	public static class AsperaCommands
+	{
+		private const string Usage = @"usage: Transfer.exe aspera-upload <url> <user> <password> <workspaceId> <remoteFolder> <localFolder> [<downloadFolder> [<remoteName>...]]
+    aspera-host=<file:///folder> aspera-account-username=<name> aspera-account-password=<password> [<setting>=<value>...]
+  uploads the local folder's files into the remote folder, then downloads them (and the named remote files) back";
+
+		/// <summary>
+		/// aspera-upload: a job of the Aspera client from the local folder to the remote folder, then, when a
+		/// download folder is given, one back from the remote folder.
+		/// </summary>
+		public static int Run(string[] args)
+		{
+			string[] settings = args.Where(x => x.Contains("=")).ToArray();
+			args = args.Where(x => !x.Contains("=")).ToArray();
+			if (args.Length < 7)
+			{
+				Console.WriteLine(Usage);
+				return 1;
+			}
+
+			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
+			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
+			foreach (string setting in settings)
+			{
+				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
+			}
+
+			using (var plugins = new TransferClientPluginService(new AsperaLog()))
+			{
+				Lazy<ITransferClient, ITransferClientMetadata> found = plugins.Search(connection, configuration).FirstOrDefault(x => x.Metadata.Client == WellKnownTransferClient.Aspera);
+				if (found == null)
+				{
+					Console.WriteLine("no Aspera client beside the program");
+					return 3;
+				}
+
+				ITransferClient client = found.Value;
+				Console.WriteLine($"client {found.Metadata.Name} ({found.Metadata.DisplayName}): {found.Metadata.Description}");
+				string remote = args[5].TrimEnd('/');
+				string local = Path.GetFullPath(args[6]);
+				List<TransferPath> uploaded = new List<TransferPath>();
+				int status = Run(client, TransferRequest.ForUploadJob(remote), Directory.GetFiles(local, "*", SearchOption.AllDirectories).Select(file => new TransferPath(file) { TargetPath = remote + RelativeFolder(local, file) }), uploaded);
+				if (args.Length < 8)
+				{
+					return status;
+				}
+
+				string back = Path.GetFullPath(args[7]);
+				IEnumerable<TransferPath> downloads = uploaded.Select(x => new TransferPath { Direction = TransferDirection.Download, SourcePath = x.TargetPath + "/" + Path.GetFileName(x.SourcePath), TargetPath = back + RelativeFolder(local, x.SourcePath) })
+					.Concat(args.Skip(8).Select(name => new TransferPath { Direction = TransferDirection.Download, SourcePath = remote + "/" + name.TrimStart('/'), TargetPath = back }));
+				return Math.Max(status, Run(client, TransferRequest.ForDownloadJob(back), downloads, new List<TransferPath>()));
+			}
+		}
+
+		private static int Run(ITransferClient client, ITransferRequest request, IEnumerable<TransferPath> paths, List<TransferPath> added)
+		{
+			request.SubmitApmMetrics = false;
+			request.Context = new TransferContext();
+			request.Context.TransferPathProgress += (s, e) =>
+			{
+				if (e.Result.Status != TransferPathStatus.Transferring)
+				{
+					Console.WriteLine($"  {e.Result.Status}: {e.Result.Path.SourcePath} ({e.Result.BytesTransferred} bytes)");
+				}
+			};
+			request.Context.TransferPathIssue += (s, e) => Console.WriteLine($"  issue {e.Issue.Code} ({e.Issue.Attributes}): {e.Issue.Path?.SourcePath}: {e.Issue.Message}");
+			Console.WriteLine($"{request.Direction} {request.TargetPath}");
+			using (ITransferJob job = client.CreateJobAsync(request).Result)
+			{
+				foreach (TransferPath path in paths)
+				{
+					try
+					{
+						job.AddPath(path);
+						added.Add(path);
+					}
+					catch (ArgumentException e)
+					{
+						Console.WriteLine($"refused {path.SourcePath}: {e.Message}");
+					}
+				}
+
+				ITransferResult result = job.CompleteAsync().Result;
+				Console.WriteLine($"status {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.TotalFilesNotFound} not found, {result.Issues.Count} issues");
+				return result.Status == TransferStatus.Successful ? 0 : 2;
+			}
+		}
+
+		/// <summary>The file's folder below the local folder, with forward slashes ("" at the top).</summary>
+		private static string RelativeFolder(string local, string file)
+		{
+			string folder = Path.GetDirectoryName(file);
+			return folder.StartsWith(local, StringComparison.Ordinal) ? folder.Substring(local.Length).Replace('\\', '/') : string.Empty;
+		}
+
+		/// <summary>The client's log: prints its warnings and errors.</summary>
+		private sealed class AsperaLog : ITransferLog
+		{
+			public bool IsEnabled { get; set; } = true;
+			public void Dispose() { }
+			public void LogVerbose(string m, params object[] v) { }
+			public void LogVerbose(Exception e, string m, params object[] v) { }
+			public void LogDebug(string m, params object[] v) { }
+			public void LogDebug(Exception e, string m, params object[] v) { }
+			public void LogInformation(string m, params object[] v) { }
+			public void LogInformation(Exception e, string m, params object[] v) { }
+			public void LogWarning(string m, params object[] v) => Print(m, null);
+			public void LogWarning(Exception e, string m, params object[] v) => Print(m, e);
+			public void LogError(string m, params object[] v) => Print(m, null);
+			public void LogError(Exception e, string m, params object[] v) => Print(m, e);
+			public void LogFatal(string m, params object[] v) => Print(m, null);
+			public void LogFatal(Exception e, string m, params object[] v) => Print(m, e);
+
+			private static void Print(string message, Exception e) => Console.WriteLine($"log: {message} {e?.Message}");
+		}
+	}
+}
