@@ -10,7 +10,6 @@ namespace TransferExample
 	using Microsoft.Azure.Storage;
 	using Microsoft.Azure.Storage.Blob;
 	using Relativity.Transfer;
-	using Relativity.Transfer.AzureBlob;
 
 	public static class AzureCommands
 	{
@@ -21,6 +20,20 @@ namespace TransferExample
        Transfer.exe az-create <connectionString> <container>                   creates the container (the client does not)";
 
 		public static int Run(string[] args)
+		{
+			try
+			{
+				return Command(args);
+			}
+			catch (StorageException e)
+			{
+				// The example's own calls to the storage (creating, listing), e.g. a container that does not exist.
+				Console.WriteLine($"storage: {e.Message}");
+				return 2;
+			}
+		}
+
+		private static int Command(string[] args)
 		{
 			if (args.Length < (args[0] == "az-list" || args[0] == "az-create" ? 3 : 9))
 			{
@@ -44,7 +57,7 @@ namespace TransferExample
 				return 0;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
+			using (var plugins = new TransferClientPluginService(new FileShareCommands.ConsoleLog()))
 			{
 				var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
 				var configuration = new ClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
@@ -109,34 +122,6 @@ namespace TransferExample
 			return storage.StartsWith("http", StringComparison.OrdinalIgnoreCase)
 				? new CloudBlobContainer(new Uri(storage))
 				: CloudStorageAccount.Parse(storage).CreateCloudBlobClient().GetContainerReference(container);
-		}
-
-		/// <summary>The client's log: prints warnings, errors and the report the job writes when it ends.</summary>
-		private sealed class ConsoleLog : ITransferLog
-		{
-			public bool IsEnabled { get; set; } = true;
-			public void Dispose() { }
-			public void LogVerbose(string m, params object[] v) { }
-			public void LogVerbose(Exception e, string m, params object[] v) { }
-			public void LogDebug(string m, params object[] v) { }
-			public void LogDebug(Exception e, string m, params object[] v) { }
-			public void LogInformation(string m, params object[] v) => Print(m, false);
-			public void LogInformation(Exception e, string m, params object[] v) => Print(m, false);
-			public void LogWarning(string m, params object[] v) => Print(m, true);
-			public void LogWarning(Exception e, string m, params object[] v) => Print(m, true);
-			public void LogError(string m, params object[] v) => Print(m, true);
-			public void LogError(Exception e, string m, params object[] v) => Print(m, true);
-			public void LogFatal(string m, params object[] v) => Print(m, true);
-			public void LogFatal(Exception e, string m, params object[] v) => Print(m, true);
-
-			private static void Print(string message, bool always)
-			{
-				if (always || message.StartsWith("Transfer Report", StringComparison.Ordinal))
-				{
-					int end = message.IndexOf(" [Job", StringComparison.Ordinal);
-					Console.WriteLine(end > 0 ? message.Substring(0, end) : "log: " + message);
-				}
-			}
 		}
 	}
 }

@@ -124,7 +124,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 		}
 
 		/// <summary>The client's log: prints warnings, errors and the report the job writes when it ends.</summary>
-		private sealed class ConsoleLog : ITransferLog
+		internal sealed class ConsoleLog : ITransferLog
 		{
 			public bool IsEnabled { get; set; } = true;
 			public void Dispose() { }

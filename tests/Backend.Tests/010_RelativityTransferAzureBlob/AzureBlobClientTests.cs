@@ -6,7 +6,6 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	using System.Net;
 	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
-	using Microsoft.Azure.Storage;
 	using Microsoft.Azure.Storage.Blob;
 	using Relativity.Transfer;
 	using ServerStandIn;
@@ -20,7 +19,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	{
 		private const int WorkspaceId = 1017;
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
-		private readonly CloudBlobContainer container = CloudStorageAccount.Parse(AzureJob.Azurite).CreateCloudBlobClient().GetContainerReference("t" + Guid.NewGuid().ToString("N"));
+		private readonly CloudBlobContainer container = AzureJob.CreateContainer();
 		private readonly StandInServer server;
 		private readonly TransferClientPluginService plugins = new TransferClientPluginService(new ListLog());
 
@@ -36,7 +35,6 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 			listener.Stop();
 			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
 			this.server.Start();
-			this.container.Create();
 		}
 
 		public void Dispose()

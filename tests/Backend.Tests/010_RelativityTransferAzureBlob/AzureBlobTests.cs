@@ -5,7 +5,6 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	using System.IO;
 	using System.Linq;
 	using System.Threading;
-	using Microsoft.Azure.Storage;
 	using Microsoft.Azure.Storage.Blob;
 	using Relativity.Transfer;
 	using Relativity.Transfer.AzureBlob;
@@ -16,12 +15,11 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	public class AzureBlobTests : IDisposable
 	{
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
-		private readonly CloudBlobContainer container = CloudStorageAccount.Parse(AzureJob.Azurite).CreateCloudBlobClient().GetContainerReference("t" + Guid.NewGuid().ToString("N"));
+		private readonly CloudBlobContainer container = AzureJob.CreateContainer();
 
 		public AzureBlobTests()
 		{
 			Directory.CreateDirectory(this.root);
-			this.container.Create();
 		}
 
 		public void Dispose()
