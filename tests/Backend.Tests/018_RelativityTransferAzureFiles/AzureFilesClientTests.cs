@@ -14,7 +14,8 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 	/// <summary>
 	/// Job X10 as far as it runs here (no Azure Files emulator): the client found through the plug-in service builds
-	/// its job for a workspace of the server's stand-in, and the job's command checks its settings before any file.
+	/// its job for a workspace of the server's stand-in, maps the UNC target onto the share, and the job's command checks
+	/// its settings before any file.
 	/// </summary>
 	public sealed class AzureFilesClientTests : IDisposable
 	{
@@ -53,8 +54,11 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 			using (ITransferJob job = found.Value.CreateJobAsync(request).Result)
 			{
-				var e = Assert.Throws<TransferException>(() => job.AddPath(new TransferPath(Path.Combine(this.root, "instance.json"))));
+				var path = new TransferPath(Path.Combine(this.root, "instance.json"));
+				var e = Assert.Throws<TransferException>(() => job.AddPath(path));
 				Assert.Equal(AzureFilesStrings.AzureFileShareNameNotProvidedErrorMessage, e.Message);
+				// The job mapped the UNC target under the workspace's file share before handing the path on.
+				Assert.Equal("/Files/EDDS1018", path.TargetPath);
 			}
 
 			Assert.Equal("Azure Files", found.Metadata.DisplayName);
