@@ -3,8 +3,6 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	using System;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
 	using Microsoft.Azure.Storage.Blob;
 	using Relativity.Transfer;
@@ -25,16 +23,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 
 		public AzureBlobClientTests()
 		{
-			Directory.CreateDirectory(Path.Combine(this.root, "data"));
-			File.WriteAllText(
-				Path.Combine(this.root, "data", "instance.json"),
-				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {WorkspaceId}, \"Name\": \"Azure\", \"Default File Location\": \"\\\\\\\\files\\\\share\\\\Azure\" }} ] }}");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
-			this.server.Start();
+			this.server = AzureJob.StartStandIn(Path.Combine(this.root, "data"), WorkspaceId, "Azure", @"\\files\share\Azure");
 		}
 
 		public void Dispose()

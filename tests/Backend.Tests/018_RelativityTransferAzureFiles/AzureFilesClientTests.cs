@@ -3,9 +3,8 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	using System;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
+	using Backend.Tests.RelativityTransferAzureBlob;
 	using Relativity.Transfer;
 	using Relativity.Transfer.AzureFiles;
 	using Relativity.Transfer.AzureFiles.Resources;
@@ -25,14 +24,7 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 		public AzureFilesClientTests()
 		{
-			Directory.CreateDirectory(this.root);
-			File.WriteAllText(Path.Combine(this.root, "instance.json"), "{ \"Users\": [ { \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" } ], \"Workspaces\": [ { \"Case Artifact ID\": 1018, \"Name\": \"Files\", \"Default File Location\": \"\\\\\\\\files\\\\share\\\\Files\" } ] }");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, this.root);
-			this.server.Start();
+			this.server = AzureJob.StartStandIn(this.root, 1018, "Files", @"\\files\share\Files");
 		}
 
 		public void Dispose()
