@@ -3,10 +3,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	using System;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
-	using Microsoft.Azure.Storage;
 	using Microsoft.Azure.Storage.Blob;
 	using Relativity.Transfer;
 	using ServerStandIn;
@@ -20,23 +17,13 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	{
 		private const int WorkspaceId = 1017;
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
-		private readonly CloudBlobContainer container = CloudStorageAccount.Parse(AzureJob.Azurite).CreateCloudBlobClient().GetContainerReference("t" + Guid.NewGuid().ToString("N"));
+		private readonly CloudBlobContainer container = AzureJob.CreateContainer();
 		private readonly StandInServer server;
 		private readonly TransferClientPluginService plugins = new TransferClientPluginService(new ListLog());
 
 		public AzureBlobClientTests()
 		{
-			Directory.CreateDirectory(Path.Combine(this.root, "data"));
-			File.WriteAllText(
-				Path.Combine(this.root, "data", "instance.json"),
-				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {WorkspaceId}, \"Name\": \"Azure\", \"Default File Location\": \"\\\\\\\\files\\\\share\\\\Azure\" }} ] }}");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
-			this.server.Start();
-			this.container.Create();
+			this.server = AzureJob.StartStandIn(Path.Combine(this.root, "data"), WorkspaceId, "Azure", @"\\files\share\Azure");
 		}
 
 		public void Dispose()

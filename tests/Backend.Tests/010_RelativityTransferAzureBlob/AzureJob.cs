@@ -1,9 +1,17 @@
 namespace Backend.Tests.RelativityTransferAzureBlob
 {
 	using System;
+	using System.IO;
+	using System.Net;
+	using System.Net.Http;
+	using System.Net.Sockets;
 	using System.Threading;
 	using Backend.Tests.RelativityTransfer;
+	using Microsoft.Azure.Storage;
+	using Microsoft.Azure.Storage.Blob;
+	using Microsoft.Azure.Storage.RetryPolicies;
 	using Relativity.Transfer;
+	using ServerStandIn;
 	using TransferExample;
 
 	/// <summary>Runs a request through a job built as the Azure clients build theirs: the engine job around the client's command.</summary>
@@ -11,6 +19,38 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	{
 		/// <summary>azurite's default account, at 127.0.0.1:10000 (the test run starts it).</summary>
 		public const string Azurite = "UseDevelopmentStorage=true";
+
+		/// <summary>A new container in azurite; when nothing answers there, fails at once (no retries) saying so.</summary>
+		public static CloudBlobContainer CreateContainer()
+		{
+			CloudBlobContainer container = CloudStorageAccount.Parse(Azurite).CreateCloudBlobClient().GetContainerReference("t" + Guid.NewGuid().ToString("N"));
+			try
+			{
+				container.Create(new BlobRequestOptions { RetryPolicy = new NoRetry() });
+			}
+			catch (StorageException e) when (e.InnerException is HttpRequestException)
+			{
+				throw new InvalidOperationException("azurite does not answer on 127.0.0.1:10000: start it as README.md says (.ci/run starts it).", e);
+			}
+
+			return container;
+		}
+
+		/// <summary>The server's stand-in on a free localhost port, over a data folder naming user jsmith and one workspace whose default file location is a UNC path.</summary>
+		public static StandInServer StartStandIn(string dataFolder, int workspaceId, string name, string defaultFileLocation)
+		{
+			Directory.CreateDirectory(dataFolder);
+			File.WriteAllText(
+				Path.Combine(dataFolder, "instance.json"),
+				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {workspaceId}, \"Name\": \"{name}\", \"Default File Location\": \"{defaultFileLocation.Replace("\\", "\\\\")}\" }} ] }}");
+			var listener = new TcpListener(IPAddress.Loopback, 0);
+			listener.Start();
+			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+			listener.Stop();
+			var server = new StandInServer(port, dataFolder);
+			server.Start();
+			return server;
+		}
 
 		public static ITransferResult Run(TransferRequest request, ClientConfiguration configuration, Func<ITransferLog, ITransferJobService, ITransferPathCommand> command)
 		{

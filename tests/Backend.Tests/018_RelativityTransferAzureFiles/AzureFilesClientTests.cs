@@ -3,9 +3,8 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	using System;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
+	using Backend.Tests.RelativityTransferAzureBlob;
 	using Relativity.Transfer;
 	using Relativity.Transfer.AzureFiles;
 	using Relativity.Transfer.AzureFiles.Resources;
@@ -14,7 +13,8 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 	/// <summary>
 	/// Job X10 as far as it runs here (no Azure Files emulator): the client found through the plug-in service builds
-	/// its job for a workspace of the server's stand-in, and the job's command checks its settings before any file.
+	/// its job for a workspace of the server's stand-in, maps the UNC target onto the share, and the job's command checks
+	/// its settings before any file.
 	/// </summary>
 	public sealed class AzureFilesClientTests : IDisposable
 	{
@@ -24,14 +24,7 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 		public AzureFilesClientTests()
 		{
-			Directory.CreateDirectory(this.root);
-			File.WriteAllText(Path.Combine(this.root, "instance.json"), "{ \"Users\": [ { \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" } ], \"Workspaces\": [ { \"Case Artifact ID\": 1018, \"Name\": \"Files\", \"Default File Location\": \"\\\\\\\\files\\\\share\\\\Files\" } ] }");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, this.root);
-			this.server.Start();
+			this.server = AzureJob.StartStandIn(this.root, 1018, "Files", @"\\files\share\Files");
 		}
 
 		public void Dispose()
@@ -53,8 +46,11 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 			using (ITransferJob job = found.Value.CreateJobAsync(request).Result)
 			{
-				var e = Assert.Throws<TransferException>(() => job.AddPath(new TransferPath(Path.Combine(this.root, "instance.json"))));
+				var path = new TransferPath(Path.Combine(this.root, "instance.json"));
+				var e = Assert.Throws<TransferException>(() => job.AddPath(path));
 				Assert.Equal(AzureFilesStrings.AzureFileShareNameNotProvidedErrorMessage, e.Message);
+				// The job mapped the UNC target under the workspace's file share before handing the path on.
+				Assert.Equal("/Files/EDDS1018", path.TargetPath);
 			}
 
 			Assert.Equal("Azure Files", found.Metadata.DisplayName);
