@@ -4,7 +4,8 @@
 // (the download of a stored file by its GUID); through the legacy WebAPI, the same calls of FileIO.asmx and the
 // distributed download handler (<handler>/Download.aspx, for the session the UserManager login opened). The
 // workspace's default file share is the UNCPath folder of the file share server its "Default File Location" names
-// in instance.json, else that location itself.
+// in instance.json, else that location itself; a UNC path \\host\share\rest, there and in a write, is the folder
+// share/rest of the data folder.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -58,16 +59,16 @@ namespace ServerStandIn
 		}
 
 		/// <summary>
-		/// The folder of the workspace's default file share.
+		/// The local folder of the workspace's default file share, found as the client's writes find it.
 		/// </summary>
-		private static string WorkspaceFileShare(InstanceData data, int workspaceId)
+		private string WorkspaceFileShare(InstanceData data, int workspaceId)
 		{
 			JObject workspace = data.Workspaces.FirstOrDefault(x => (int)x["Case Artifact ID"] == workspaceId)
 				?? throw new ServiceException($"The workspace {workspaceId} does not exist.");
 			string location = (string)workspace["Default File Location"];
 			JObject server = data.ResourceServers.FirstOrDefault(x => string.Equals((string)x["Name"], location, StringComparison.OrdinalIgnoreCase)
 				|| string.Equals((string)x["UNCPath"], location, StringComparison.OrdinalIgnoreCase));
-			return (string)server?["UNCPath"] ?? location ?? throw new ServiceException($"The workspace {workspaceId} has no default file share.");
+			return this.FileShareFolder((string)server?["UNCPath"] ?? location ?? throw new ServiceException($"The workspace {workspaceId} has no default file share."));
 		}
 
 		/// <summary>
