@@ -56,7 +56,7 @@ namespace Relativity.Transfer
 
 		public const bool DefaultTransferEmptyDirectories = false;
 
-		public const string DefaultTransferLogDirectory = null;
+		public const string DefaultTransferLogDirectory = "";
 
 		public const bool DefaultUseLegacyWebApi = false;
 

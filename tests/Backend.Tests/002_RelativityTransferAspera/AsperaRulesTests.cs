@@ -94,7 +94,6 @@ namespace Backend.Tests.RelativityTransferAspera
 			var configuration = new AsperaClientConfiguration
 			{
 				Credential = new Credential(1, "Manual", "Aspera", new Dictionary<string, string> { { "url", "file:///srv/aspera" }, { "accountName", "aspera" }, { "accountPassword", "secret" } }),
-				TransferLogDirectory = Path.GetTempPath(),
 				TargetDataRateMbps = 50,
 				SecurityToken = "abc",
 				Policy = "no-such-policy",
@@ -113,6 +112,7 @@ namespace Backend.Tests.RelativityTransferAspera
 			Assert.Equal("Basic YWJj", parameters.token);
 			Assert.Equal($"aspera.scp:{request.ClientRequestId}:Job1:job_id:{request.JobId}", parameters.cookie);
 			Assert.Equal("file:///srv/aspera", ((RemoteFileLocation)proxy.Order.Destination).Host);
+			Assert.Equal(Path.Combine(Path.GetTempPath(), "Relativity-Transfer", "Aspera-Transfers"), parameters.localLogDir);
 		}
 
 		[Fact]
