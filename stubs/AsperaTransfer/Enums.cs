@@ -31,7 +31,6 @@ namespace Aspera.Transfer
 	public enum SessionState
 	{
 		Submitted,
-		Validating,
 		Connecting,
 		Authenticating,
 		Running,

@@ -22,6 +22,7 @@ namespace Aspera.Transfer
 		/// <summary>Gets or sets whether a session is forgotten as soon as it ends.</summary>
 		public bool AutoRemoveCompletedTransferReferences { get; set; }
 
+		/// <summary>Gets whether the sessions write each event they raise into their log (enableFaspDebug).</summary>
 		internal bool DebugEnabled { get; private set; }
 
 		public static FaspManager getInstance()

@@ -197,10 +197,9 @@ namespace Aspera.Transfer
 				return;
 			}
 
-			file.sizeBytes = new FileInfo(sourcePath).Length;
 			lock (this.syncRoot)
 			{
-				this.stats.PreCalcTotalBytes += file.sizeBytes;
+				this.stats.PreCalcTotalBytes += new FileInfo(sourcePath).Length;
 			}
 
 			string directory = Path.GetDirectoryName(targetPath);
@@ -214,11 +213,6 @@ namespace Aspera.Transfer
 			{
 				// Without reportSkippedFiles a kept file is reported as a completed one.
 				file.state = this.order.Parameters.reportSkippedFiles ? FileState.Skipped : FileState.Completed;
-				lock (this.syncRoot)
-				{
-					this.stats.FilesSkipped++;
-				}
-
 				this.Raise(TransferEvent.File, file);
 				return;
 			}
@@ -357,11 +351,16 @@ namespace Aspera.Transfer
 		private void Raise(TransferEvent transferEvent, FileStats file)
 		{
 			SessionStats session = this.GetStats();
-			FileStats copy = file == null ? null : new FileStats { name = file.name, state = file.state, errCode = file.errCode, errDescription = file.errDescription, sizeBytes = file.sizeBytes, writtenBytes = file.writtenBytes };
+			FileStats copy = file == null ? null : new FileStats { name = file.name, state = file.state, errCode = file.errCode, errDescription = file.errDescription, writtenBytes = file.writtenBytes };
 			FileTransferListener[] targets;
 			lock (this.syncRoot)
 			{
 				targets = this.listeners.ToArray();
+			}
+
+			if (this.manager.DebugEnabled)
+			{
+				this.Log($"Event {transferEvent} {file?.name} {file?.state} ({session.State})");
 			}
 
 			foreach (FileTransferListener listener in targets)

@@ -11,7 +11,7 @@ namespace Aspera.Transfer
 		private readonly List<KeyValuePair<string, string>> paths = new List<KeyValuePair<string, string>>();
 
 		/// <summary>Gets the files given with the order: the source path and the target name (or null).</summary>
-		public IReadOnlyList<KeyValuePair<string, string>> Paths => this.paths;
+		internal IReadOnlyList<KeyValuePair<string, string>> Paths => this.paths;
 
 		public void addPath(string path)
 		{
@@ -52,15 +52,15 @@ namespace Aspera.Transfer
 			this.Passphrase = passphrase;
 		}
 
-		public string Host { get; }
+		internal string Host { get; }
 
-		public string User { get; }
+		internal string User { get; }
 
-		public string Password { get; }
+		internal string Password { get; }
 
-		public string PrivateKeyFile { get; }
+		internal string PrivateKeyFile { get; }
 
-		public string Passphrase { get; }
+		internal string Passphrase { get; }
 
 		/// <summary>
 		/// Maps a path on the host to this machine: the host is a <c>file:</c> URL whose folder is the

@@ -14,11 +14,11 @@ namespace Aspera.Transfer
 			this.Parameters = parameters ?? new XferParams();
 		}
 
-		public FileLocation Source { get; }
+		internal FileLocation Source { get; }
 
-		public FileLocation Destination { get; }
+		internal FileLocation Destination { get; }
 
-		public XferParams Parameters { get; }
+		internal XferParams Parameters { get; }
 	}
 
 	/// <summary>The settings of a session.</summary>

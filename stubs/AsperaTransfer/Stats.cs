@@ -31,18 +31,16 @@ namespace Aspera.Transfer
 
 		public long FilesFailed { get; set; }
 
-		public long FilesSkipped { get; set; }
-
 		public long ElapsedUSec { get; set; }
 
-		public SessionStats Copy()
+		internal SessionStats Copy()
 		{
 			return (SessionStats)this.MemberwiseClone();
 		}
 
 		public override string ToString()
 		{
-			return $"SessionId={this.SessionId}, State={this.State}, FilesComplete={this.FilesComplete}, FilesFailed={this.FilesFailed}, FilesSkipped={this.FilesSkipped}, TotalWrittenBytes={this.TotalWrittenBytes}, ElapsedUSec={this.ElapsedUSec}, ErrorCode={this.ErrorCode}";
+			return $"SessionId={this.SessionId}, State={this.State}, FilesComplete={this.FilesComplete}, FilesFailed={this.FilesFailed}, TotalWrittenBytes={this.TotalWrittenBytes}, ElapsedUSec={this.ElapsedUSec}, ErrorCode={this.ErrorCode}";
 		}
 	}
 
@@ -57,8 +55,6 @@ namespace Aspera.Transfer
 		public int errCode { get; set; }
 
 		public string errDescription { get; set; }
-
-		public long sizeBytes { get; set; }
 
 		public long writtenBytes { get; set; }
 	}
