@@ -21,16 +21,10 @@ namespace Relativity.Transfer.Aspera
 				throw new ArgumentNullException(nameof(rootDirectory));
 			}
 
-			this.RootDirectory = rootDirectory;
 			this.BinDirectory = Path.Combine(rootDirectory, "bin");
 			this.EtcDirectory = Path.Combine(rootDirectory, "etc");
 			this.AsperaEngineFile = Path.Combine(this.BinDirectory, engineFileName);
 		}
-
-		/// <summary>
-		/// Gets the runtime's root folder.
-		/// </summary>
-		public string RootDirectory { get; }
 
 		/// <summary>
 		/// Gets the folder holding the engine.

@@ -150,15 +150,7 @@ namespace Relativity.Transfer.Aspera.EventListeners
 		/// <param name="issue">The issue.</param>
 		protected void RaiseIssue(ITransferIssue issue)
 		{
-			if (this.RegisterIssue != null)
-			{
-				this.RegisterIssue(issue);
-			}
-			else
-			{
-				this.JobService.RegisterIssue(issue);
-				this.Request.Context?.PublishTransferPathIssue(this.Request, issue);
-			}
+			this.RegisterIssue(issue);
 		}
 
 		private void Signal(ManualResetEvent handle)

@@ -26,11 +26,6 @@ namespace Relativity.Transfer.Aspera.EventListeners
 			this.transferTimeSeconds = jobService.Statistics.TransferTimeSeconds;
 		}
 
-		/// <summary>
-		/// Gets the counters of the session.
-		/// </summary>
-		public AsperaSessionStatistics SessionStatistics => this.sessionStatistics;
-
 		/// <inheritdoc />
 		protected override void OnHandleEvent(AsperaEvent asperaEvent)
 		{
