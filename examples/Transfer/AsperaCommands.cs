@@ -37,7 +37,8 @@ namespace TransferExample
 				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
 			}
 
-			using (var plugins = new TransferClientPluginService(new AsperaLog()))
+			using (var plugins = new TransferClientPluginService(new FileShareCommands.ConsoleLog()))
+			try
 			{
 				Lazy<ITransferClient, ITransferClientMetadata> found = plugins.Search(connection, configuration).FirstOrDefault(x => x.Metadata.Client == WellKnownTransferClient.Aspera);
 				if (found == null)
@@ -61,6 +62,12 @@ namespace TransferExample
 				IEnumerable<TransferPath> downloads = uploaded.Select(x => new TransferPath { Direction = TransferDirection.Download, SourcePath = x.TargetPath + "/" + Path.GetFileName(x.SourcePath), TargetPath = back + RelativeFolder(local, x.SourcePath) })
 					.Concat(args.Skip(8).Select(name => new TransferPath { Direction = TransferDirection.Download, SourcePath = remote + "/" + name.TrimStart('/'), TargetPath = back }));
 				return Math.Max(status, Run(client, TransferRequest.ForDownloadJob(back), downloads, new List<TransferPath>()));
+			}
+			catch (Exception e) when (e is TransferException || e.InnerException is TransferException)
+			{
+				// The auto-configuration finds no credential (an Aspera key missing), or the session fails (a host that names no folder).
+				Console.WriteLine($"error: {(e as TransferException ?? e.InnerException).Message}");
+				return 2;
 			}
 		}
 
@@ -103,27 +110,6 @@ namespace TransferExample
 		{
 			string folder = Path.GetDirectoryName(file);
 			return folder.StartsWith(local, StringComparison.Ordinal) ? folder.Substring(local.Length).Replace('\\', '/') : string.Empty;
-		}
-
-		/// <summary>The client's log: prints its warnings and errors.</summary>
-		private sealed class AsperaLog : ITransferLog
-		{
-			public bool IsEnabled { get; set; } = true;
-			public void Dispose() { }
-			public void LogVerbose(string m, params object[] v) { }
-			public void LogVerbose(Exception e, string m, params object[] v) { }
-			public void LogDebug(string m, params object[] v) { }
-			public void LogDebug(Exception e, string m, params object[] v) { }
-			public void LogInformation(string m, params object[] v) { }
-			public void LogInformation(Exception e, string m, params object[] v) { }
-			public void LogWarning(string m, params object[] v) => Print(m, null);
-			public void LogWarning(Exception e, string m, params object[] v) => Print(m, e);
-			public void LogError(string m, params object[] v) => Print(m, null);
-			public void LogError(Exception e, string m, params object[] v) => Print(m, e);
-			public void LogFatal(string m, params object[] v) => Print(m, null);
-			public void LogFatal(Exception e, string m, params object[] v) => Print(m, e);
-
-			private static void Print(string message, Exception e) => Console.WriteLine($"log: {message} {e?.Message}");
 		}
 	}
 }
