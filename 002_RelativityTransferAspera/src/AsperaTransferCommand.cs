@@ -134,7 +134,13 @@ namespace Relativity.Transfer.Aspera
 				this.proxy.AddJobListener(id, this.listeners[2]);
 				this.proxy.DebugEnabled(this.configuration.FaspDebugEnabled);
 				this.sessionId = id;
-				this.cancelRegistration = token.Register(() => this.faspService.CancelJob(id, true, this.listeners[0]));
+				// A cancelled job ends without PostExecute: the listeners' loops stop with the session.
+				CancellationTokenSource listening = this.listenerCancellation;
+				this.cancelRegistration = token.Register(() =>
+				{
+					this.faspService.CancelJob(id, true, this.listeners[0]);
+					listening.Cancel();
+				});
 				try
 				{
 					this.SessionHandler.WaitStartJob(token, this.Timeout);
