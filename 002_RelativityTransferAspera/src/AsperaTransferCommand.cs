@@ -49,9 +49,13 @@ namespace Relativity.Transfer.Aspera
 			{
 				this.faspService.AddFile(this.sessionId, path);
 			}
-			catch (TransferException) when (this.SessionHandler.ErrorMessage != null)
+			catch (TransferException)
 			{
-				this.ThrowSessionError();
+				// A session that takes no more paths has ended, and the engine skips PostExecute once a path
+				// throws: it is let go here (with its error once its events are handled), so a retry opens a new one.
+				this.SessionHandler.WaitStopJob(token, this.Timeout);
+				this.OnPostExecute(token);
+				throw;
 			}
 
 			return this.TransferHandler.WaitPath(path, token);

@@ -171,6 +171,13 @@ namespace Aspera.Transfer
 				this.Raise(TransferEvent.Start, null);
 				foreach (var path in this.queue.GetConsumingEnumerable(this.cancellation.Token))
 				{
+					// The host is its folder: once that is gone the connection is lost, as when it names none at the start.
+					if (!Directory.Exists(this.remoteRoot))
+					{
+						this.Fail(ConnectionError, $"Lost the connection to the host '{this.Remote.Host}': its folder is gone.");
+						return;
+					}
+
 					this.Copy(path.Key, path.Value);
 				}
 

@@ -2,6 +2,7 @@ namespace Relativity.Transfer.Aspera.EventListeners
 {
 	using System;
 	using System.Collections.Concurrent;
+	using System.Linq;
 	using System.Threading;
 	using System.Threading.Tasks;
 	using global::Aspera.Transfer;
@@ -14,7 +15,7 @@ namespace Relativity.Transfer.Aspera.EventListeners
 	/// </summary>
 	internal class ListenerHandlerTransferEvent : ListenerHandlerBase
 	{
-		private readonly ConcurrentDictionary<string, PendingPath> pendingPaths = new ConcurrentDictionary<string, PendingPath>(StringComparer.Ordinal);
+		private readonly ConcurrentDictionary<TransferPath, PendingPath> pendingPaths = new ConcurrentDictionary<TransferPath, PendingPath>();
 
 		public ListenerHandlerTransferEvent(ITransferRequest request, ITransferJobService jobService, ITransferLog log, AsperaClientConfiguration configuration)
 			: base(request, jobService, log, configuration)
@@ -27,7 +28,7 @@ namespace Relativity.Transfer.Aspera.EventListeners
 		/// <param name="path">The transfer path.</param>
 		public void Expect(TransferPath path)
 		{
-			this.pendingPaths[GetKey(path.SourcePath)] = new PendingPath(path);
+			this.pendingPaths[path] = new PendingPath(path);
 		}
 
 		/// <summary>
@@ -39,7 +40,7 @@ namespace Relativity.Transfer.Aspera.EventListeners
 		public TransferPathResult WaitPath(TransferPath path, CancellationToken token)
 		{
 			PendingPath pending;
-			if (!this.pendingPaths.TryGetValue(GetKey(path.SourcePath), out pending))
+			if (!this.pendingPaths.TryGetValue(path, out pending))
 			{
 				throw new InvalidOperationException($"The '{path.SourcePath}' path is not awaited.");
 			}
@@ -51,7 +52,7 @@ namespace Relativity.Transfer.Aspera.EventListeners
 			}
 			finally
 			{
-				this.pendingPaths.TryRemove(GetKey(path.SourcePath), out pending);
+				this.pendingPaths.TryRemove(path, out pending);
 			}
 		}
 
@@ -59,7 +60,8 @@ namespace Relativity.Transfer.Aspera.EventListeners
 		protected override void OnHandleEvent(AsperaEvent asperaEvent)
 		{
 			FileStats file = asperaEvent.FileStats;
-			PendingPath pending = file == null || string.IsNullOrEmpty(file.name) ? null : this.pendingPaths.TryGetValue(GetKey(file.name), out pending) ? pending : null;
+			// Paths with the same source each have their own slot: an event goes to the first one still awaited.
+			PendingPath pending = file == null || string.IsNullOrEmpty(file.name) ? null : this.pendingPaths.Values.FirstOrDefault(x => !x.Completion.Task.IsCompleted && GetKey(x.Path.SourcePath) == GetKey(file.name));
 			switch (asperaEvent.TransferEvent)
 			{
 				case TransferEvent.Destination:
