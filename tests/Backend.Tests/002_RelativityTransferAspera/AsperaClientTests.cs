@@ -4,8 +4,6 @@ namespace Backend.Tests.RelativityTransferAspera
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
 	using Relativity.Transfer;
 	using ServerStandIn;
@@ -26,22 +24,13 @@ namespace Backend.Tests.RelativityTransferAspera
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "local", "sub"));
 			Directory.CreateDirectory(Path.Combine(this.root, "remote"));
-			Directory.CreateDirectory(Path.Combine(this.root, "data"));
-			File.WriteAllText(
-				Path.Combine(this.root, "data", "instance.json"),
-				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {WorkspaceId}, \"Name\": \"Demo\" }} ] }}");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
-			this.server.Start();
+			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo"));
 		}
 
 		public void Dispose()
 		{
 			this.plugins.Dispose();
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
 

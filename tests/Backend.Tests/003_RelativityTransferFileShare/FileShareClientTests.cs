@@ -4,8 +4,6 @@ namespace Backend.Tests.RelativityTransferFileShare
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
 	using Relativity.Transfer;
 	using Relativity.Transfer.FileShare;
@@ -27,22 +25,13 @@ namespace Backend.Tests.RelativityTransferFileShare
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "local", "folder"));
 			Directory.CreateDirectory(Path.Combine(this.root, "back"));
-			Directory.CreateDirectory(Path.Combine(this.root, "data"));
-			File.WriteAllText(
-				Path.Combine(this.root, "data", "instance.json"),
-				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {WorkspaceId}, \"Name\": \"Demo\", \"Default File Location\": \"{Path.Combine(this.root, "files").Replace("\\", "\\\\")}\" }} ] }}");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
-			this.server.Start();
+			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo", Path.Combine(this.root, "files")));
 		}
 
 		public void Dispose()
 		{
 			this.plugins.Dispose();
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
 

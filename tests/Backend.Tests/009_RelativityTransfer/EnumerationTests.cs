@@ -212,7 +212,7 @@ namespace Backend.Tests.RelativityTransfer
 		}
 	}
 
-	/// <summary>The tests that change process-wide state (GlobalSettings, the console's writer): run apart from all others.</summary>
+	/// <summary>The tests that change process-wide state (GlobalSettings, the console's writer, the memory sink's list): run apart from all others.</summary>
 	[CollectionDefinition(Name, DisableParallelization = true)]
 	public sealed class RunApartCollection
 	{

@@ -4,8 +4,6 @@ namespace Backend.Tests.RelativityTransfer
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using System.Threading;
 	using System.Threading.Tasks;
 	using Newtonsoft.Json;
@@ -20,8 +18,10 @@ namespace Backend.Tests.RelativityTransfer
 
 	/// <summary>
 	/// Jobs S3-S8 and the rules under them, against the web-service server's stand-in started in-process over an
-	/// instance.json with one workspace (1015), two file shares and a SQL server.
+	/// instance.json with one workspace (1015), two file shares and a SQL server. The cloud instance's test adds a
+	/// pattern to GlobalSettings: the class runs apart from all others.
 	/// </summary>
+	[Collection(RunApartCollection.Name)]
 	public sealed class ServerTests : IDisposable
 	{
 		private const string User = "jsmith@example.com";
@@ -71,22 +71,14 @@ namespace Backend.Tests.RelativityTransfer
 				}
 			});
 			this.SaveInstance();
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, this.folder);
-			this.server.Start();
+			this.server = StandInFixture.Start(this.folder);
 		}
 
 		private string Share => Path.Combine(this.folder, "shares", "T001", "Files");
 
 		public void Dispose()
 		{
-			// The transfer cache keys look-ups by host: a later test given the same port starts afresh.
-			string host = this.server.BaseAddress.ToString().ToUpperInvariant();
-			TransferCache.Default.Where(x => x.Key.Contains("." + host)).Select(x => x.Key).ToList().ForEach(x => TransferCache.Default.Remove(x));
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.folder, true);
 		}
 

@@ -23,13 +23,13 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 
 		public AzureBlobClientTests()
 		{
-			this.server = AzureJob.StartStandIn(Path.Combine(this.root, "data"), WorkspaceId, "Azure", @"\\files\share\Azure");
+			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Azure", @"\\files\share\Azure"));
 		}
 
 		public void Dispose()
 		{
 			this.plugins.Dispose();
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			this.container.DeleteIfExists();
 			Directory.Delete(this.root, true);
 		}

@@ -1,17 +1,13 @@
 namespace Backend.Tests.RelativityTransferAzureBlob
 {
 	using System;
-	using System.IO;
-	using System.Net;
 	using System.Net.Http;
-	using System.Net.Sockets;
 	using System.Threading;
 	using Backend.Tests.RelativityTransfer;
 	using Microsoft.Azure.Storage;
 	using Microsoft.Azure.Storage.Blob;
 	using Microsoft.Azure.Storage.RetryPolicies;
 	using Relativity.Transfer;
-	using ServerStandIn;
 	using TransferExample;
 
 	/// <summary>Runs a request through a job built as the Azure clients build theirs: the engine job around the client's command.</summary>
@@ -34,22 +30,6 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 			}
 
 			return container;
-		}
-
-		/// <summary>The server's stand-in on a free localhost port, over a data folder naming user jsmith and one workspace whose default file location is a UNC path.</summary>
-		public static StandInServer StartStandIn(string dataFolder, int workspaceId, string name, string defaultFileLocation)
-		{
-			Directory.CreateDirectory(dataFolder);
-			File.WriteAllText(
-				Path.Combine(dataFolder, "instance.json"),
-				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {workspaceId}, \"Name\": \"{name}\", \"Default File Location\": \"{defaultFileLocation.Replace("\\", "\\\\")}\" }} ] }}");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			var server = new StandInServer(port, dataFolder);
-			server.Start();
-			return server;
 		}
 
 		public static ITransferResult Run(TransferRequest request, ClientConfiguration configuration, Func<ITransferLog, ITransferJobService, ITransferPathCommand> command)

@@ -6,7 +6,6 @@ namespace Backend.Tests.RelativityTransferHttp
 	using System.IO;
 	using System.Linq;
 	using System.Net;
-	using System.Net.Sockets;
 	using System.Reflection;
 	using System.Threading;
 	using System.Threading.Tasks;
@@ -29,24 +28,18 @@ namespace Backend.Tests.RelativityTransferHttp
 		public HttpTransferClientTests()
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "data", "fileshare"));
-			File.WriteAllText(Path.Combine(this.root, "data", "instance.json"), @"{
+			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), @"{
   ""Users"": [ { ""UserName"": ""jsmith"", ""Password"": ""Secret1234"" } ],
   ""ResourceServers"": [ { ""ArtifactID"": 1014887, ""Name"": ""\\\\files\\share"", ""ServerType"": { ""Name"": ""Fileshare"" }, ""UNCPath"": ""fileshare"" } ],
   ""Workspaces"": [ { ""Case Artifact ID"": 1017000, ""Name"": ""Demo"", ""Default File Location"": ""\\\\files\\share"", ""FileShareResourceServers"": [ 1014887 ], ""SqlResourceServers"": [] } ]
 }");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
-			this.server.Start();
 		}
 
 		private string FileShare => Path.Combine(this.root, "data", "fileshare");
 
 		public void Dispose()
 		{
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
 

@@ -24,13 +24,13 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 		public AzureFilesClientTests()
 		{
-			this.server = AzureJob.StartStandIn(this.root, 1018, "Files", @"\\files\share\Files");
+			this.server = StandInFixture.Start(this.root, StandInFixture.OneWorkspace(1018, "Files", @"\\files\share\Files"));
 		}
 
 		public void Dispose()
 		{
 			this.plugins.Dispose();
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
 

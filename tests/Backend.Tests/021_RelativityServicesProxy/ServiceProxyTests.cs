@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Net;
-using System.Net.Sockets;
 using System.Threading.Tasks;
 using Backend.Tests.Part021.Things;
 using Backend.Tests.Part021.Things.V1;
@@ -25,17 +23,12 @@ namespace Backend.Tests.Part021
 
 		public ServiceProxyTests()
 		{
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, this.folder);
-			this.server.Start();
+			this.server = StandInFixture.Start(this.folder);
 		}
 
 		public void Dispose()
 		{
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.folder, true);
 		}
 

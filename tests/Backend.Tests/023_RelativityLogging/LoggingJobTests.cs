@@ -17,8 +17,11 @@ using Xunit;
 
 namespace Backend.Tests.RelativityLogging
 {
-	/// <summary>The logging jobs L1, L2, L3 and L5 through LogFactory and the sink factory.</summary>
-	[Collection("MemorySink")]
+	/// <summary>
+	/// The logging jobs L1, L2, L3 and L5 through LogFactory and the sink factory. The memory sinks write into one
+	/// process-wide list: the class runs apart from all others.
+	/// </summary>
+	[Collection(Backend.Tests.RelativityTransfer.RunApartCollection.Name)]
 	public class LoggingJobTests
 	{
 		private static string NewFolder()

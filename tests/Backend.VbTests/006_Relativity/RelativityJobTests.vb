@@ -4,7 +4,8 @@ Imports Relativity
 Imports Relativity.Query
 
 Namespace Part006
-	' Setting an environment variable while other threads read theirs can crash Mono: R4 runs alone.
+	' Tests changing process-wide state run alone: setting an environment variable while other threads read
+	' theirs can crash Mono (R4); the settings of kCura.Utility and kCura.Data (020's UtilityTests).
 	<CollectionDefinition("Environment", DisableParallelization:=True)>
 	Public Class EnvironmentCollection
 	End Class

@@ -2,7 +2,6 @@ Imports kCura.Data.RowFilter
 Imports kCura.Utility
 
 Namespace Part020
-	<Collection("Settings")>
 	Public Class RulesTests
 
 		' K3: CIDR prefixes and masks, octet ranges and wildcards against one client address.

@@ -2,9 +2,8 @@ Imports System.IO
 Imports kCura.Utility
 
 Namespace Part020
-	' While DataLayerConnectionString sets a connection string, the settings manager reads the
-	' database: the classes reading settings run one after the other.
-	<Collection("Settings")>
+	' Sets process-wide settings (the config settings, the connection string, the system time): runs alone.
+	<Collection("Environment")>
 	Public Class UtilityTests
 
 		' K4: a table with commas, quotes and line breaks goes to CSV and back unchanged.
