@@ -30,25 +30,22 @@ namespace TransferExample
 				return 1;
 			}
 
-			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
 			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
 			foreach (string setting in settings)
 			{
 				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
 			}
 
-			using (var plugins = new TransferClientPluginService(new FileShareCommands.ConsoleLog()))
+			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
 			try
 			{
-				Lazy<ITransferClient, ITransferClientMetadata> found = plugins.Search(connection, configuration).FirstOrDefault(x => x.Metadata.Client == WellKnownTransferClient.Aspera);
-				if (found == null)
+				ITransferClient client = Clients.Find(plugins, args, configuration, WellKnownTransferClient.Aspera);
+				if (client == null)
 				{
 					Console.WriteLine("no Aspera client beside the program");
 					return 3;
 				}
 
-				ITransferClient client = found.Value;
-				Console.WriteLine($"client {found.Metadata.Name} ({found.Metadata.DisplayName}): {found.Metadata.Description}");
 				string remote = args[5].TrimEnd('/');
 				string local = Path.GetFullPath(args[6]);
 				List<TransferPath> uploaded = new List<TransferPath>();

@@ -57,15 +57,12 @@ namespace TransferExample
 				return 0;
 			}
 
-			using (var plugins = new TransferClientPluginService(new FileShareCommands.ConsoleLog()))
+			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
 			{
-				var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
 				var configuration = new ClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
 				configuration[args[5].StartsWith("http", StringComparison.OrdinalIgnoreCase) ? "azure-blob-sas-uri" : "azure-storage-account-connection-string"] = args[5];
 				configuration["azure-blob-container-name"] = args[6];
-				Lazy<ITransferClient, ITransferClientMetadata> found = plugins.Search(connection, configuration).First(x => x.Metadata.Client == WellKnownTransferClient.AzureBlob);
-				ITransferClient client = found.Value;
-				Console.WriteLine($"client: {found.Metadata.DisplayName}");
+				ITransferClient client = Clients.Find(plugins, args, configuration, WellKnownTransferClient.AzureBlob);
 				var context = new TransferContext();
 				context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message} ({e.Issue.Attributes})");
 				bool upload = args[0] == "az-upload";

@@ -4,7 +4,6 @@
 namespace TransferExample
 {
 	using System;
-	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
 	using Relativity.Transfer;
@@ -33,7 +32,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				return 1;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
+			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
 			try
 			{
 				ITransferClient client = FindClient(plugins, args, null, settings);
@@ -87,7 +86,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				return 1;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog()))
+			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
 			try
 			{
 				ITransferClient client = FindClient(plugins, args, args.Length > 5 ? Path.GetFullPath(args[5]) : null, settings);
@@ -112,13 +111,9 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 			}
 		}
 
-		/// <summary>
-		/// Finds the installed clients through the plug-in service and takes the file share client for the
-		/// connection given by the arguments. The plug-in service's container owns the client and disposes of it.
-		/// </summary>
+		/// <summary>The file share client for the connection the arguments give, configured by the settings.</summary>
 		private static ITransferClient FindClient(TransferClientPluginService plugins, string[] args, string fileShareUncPath, string[] settings)
 		{
-			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
 			var configuration = new FileShareClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1 };
 			if (fileShareUncPath != null)
 			{
@@ -130,42 +125,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
 			}
 
-			List<Lazy<ITransferClient, ITransferClientMetadata>> clients = plugins.Search(connection, configuration).ToList();
-			Console.WriteLine("clients: " + string.Join(", ", clients.Select(x => $"{x.Metadata.Name} ({x.Metadata.DisplayName})")));
-			ITransferClientMetadata chosen = new TransferClientStrategy(new[] { WellKnownTransferClient.FileShare }).GetSortedCandidates(connection, clients.Select(x => x.Metadata)).First();
-			return clients.First(x => x.Metadata == chosen).Value;
-		}
-
-		/// <summary>The client's log: prints warnings, errors and the report the job writes when it ends.</summary>
-		internal sealed class ConsoleLog : ITransferLog
-		{
-			public bool IsEnabled { get; set; } = true;
-			public void Dispose() { }
-			public void LogVerbose(string m, params object[] v) { }
-			public void LogVerbose(Exception e, string m, params object[] v) { }
-			public void LogDebug(string m, params object[] v) { }
-			public void LogDebug(Exception e, string m, params object[] v) { }
-			public void LogInformation(string m, params object[] v) => Print(m, false);
-			public void LogInformation(Exception e, string m, params object[] v) => Print(m, false);
-			public void LogWarning(string m, params object[] v) => Print(m, true);
-			public void LogWarning(Exception e, string m, params object[] v) => Print(m, true);
-			public void LogError(string m, params object[] v) => Print(m, true);
-			public void LogError(Exception e, string m, params object[] v) => Print(m, true);
-			public void LogFatal(string m, params object[] v) => Print(m, true);
-			public void LogFatal(Exception e, string m, params object[] v) => Print(m, true);
-
-			private static void Print(string message, bool always)
-			{
-				if (message.StartsWith("Transfer Report", StringComparison.Ordinal))
-				{
-					int end = message.IndexOf(" [Job", StringComparison.Ordinal);
-					Console.WriteLine(end > 0 ? message.Substring(0, end) : message);
-				}
-				else if (always)
-				{
-					Console.WriteLine("log: " + message);
-				}
-			}
+			return Clients.Find(plugins, args, configuration, WellKnownTransferClient.FileShare);
 		}
 	}
 }

@@ -57,9 +57,9 @@ namespace TransferExample
 				configuration.HttpChunkSize = int.Parse(args[5]);
 			}
 
-			using (var plugins = new TransferClientPluginService(new ErrorLog()))
+			using (var plugins = new TransferClientPluginService(new ConsoleLog(false, false, true)))
 			{
-				ITransferClient client = FindClient(plugins, args, configuration);
+				ITransferClient client = Clients.Find(plugins, args, configuration, WellKnownTransferClient.Http);
 				var context = new TransferContext();
 				context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message} ({e.Issue.Attributes})");
 				Workspace workspace = client.GetWorkspaceAsync().Result;
@@ -100,9 +100,9 @@ namespace TransferExample
 				return 1;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ErrorLog()))
+			using (var plugins = new TransferClientPluginService(new ConsoleLog(false, false, true)))
 			{
-				ITransferClient client = FindClient(plugins, args, new HttpClientConfiguration { MaxHttpRetryAttempts = 1, UseLegacyWebApi = legacy });
+				ITransferClient client = Clients.Find(plugins, args, new HttpClientConfiguration { MaxHttpRetryAttempts = 1, UseLegacyWebApi = legacy }, WellKnownTransferClient.Http);
 				var diagnostics = new DiagnosticsContext();
 				diagnostics.DiagnosticMessage += (s, e) =>
 				{
@@ -137,43 +137,6 @@ namespace TransferExample
 				var path = new TransferPath(pair[0]) { TargetPath = target, TargetFileName = pair.Length > 1 ? pair[1] : pair[0] };
 				path.AddData(HttpTransferPathData.HttpTransferPathDataKey, new HttpTransferPathData { ArtifactId = -1, RemoteGuid = pair[0], ExportType = ExportType.NativeFile });
 				yield return path;
-			}
-		}
-
-		/// <summary>
-		/// Finds the installed clients through the plug-in service and takes the HTTP client for the connection
-		/// given by the arguments.
-		/// </summary>
-		private static ITransferClient FindClient(TransferClientPluginService plugins, string[] args, HttpClientConfiguration configuration)
-		{
-			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
-			List<Lazy<ITransferClient, ITransferClientMetadata>> clients = plugins.Search(connection, configuration).ToList();
-			Console.WriteLine("clients: " + string.Join(", ", clients.Select(x => $"{x.Metadata.Name} ({x.Metadata.DisplayName})")));
-			ITransferClientMetadata chosen = new TransferClientStrategy(new[] { WellKnownTransferClient.Http }).GetSortedCandidates(connection, clients.Select(x => x.Metadata)).First();
-			return clients.First(x => x.Metadata == chosen).Value;
-		}
-
-		/// <summary>The client's log: prints its errors.</summary>
-		private sealed class ErrorLog : ITransferLog
-		{
-			public bool IsEnabled { get; set; } = true;
-			public void Dispose() { }
-			public void LogVerbose(string m, params object[] v) { }
-			public void LogVerbose(Exception e, string m, params object[] v) { }
-			public void LogDebug(string m, params object[] v) { }
-			public void LogDebug(Exception e, string m, params object[] v) { }
-			public void LogInformation(string m, params object[] v) { }
-			public void LogInformation(Exception e, string m, params object[] v) { }
-			public void LogWarning(string m, params object[] v) { }
-			public void LogWarning(Exception e, string m, params object[] v) { }
-			public void LogError(string m, params object[] v) => Print(m, null);
-			public void LogError(Exception e, string m, params object[] v) => Print(m, e);
-			public void LogFatal(string m, params object[] v) => Print(m, null);
-			public void LogFatal(Exception e, string m, params object[] v) => Print(m, e);
-
-			private static void Print(string message, Exception e)
-			{
-				Console.WriteLine("log: " + message.Split('\n')[0].TrimEnd() + (e == null ? string.Empty : $" ({e.GetType().Name}: {e.Message})"));
 			}
 		}
 	}

@@ -37,7 +37,7 @@ namespace TransferExample
 			var request = TransferRequest.ForUploadJob(Path.GetFullPath(args[1]), context);
 			request.SubmitApmMetrics = false;
 			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0 };
-			var log = new ConsoleLog();
+			var log = new ConsoleLog(true, false, false);
 			var service = new TransferJobService(request, configuration, log, CancellationToken.None);
 			using (var job = new TransferEngineJob(log, request, service, configuration, new NoServerServiceFactory(), new CopyCommand(log, request, service, configuration)))
 			{
@@ -58,33 +58,6 @@ namespace TransferExample
 				ITransferResult result = job.CompleteAsync().Result;
 				Console.WriteLine($"status {result.Status}: {result.TotalTransferredFiles} files, {result.TotalTransferredBytes} bytes transferred, {result.Issues.Count} issues");
 				return result.Status == TransferStatus.Successful ? 0 : 2;
-			}
-		}
-
-		/// <summary>The job's log: prints the report the job writes when it ends.</summary>
-		private sealed class ConsoleLog : ITransferLog
-		{
-			public bool IsEnabled { get; set; } = true;
-			public void Dispose() { }
-			public void LogVerbose(string m, params object[] v) { }
-			public void LogVerbose(Exception e, string m, params object[] v) { }
-			public void LogDebug(string m, params object[] v) { }
-			public void LogDebug(Exception e, string m, params object[] v) { }
-			public void LogInformation(string m, params object[] v) => Print(m);
-			public void LogInformation(Exception e, string m, params object[] v) => Print(m);
-			public void LogWarning(string m, params object[] v) => Print(m);
-			public void LogWarning(Exception e, string m, params object[] v) => Print(m);
-			public void LogError(string m, params object[] v) => Print(m);
-			public void LogError(Exception e, string m, params object[] v) => Print(m);
-			public void LogFatal(string m, params object[] v) => Print(m);
-			public void LogFatal(Exception e, string m, params object[] v) => Print(m);
-
-			private static void Print(string message)
-			{
-				if (message.StartsWith("Transfer Report", StringComparison.Ordinal))
-				{
-					Console.WriteLine(message.Substring(0, message.IndexOf(" [Job", StringComparison.Ordinal)));
-				}
 			}
 		}
 	}

@@ -30,7 +30,7 @@ namespace TransferExample
 				return 1;
 			}
 
-			var log = new ConsoleErrorLog();
+			var log = new ConsoleLog(false, true, true, Console.Error);
 			var configuration = new ClientConfiguration { MaxHttpRetryAttempts = 1, HttpTimeoutSeconds = 30 };
 			int workspaceId = args.Length > 4 && int.TryParse(args[4], out int id) ? id : -1;
 			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), workspaceId);
@@ -182,25 +182,6 @@ namespace TransferExample
 				Console.WriteLine($"connection check {(result.IsSuccessful ? "passed" : "failed: " + result.Message)}");
 				return result.IsSuccessful ? 0 : 2;
 			}
-		}
-
-		/// <summary>The services' log: warnings and errors go to standard error.</summary>
-		private sealed class ConsoleErrorLog : ITransferLog
-		{
-			public bool IsEnabled { get; set; } = true;
-			public void Dispose() { }
-			public void LogVerbose(string m, params object[] v) { }
-			public void LogVerbose(Exception e, string m, params object[] v) { }
-			public void LogDebug(string m, params object[] v) { }
-			public void LogDebug(Exception e, string m, params object[] v) { }
-			public void LogInformation(string m, params object[] v) { }
-			public void LogInformation(Exception e, string m, params object[] v) { }
-			public void LogWarning(string m, params object[] v) => Console.Error.WriteLine("warning: " + m);
-			public void LogWarning(Exception e, string m, params object[] v) => Console.Error.WriteLine("warning: " + m + " " + e?.Message);
-			public void LogError(string m, params object[] v) => Console.Error.WriteLine("error: " + m);
-			public void LogError(Exception e, string m, params object[] v) => Console.Error.WriteLine("error: " + m + " " + e?.Message);
-			public void LogFatal(string m, params object[] v) => Console.Error.WriteLine("fatal: " + m);
-			public void LogFatal(Exception e, string m, params object[] v) => Console.Error.WriteLine("fatal: " + m + " " + e?.Message);
 		}
 	}
 }
