@@ -1,11 +1,13 @@
 namespace Backend.Tests
 {
+	using System;
 	using System.IO;
 	using System.Linq;
 	using System.Net;
 	using System.Net.Sockets;
 	using Relativity.Transfer;
 	using ServerStandIn;
+	using Xunit;
 
 	/// <summary>The web-service server's stand-in, started in-process for a test.</summary>
 	internal static class StandInFixture
@@ -29,6 +31,16 @@ namespace Backend.Tests
 			var server = new StandInServer(port, dataFolder);
 			server.Start();
 			return server;
+		}
+
+		/// <summary>
+		/// The one client of the kind that the plug-in service finds for user jsmith's connection to the stand-in's
+		/// workspace.
+		/// </summary>
+		public static Lazy<ITransferClient, ITransferClientMetadata> FindClient(TransferClientPluginService plugins, StandInServer server, int workspaceId, ClientConfiguration configuration, WellKnownTransferClient client, string password = "Secret1234")
+		{
+			var connection = new RelativityConnectionInfo(server.BaseAddress, new BasicAuthenticationCredential("jsmith", password), workspaceId);
+			return Assert.Single(plugins.Search(connection, configuration), x => x.Metadata.Client == client);
 		}
 
 		/// <summary>

@@ -13,6 +13,7 @@ namespace Backend.Tests.RelativityTransferAspera
 	/// Job X8: the Aspera client found through the plug-in service, its credential from explicit Aspera keys,
 	/// moving a folder to the FASP stand-in's host (a folder named by a file: URL) and back.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public class AsperaClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1000001;
@@ -98,13 +99,11 @@ namespace Backend.Tests.RelativityTransferAspera
 
 		private ITransferClient FindClient(string host)
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), WorkspaceId);
 			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
 			configuration["aspera-host"] = host;
 			configuration["aspera-account-username"] = "aspera";
 			configuration["aspera-account-password"] = "secret";
-			Lazy<ITransferClient, ITransferClientMetadata> found = Assert.Single(this.plugins.Search(connection, configuration), x => x.Metadata.Client == WellKnownTransferClient.Aspera);
-			return found.Value;
+			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.Aspera).Value;
 		}
 	}
 }

@@ -14,6 +14,7 @@ namespace Backend.Tests.RelativityTransferFileShare
 	/// Jobs X4 and X5: the file share client found through the plug-in service, for a workspace of the server's
 	/// stand-in whose default file location is a folder of this machine.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public class FileShareClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1000001;
@@ -87,10 +88,8 @@ namespace Backend.Tests.RelativityTransferFileShare
 
 		private ITransferClient FindClient(FileShareClientConfiguration configuration)
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), WorkspaceId);
 			configuration.MaxHttpRetryAttempts = 1;
-			Lazy<ITransferClient, ITransferClientMetadata> found = Assert.Single(this.plugins.Search(connection, configuration), x => x.Metadata.Client == WellKnownTransferClient.FileShare);
-			return found.Value;
+			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.FileShare).Value;
 		}
 
 		private ITransferResult Run(ITransferClient client, ITransferRequest request, List<ITransferIssue> issues, params string[] paths)

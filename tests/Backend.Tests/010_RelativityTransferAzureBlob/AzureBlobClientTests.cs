@@ -13,6 +13,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	/// Job X9: the Azure Blob client found through the plug-in service, for a workspace of the server's stand-in whose
 	/// default file share (a UNC path) maps onto the container's blob folders, against azurite.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public class AzureBlobClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1017;
@@ -70,11 +71,10 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 
 		private ITransferClient FindClient(string containerName)
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), WorkspaceId);
 			var settings = new ClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
 			settings["azure-storage-account-connection-string"] = AzureJob.Azurite;
 			settings["azure-blob-container-name"] = containerName;
-			return this.plugins.Search(connection, settings).First(x => x.Metadata.Client == WellKnownTransferClient.AzureBlob).Value;
+			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, settings, WellKnownTransferClient.AzureBlob).Value;
 		}
 
 		private ITransferResult Run(ITransferClient client, ITransferRequest request, params TransferPath[] paths)

@@ -19,6 +19,7 @@ namespace Backend.Tests.RelativityTransferHttp
 	/// The HTTP client (part 016), found through the plug-in service, against the server's stand-in: jobs X6 and X7,
 	/// then the rules of its file transfer service.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public class HttpTransferClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1017000;
@@ -190,8 +191,7 @@ namespace Backend.Tests.RelativityTransferHttp
 
 		private ITransferClient FindClient(TransferClientPluginService plugins, string password, ClientConfiguration configuration)
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", password), WorkspaceId);
-			return plugins.Search(connection, configuration).Single(x => x.Metadata.Client == WellKnownTransferClient.Http).Value;
+			return StandInFixture.FindClient(plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.Http, password).Value;
 		}
 
 		/// <summary>

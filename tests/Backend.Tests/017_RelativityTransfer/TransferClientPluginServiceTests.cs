@@ -8,6 +8,7 @@ namespace Backend.Tests.RelativityTransferClient
 	using Xunit;
 
 	/// <summary>Job X3: the plug-in service finds the built clients in the program's folder and a strategy chooses one.</summary>
+	[Collection(PluginSearchCollection.Name)]
 	public class TransferClientPluginServiceTests
 	{
 		[Fact]
@@ -29,5 +30,16 @@ namespace Backend.Tests.RelativityTransferClient
 				Assert.Equal(connection, client.ConnectionInfo);
 			}
 		}
+	}
+
+	/// <summary>
+	/// The tests that search for clients through the plug-in service run one after the other: under Mono, MEF's
+	/// discovery and metadata views built by several threads at once may crash the process or leave a broken
+	/// metadata type in MEF's cache, which fails every later search of the run.
+	/// </summary>
+	[CollectionDefinition(Name)]
+	public sealed class PluginSearchCollection
+	{
+		public const string Name = "Plug-in search";
 	}
 }

@@ -16,6 +16,7 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	/// its job for a workspace of the server's stand-in, maps the UNC target onto the share, and the job's command checks
 	/// its settings before any file.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public sealed class AzureFilesClientTests : IDisposable
 	{
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
@@ -37,10 +38,9 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 		[Fact]
 		public void TheFoundClientsJobChecksItsSettingsBeforeAnyFile()
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), 1018);
 			var settings = new ClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
 			settings[AzureFilesClientConfigurationKeys.StorageAccountConnectionString] = "DefaultEndpointsProtocol=https;AccountName=demo;AccountKey=ZGVtbw==";
-			Lazy<ITransferClient, ITransferClientMetadata> found = this.plugins.Search(connection, settings).Single(x => x.Metadata.Client == WellKnownTransferClient.AzureFiles);
+			Lazy<ITransferClient, ITransferClientMetadata> found = StandInFixture.FindClient(this.plugins, this.server, 1018, settings, WellKnownTransferClient.AzureFiles);
 			var request = TransferRequest.ForUploadJob(@"\\files\share\Files\EDDS1018");
 			request.SubmitApmMetrics = false;
 
