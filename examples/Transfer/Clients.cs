@@ -21,5 +21,21 @@ namespace TransferExample
 			ITransferClientMetadata chosen = new TransferClientStrategy(new[] { wanted }).GetSortedCandidates(connection, clients.Select(x => x.Metadata)).FirstOrDefault();
 			return chosen == null ? null : clients.First(x => x.Metadata == chosen).Value;
 		}
+
+		/// <summary>The client's connection check, printing the check's messages and its outcome.</summary>
+		public static bool ConnectionCheck(ITransferClient client)
+		{
+			var diagnostics = new DiagnosticsContext();
+			diagnostics.DiagnosticMessage += (s, e) =>
+			{
+				if (!string.IsNullOrEmpty(e.Message))
+				{
+					Console.WriteLine($"check: {e.Message}");
+				}
+			};
+			IConnectionCheckResult check = client.ConnectionCheckAsync(diagnostics).Result;
+			Console.WriteLine($"connection check: {(check.IsSuccessful ? "passed" : "failed " + check.Message)}");
+			return check.IsSuccessful;
+		}
 	}
 }

@@ -92,17 +92,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				ITransferClient client = FindClient(plugins, args, args.Length > 5 ? Path.GetFullPath(args[5]) : null, settings);
 				ISupportCheckResult support = client.SupportCheckAsync().Result;
 				Console.WriteLine($"file share {((FileShareClientConfiguration)client.Configuration).FileShareUncPath}: supported {support.IsSupported} {support.ErrorMessage}");
-				var diagnostics = new DiagnosticsContext();
-				diagnostics.DiagnosticMessage += (s, e) =>
-				{
-					if (!string.IsNullOrEmpty(e.Message))
-					{
-						Console.WriteLine($"check: {e.Message}");
-					}
-				};
-				IConnectionCheckResult check = client.ConnectionCheckAsync(diagnostics).Result;
-				Console.WriteLine($"connection check: {(check.IsSuccessful ? "passed" : "failed " + check.Message)}");
-				return support.IsSupported && check.IsSuccessful ? 0 : 2;
+				return Clients.ConnectionCheck(client) && support.IsSupported ? 0 : 2;
 			}
 			catch (AggregateException e) when (e.InnerException is TransferException)
 			{

@@ -103,17 +103,7 @@ namespace TransferExample
 			using (var plugins = new TransferClientPluginService(new ConsoleLog(false, false, true)))
 			{
 				ITransferClient client = Clients.Find(plugins, args, new HttpClientConfiguration { MaxHttpRetryAttempts = 1, UseLegacyWebApi = legacy }, WellKnownTransferClient.Http);
-				var diagnostics = new DiagnosticsContext();
-				diagnostics.DiagnosticMessage += (s, e) =>
-				{
-					if (!string.IsNullOrEmpty(e.Message))
-					{
-						Console.WriteLine($"check: {e.Message}");
-					}
-				};
-				IConnectionCheckResult check = client.ConnectionCheckAsync(diagnostics).Result;
-				Console.WriteLine($"connection check: {(check.IsSuccessful ? "passed" : "failed " + check.Message)}");
-				return check.IsSuccessful ? 0 : 2;
+				return Clients.ConnectionCheck(client) ? 0 : 2;
 			}
 		}
 
