@@ -2,7 +2,6 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 {
 	using System;
 	using System.IO;
-	using System.Linq;
 	using Backend.Tests.RelativityTransfer;
 	using Backend.Tests.RelativityTransferAzureBlob;
 	using Relativity.Transfer;
