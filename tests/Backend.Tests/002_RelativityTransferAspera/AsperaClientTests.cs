@@ -4,8 +4,6 @@ namespace Backend.Tests.RelativityTransferAspera
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
 	using Relativity.Transfer;
 	using ServerStandIn;
@@ -15,6 +13,7 @@ namespace Backend.Tests.RelativityTransferAspera
 	/// Job X8: the Aspera client found through the plug-in service, its credential from explicit Aspera keys,
 	/// moving a folder to the FASP stand-in's host (a folder named by a file: URL) and back.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public class AsperaClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1000001;
@@ -26,22 +25,13 @@ namespace Backend.Tests.RelativityTransferAspera
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "local", "sub"));
 			Directory.CreateDirectory(Path.Combine(this.root, "remote"));
-			Directory.CreateDirectory(Path.Combine(this.root, "data"));
-			File.WriteAllText(
-				Path.Combine(this.root, "data", "instance.json"),
-				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {WorkspaceId}, \"Name\": \"Demo\" }} ] }}");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
-			this.server.Start();
+			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo"));
 		}
 
 		public void Dispose()
 		{
 			this.plugins.Dispose();
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
 
@@ -109,13 +99,11 @@ namespace Backend.Tests.RelativityTransferAspera
 
 		private ITransferClient FindClient(string host)
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), WorkspaceId);
 			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
 			configuration["aspera-host"] = host;
 			configuration["aspera-account-username"] = "aspera";
 			configuration["aspera-account-password"] = "secret";
-			Lazy<ITransferClient, ITransferClientMetadata> found = Assert.Single(this.plugins.Search(connection, configuration), x => x.Metadata.Client == WellKnownTransferClient.Aspera);
-			return found.Value;
+			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.Aspera).Value;
 		}
 	}
 }

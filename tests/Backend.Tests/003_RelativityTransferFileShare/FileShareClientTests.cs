@@ -4,8 +4,6 @@ namespace Backend.Tests.RelativityTransferFileShare
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
-	using System.Net;
-	using System.Net.Sockets;
 	using Backend.Tests.RelativityTransfer;
 	using Relativity.Transfer;
 	using Relativity.Transfer.FileShare;
@@ -16,6 +14,7 @@ namespace Backend.Tests.RelativityTransferFileShare
 	/// Jobs X4 and X5: the file share client found through the plug-in service, for a workspace of the server's
 	/// stand-in whose default file location is a folder of this machine.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public class FileShareClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1000001;
@@ -27,22 +26,13 @@ namespace Backend.Tests.RelativityTransferFileShare
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "local", "folder"));
 			Directory.CreateDirectory(Path.Combine(this.root, "back"));
-			Directory.CreateDirectory(Path.Combine(this.root, "data"));
-			File.WriteAllText(
-				Path.Combine(this.root, "data", "instance.json"),
-				$"{{ \"Users\": [ {{ \"UserName\": \"jsmith\", \"Password\": \"Secret1234\" }} ], \"Workspaces\": [ {{ \"Case Artifact ID\": {WorkspaceId}, \"Name\": \"Demo\", \"Default File Location\": \"{Path.Combine(this.root, "files").Replace("\\", "\\\\")}\" }} ] }}");
-			var listener = new TcpListener(IPAddress.Loopback, 0);
-			listener.Start();
-			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-			listener.Stop();
-			this.server = new StandInServer(port, Path.Combine(this.root, "data"));
-			this.server.Start();
+			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo", Path.Combine(this.root, "files")));
 		}
 
 		public void Dispose()
 		{
 			this.plugins.Dispose();
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
 
@@ -98,10 +88,8 @@ namespace Backend.Tests.RelativityTransferFileShare
 
 		private ITransferClient FindClient(FileShareClientConfiguration configuration)
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), WorkspaceId);
 			configuration.MaxHttpRetryAttempts = 1;
-			Lazy<ITransferClient, ITransferClientMetadata> found = Assert.Single(this.plugins.Search(connection, configuration), x => x.Metadata.Client == WellKnownTransferClient.FileShare);
-			return found.Value;
+			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.FileShare).Value;
 		}
 
 		private ITransferResult Run(ITransferClient client, ITransferRequest request, List<ITransferIssue> issues, params string[] paths)

@@ -2,7 +2,6 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 {
 	using System;
 	using System.IO;
-	using System.Linq;
 	using Backend.Tests.RelativityTransfer;
 	using Backend.Tests.RelativityTransferAzureBlob;
 	using Relativity.Transfer;
@@ -16,6 +15,7 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	/// its job for a workspace of the server's stand-in, maps the UNC target onto the share, and the job's command checks
 	/// its settings before any file.
 	/// </summary>
+	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public sealed class AzureFilesClientTests : IDisposable
 	{
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
@@ -24,23 +24,22 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 
 		public AzureFilesClientTests()
 		{
-			this.server = AzureJob.StartStandIn(this.root, 1018, "Files", @"\\files\share\Files");
+			this.server = StandInFixture.Start(this.root, StandInFixture.OneWorkspace(1018, "Files", @"\\files\share\Files"));
 		}
 
 		public void Dispose()
 		{
 			this.plugins.Dispose();
-			this.server.Dispose();
+			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
 
 		[Fact]
 		public void TheFoundClientsJobChecksItsSettingsBeforeAnyFile()
 		{
-			var connection = new RelativityConnectionInfo(this.server.BaseAddress, new BasicAuthenticationCredential("jsmith", "Secret1234"), 1018);
 			var settings = new ClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
 			settings[AzureFilesClientConfigurationKeys.StorageAccountConnectionString] = "DefaultEndpointsProtocol=https;AccountName=demo;AccountKey=ZGVtbw==";
-			Lazy<ITransferClient, ITransferClientMetadata> found = this.plugins.Search(connection, settings).Single(x => x.Metadata.Client == WellKnownTransferClient.AzureFiles);
+			Lazy<ITransferClient, ITransferClientMetadata> found = StandInFixture.FindClient(this.plugins, this.server, 1018, settings, WellKnownTransferClient.AzureFiles);
 			var request = TransferRequest.ForUploadJob(@"\\files\share\Files\EDDS1018");
 			request.SubmitApmMetrics = false;
 
