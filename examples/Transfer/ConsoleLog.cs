@@ -2,11 +2,12 @@ namespace TransferExample
 {
 	using System;
 	using System.IO;
+	using System.Text.RegularExpressions;
 	using Relativity.Transfer;
 
 	/// <summary>
 	/// The commands' log: prints the report a job writes when it ends (without its job details) and the chosen
-	/// levels' messages (their first line, with the exception's type and message).
+	/// levels' messages (their first line, the template's named holes filled with the values, with the exception's type and message).
 	/// </summary>
 	internal sealed class ConsoleLog : ITransferLog
 	{
@@ -33,14 +34,21 @@ namespace TransferExample
 		public void LogVerbose(Exception e, string m, params object[] v) { }
 		public void LogDebug(string m, params object[] v) { }
 		public void LogDebug(Exception e, string m, params object[] v) { }
-		public void LogInformation(string m, params object[] v) => this.Print(m, null, false);
-		public void LogInformation(Exception e, string m, params object[] v) => this.Print(m, e, false);
-		public void LogWarning(string m, params object[] v) => this.Print(m, null, this.warnings);
-		public void LogWarning(Exception e, string m, params object[] v) => this.Print(m, e, this.warnings);
-		public void LogError(string m, params object[] v) => this.Print(m, null, this.errors);
-		public void LogError(Exception e, string m, params object[] v) => this.Print(m, e, this.errors);
-		public void LogFatal(string m, params object[] v) => this.Print(m, null, this.errors);
-		public void LogFatal(Exception e, string m, params object[] v) => this.Print(m, e, this.errors);
+		public void LogInformation(string m, params object[] v) => this.Print(Fill(m, v), null, false);
+		public void LogInformation(Exception e, string m, params object[] v) => this.Print(Fill(m, v), e, false);
+		public void LogWarning(string m, params object[] v) => this.Print(Fill(m, v), null, this.warnings);
+		public void LogWarning(Exception e, string m, params object[] v) => this.Print(Fill(m, v), e, this.warnings);
+		public void LogError(string m, params object[] v) => this.Print(Fill(m, v), null, this.errors);
+		public void LogError(Exception e, string m, params object[] v) => this.Print(Fill(m, v), e, this.errors);
+		public void LogFatal(string m, params object[] v) => this.Print(Fill(m, v), null, this.errors);
+		public void LogFatal(Exception e, string m, params object[] v) => this.Print(Fill(m, v), e, this.errors);
+
+		/// <summary>A message template's named holes filled with the values in order (numbered holes stay as they are).</summary>
+		private static string Fill(string template, object[] values)
+		{
+			int next = 0;
+			return Regex.Replace(template, @"\{([A-Za-z_]\w*)\}", hole => values != null && next < values.Length ? Convert.ToString(values[next++]) : hole.Value);
+		}
 
 		private void Print(string message, Exception e, bool shown)
 		{
