@@ -7,13 +7,9 @@ namespace TransferExample
 	using System.IO;
 	using System.Linq;
 	using System.Threading;
-	using Relativity.DataTransfer.Nodes;
 	using Relativity.Transfer;
 	using Relativity.Transfer.Enumeration;
-	using Relativity.Transfer.Enumeration.Adapters;
-	using Relativity.Transfer.Enumeration.Batches;
-	using Relativity.Transfer.Enumeration.Filters;
-	using Relativity.Transfer.Enumeration.Native;
+	using Relativity.Transfer.Enumeration.Interfaces;
 
 	public static class EnumerateCommand
 	{
@@ -38,25 +34,21 @@ namespace TransferExample
 			string batchFolder = Path.GetFullPath(args[2]);
 			ITransferLog log = new NullTransferLog();
 
-			// The orchestrator: enumerated nodes pass the filter, are counted, then batched into JSON files.
+			// The orchestrator, built by the core: enumerated nodes pass the path-size filter, are counted, then batched into JSON files.
 			string orchestratorBatches = Directory.CreateDirectory(Path.Combine(batchFolder, "orchestrator")).FullName;
-			INode source = NodeFor(Path.GetFullPath(args[1]));
-			INode targetNode = NodeFor(target);
-			var parameters = new BatchingParameters(source, targetNode, (IDirectory)NodeFor(orchestratorBatches), TransferDirection.Upload);
-			var aggregator = new BatchAggregator(parameters, new SynchronousHandler<SerializedBatch>(b => { }), log, new JsonFileSerializer(), maxFiles, maxBytes);
 			EnumerationStatistic statistic = null;
-			var provider = new EnumerationWithBatches(
-				new EnumerationWithStatistics(
-					new EnumerationWithFilters(
-						new ParallelEnumerator(new NodeEnumerableFactory(new CachedNodeFactory(), NativeMethodsFactory.Create(), log), log),
-						new INodeFilter[] { new R1PathSizeFilter(new[] { source }, (IDirectory)targetNode) },
-						new SynchronousHandler<EnumerationIssue>(i => Console.WriteLine($"left out: {i.Path}: {i.Message}"))),
-					new SynchronousHandler<EnumerationStatistic>(s => statistic = s)),
-				aggregator,
-				log);
+			IEnumerationOrchestrator orchestrator = new EnumerationBuilder()
+				.WithSourcePaths(args[1])
+				.WithTargetPath(target)
+				.WithBatchFolder(orchestratorBatches)
+				.WithBatchLimits(maxFiles, maxBytes)
+				.WithIssueHandler(new SynchronousHandler<EnumerationIssue>(i => Console.WriteLine($"left out: {i.Path}: {i.Message}")))
+				.WithStatisticsHandler(new SynchronousHandler<EnumerationStatistic>(s => statistic = s))
+				.WithLog(log)
+				.Build();
 			try
 			{
-				new EnumerationOrchestrator(provider, new[] { source }).ExecuteEnumerate(CancellationToken.None);
+				orchestrator.ExecuteEnumerate(CancellationToken.None);
 			}
 			catch (EnumerationException e)
 			{
@@ -97,19 +89,6 @@ namespace TransferExample
 
 			PrintBatches(legacyBatches);
 			return 0;
-		}
-
-		/// <summary>A node for a local path: its root, then a directory node for each folder of the path.</summary>
-		private static INode NodeFor(string path)
-		{
-			string root = Path.GetPathRoot(path);
-			INode node = new DirectoryNode(root, null, DateTime.MinValue);
-			foreach (string name in path.Substring(root.Length).Split(new[] { '/', '\\' }, StringSplitOptions.RemoveEmptyEntries))
-			{
-				node = new DirectoryNode(name, node, DateTime.MinValue);
-			}
-
-			return node;
 		}
 
 		private static void PrintBatches(string folder)

@@ -9,10 +9,8 @@ namespace Backend.Tests.RelativityTransfer
 	using Relativity.Transfer;
 	using Relativity.Transfer.Dto;
 	using Relativity.Transfer.Enumeration;
-	using Relativity.Transfer.Enumeration.Adapters;
 	using Relativity.Transfer.Enumeration.Batches;
 	using Relativity.Transfer.Enumeration.Filters;
-	using Relativity.Transfer.Enumeration.Native;
 	using Xunit;
 
 
@@ -160,22 +158,20 @@ namespace Backend.Tests.RelativityTransfer
 			Assert.Equal((1L, 2L, 30L), (files[0].MinSourcePathId, files[0].MaxSourcePathId, files[0].TotalByteCount));
 		}
 
-		/// <summary>Runs the orchestrator over a folder under the test root: filtered, counted and batched.</summary>
+		/// <summary>Runs the orchestrator the builder makes over a folder under the test root: filtered, counted and batched.</summary>
 		private List<SerializedBatch> Enumerate(string folder, string target, int maxFiles, long maxBytes)
 		{
-			INode source = NodeFor(Path.Combine(this.root, folder));
-			var targetNode = (IDirectory)NodeFor(target);
-			var parameters = new BatchingParameters(source, targetNode, (IDirectory)NodeFor(Directory.CreateDirectory(Path.Combine(this.root, "batches")).FullName), TransferDirection.Upload);
-			var provider = new EnumerationWithBatches(
-				new EnumerationWithStatistics(
-					new EnumerationWithFilters(
-						new ParallelEnumerator(new NodeEnumerableFactory(new CachedNodeFactory(), NativeMethodsFactory.Create(), this.log), this.log),
-						new INodeFilter[] { new R1PathSizeFilter(new[] { source }, targetNode) },
-						new SynchronousHandler<EnumerationIssue>(this.issues.Add)),
-					new SynchronousHandler<EnumerationStatistic>(s => this.statistic = s)),
-				new BatchAggregator(parameters, new SynchronousHandler<SerializedBatch>(this.batches.Add), this.log, new JsonFileSerializer(), maxFiles, maxBytes),
-				this.log);
-			new EnumerationOrchestrator(provider, new[] { source }).ExecuteEnumerate(CancellationToken.None);
+			new EnumerationBuilder()
+				.WithSourcePaths(Path.Combine(this.root, folder))
+				.WithTargetPath(target)
+				.WithBatchFolder(Directory.CreateDirectory(Path.Combine(this.root, "batches")).FullName)
+				.WithBatchLimits(maxFiles, maxBytes)
+				.WithIssueHandler(new SynchronousHandler<EnumerationIssue>(this.issues.Add))
+				.WithStatisticsHandler(new SynchronousHandler<EnumerationStatistic>(s => this.statistic = s))
+				.WithBatchHandler(new SynchronousHandler<SerializedBatch>(this.batches.Add))
+				.WithLog(this.log)
+				.Build()
+				.ExecuteEnumerate(CancellationToken.None);
 			return this.batches;
 		}
 
