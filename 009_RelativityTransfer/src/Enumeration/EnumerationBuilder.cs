@@ -146,7 +146,7 @@ namespace Relativity.Transfer.Enumeration
 		/// <summary>
 		/// A node for a local path: its root, then a directory node for each folder of the path.
 		/// </summary>
-		private static INode NodeFor(string path)
+		internal static INode NodeFor(string path)
 		{
 			string root = Path.GetPathRoot(path);
 			INode node = new DirectoryNode(root, null, DateTime.MinValue);

@@ -175,17 +175,7 @@ namespace Backend.Tests.RelativityTransfer
 			return this.batches;
 		}
 
-		private static INode NodeFor(string path)
-		{
-			string drive = Path.GetPathRoot(path);
-			INode node = new DirectoryNode(drive, null, DateTime.MinValue);
-			foreach (string name in path.Substring(drive.Length).Split(new[] { '/', '\\' }, StringSplitOptions.RemoveEmptyEntries))
-			{
-				node = new DirectoryNode(name, node, DateTime.MinValue);
-			}
-
-			return node;
-		}
+		private static INode NodeFor(string path) => EnumerationBuilder.NodeFor(path);
 
 		private void Write(string relativePath, int bytes)
 		{
