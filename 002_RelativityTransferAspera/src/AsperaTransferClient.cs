@@ -4,6 +4,7 @@ namespace Relativity.Transfer.Aspera
 	using System.ComponentModel.Composition;
 	using System.Threading;
 	using System.Threading.Tasks;
+	using Relativity.Transfer.Aspera.Paths;
 
 	/// <summary>
 	/// The Aspera transfer client: its jobs hand each path to a FASP session (<see cref="AsperaFaspService"/>) and
@@ -61,9 +62,17 @@ namespace Relativity.Transfer.Aspera
 		protected override async Task<ITransferJob> OnCreateJobAsync(ITransferRequest request, CancellationToken token)
 		{
 			AsperaClientConfiguration configuration = this.GetAsperaConfiguration();
-			ITransferJobService jobService = this.CreateTransferJobService(request, configuration, token);
+			ITransferJobService jobService = new TransferJobService(request, configuration, new PrimaryKeyGenerator(), new AlternateKeyGenerator(this.FileSystemService), this.Log, token);
 			AsperaTransferCommand command = new AsperaTransferCommand(this.Log, request, jobService, this.FileSystemService, configuration);
-			TransferEngineJob job = new TransferEngineJob(this.Log, request, jobService, configuration, this.ServiceFactory, command);
+			TransferEngineJob job = new TransferEngineJob(
+				this.Log,
+				request,
+				jobService,
+				configuration,
+				this.ServiceFactory,
+				command,
+				new AsperaUncPathResolver(this.Workspace.DefaultFileShareUncPath, configuration.DocRootLevels), // Used for downloads
+				new AsperaUncPathResolver(this.Workspace.DefaultFileShareUncPath, configuration.DocRootLevels)); // Used for uploads
 			await job.StartAsync(token).ConfigureAwait(false);
 			return job;
 		}

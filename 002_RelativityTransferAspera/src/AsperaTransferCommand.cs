@@ -3,6 +3,7 @@ namespace Relativity.Transfer.Aspera
 	using System;
 	using System.Linq;
 	using System.Threading;
+	using System.Threading.Tasks;
 	using Relativity.Transfer.Aspera.EventListeners;
 
 	/// <summary>
@@ -44,7 +45,7 @@ namespace Relativity.Transfer.Aspera
 		{
 			// A retry runs without PreExecute, so its first path opens the retry's session.
 			this.StartSession(token);
-			this.TransferHandler.Expect(path);
+			Task<TransferPathResult> result = this.TransferHandler.GetResult(this.JobService.GetJobTransferPath(path));
 			try
 			{
 				this.faspService.AddFile(this.sessionId, path);
@@ -58,7 +59,8 @@ namespace Relativity.Transfer.Aspera
 				throw;
 			}
 
-			return this.TransferHandler.WaitPath(path, token);
+			result.Wait(token);
+			return result.Result;
 		}
 
 		/// <inheritdoc />

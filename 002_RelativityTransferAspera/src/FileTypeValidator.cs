@@ -2,6 +2,10 @@ namespace Relativity.Transfer.Aspera
 {
 	using System;
 	using System.Collections.Generic;
+	using System.Globalization;
+	using System.IO;
+	using System.Linq;
+	using Relativity.Transfer.Resources;
 
 	/// <summary>
 	/// Validates that a source file is not one of the Aspera engine's own working files: a file whose name
@@ -29,16 +33,13 @@ namespace Relativity.Transfer.Aspera
 				throw new ArgumentNullException(nameof(transferPath));
 			}
 
-			foreach (string suffix in new[] { this.configuration.ResumeSuffix, this.configuration.PartialFileSuffix })
+			string suffix = this.GetRefusedSuffix(transferPath.SourcePath);
+			if (suffix != null)
 			{
-				if (!string.IsNullOrEmpty(suffix) && !string.IsNullOrEmpty(transferPath.SourcePath)
-					&& transferPath.SourcePath.EndsWith(suffix, StringComparison.OrdinalIgnoreCase))
-				{
-					return PathValidationResult.Error(
-						transferPath,
-						PathValidationStatus.WrongFileType,
-						$"The '{transferPath.SourcePath}' file cannot be transferred by Aspera: files ending with '{suffix}' are the engine's unfinished transfers.");
-				}
+				return PathValidationResult.Error(
+					transferPath,
+					PathValidationStatus.WrongFileType,
+					$"The '{transferPath.SourcePath}' file cannot be transferred by Aspera: files ending with '{suffix}' are the engine's unfinished transfers.");
 			}
 
 			return PathValidationResult.Ok(transferPath);
@@ -47,7 +48,24 @@ namespace Relativity.Transfer.Aspera
 		/// <inheritdoc />
 		public void Validate(IEnumerable<string> searchPaths, string targetPath)
 		{
-			// Search paths and the target are folders; only files have a type to check.
+			// A searched folder holding the engine's unfinished transfers (at any level) is refused whole.
+			foreach (string folder in searchPaths.Where(Directory.Exists))
+			{
+				string[] suffixes = Directory.EnumerateFiles(folder, "*", SearchOption.AllDirectories).Select(this.GetRefusedSuffix).Where(x => x != null).ToArray();
+				if (suffixes.Length > 0)
+				{
+					throw new TransferException(
+						string.Format(CultureInfo.CurrentCulture, CoreStrings.UnsupportedFileExtensionError, string.Join("', '", suffixes.Distinct())) + " "
+						+ string.Format(CultureInfo.CurrentCulture, CoreStrings.UnsupportedFileExtensionMessage, suffixes.Length, folder),
+						true);
+				}
+			}
+		}
+
+		private string GetRefusedSuffix(string path)
+		{
+			return new[] { this.configuration.ResumeSuffix, this.configuration.PartialFileSuffix }
+				.FirstOrDefault(x => !string.IsNullOrEmpty(x) && !string.IsNullOrEmpty(path) && path.EndsWith(x, StringComparison.OrdinalIgnoreCase));
 		}
 	}
 }

@@ -49,7 +49,11 @@ namespace TransferExample
 				string remote = args[5].TrimEnd('/');
 				string local = Path.GetFullPath(args[6]);
 				List<TransferPath> uploaded = new List<TransferPath>();
-				int status = Run(client, TransferRequest.ForUploadJob(remote), Directory.GetFiles(local, "*", SearchOption.AllDirectories).Select(file => new TransferPath(file) { TargetPath = remote + RelativeFolder(local, file) }), uploaded);
+				// The client's local enumerator keeps the folder and its sub-folders under the remote folder.
+#pragma warning disable 618
+				var context = new PathEnumeratorContext(configuration, local, remote, PathEnumeratorOption.AllDirectories) { PreserveFolders = true };
+#pragma warning restore 618
+				int status = Run(client, TransferRequest.ForUploadJob(remote), client.CreatePathEnumerator(true).EnumerateAsync(context).Result.Paths, uploaded);
 				if (args.Length < 8)
 				{
 					return status;

@@ -3,6 +3,9 @@ namespace Relativity.Transfer.Aspera.EventListeners
 	using System;
 	using System.Threading;
 	using global::Aspera.Transfer;
+	using Relativity.Transfer.Aspera.Issues;
+	using Relativity.Transfer.Aspera.Paths;
+	using Relativity.Transfer.Paths;
 
 	/// <summary>
 	/// The base of the handlers of Aspera engine events: each handler takes one part of the events
@@ -142,6 +145,15 @@ namespace Relativity.Transfer.Aspera.EventListeners
 		protected IssueAttributes GetWarningErrorAttribute()
 		{
 			return this.JobService.Statistics.RetryAttempt < this.Configuration.MaxJobRetryAttempts ? IssueAttributes.Warning : IssueAttributes.Error;
+		}
+
+		/// <summary>
+		/// Creates a builder of an issue from the engine's statistics.
+		/// </summary>
+		/// <returns>The issue builder.</returns>
+		protected IAsperaTransferIssueBuilder CreateIssueBuilder()
+		{
+			return new AsperaTransferIssueBuilder(new RetryablePathStatusChecker(this.Configuration), new AsperaPathStatusResolver(this.Configuration));
 		}
 
 		/// <summary>

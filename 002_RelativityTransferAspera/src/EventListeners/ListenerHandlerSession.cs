@@ -1,6 +1,5 @@
 namespace Relativity.Transfer.Aspera.EventListeners
 {
-	using System;
 	using global::Aspera.Transfer;
 
 	/// <summary>
@@ -30,23 +29,20 @@ namespace Relativity.Transfer.Aspera.EventListeners
 					break;
 
 				case TransferEvent.Error:
-					string message = stats != null ? AsperaErrorHelper.GetDisplayErrorMessage(stats) : AsperaErrorHelper.DefaultErrorMessage;
-					bool fatal = stats != null && AsperaErrorStatistics.IsFatal(stats);
+					string message = AsperaErrorHelper.GetDisplayErrorMessage(stats);
+					bool fatal = AsperaErrorStatistics.IsFatal(stats);
 					this.ErrorMessage = message;
 					this.Status = fatal ? TransferStatus.Fatal : TransferStatus.Failed;
 					this.Log.LogTransferError(this.Request, "The Aspera transfer session experienced an error. {SessionStats}, Message: {Message}", stats, message);
 					this.JobService.Statistics.JobError = true;
-					this.JobService.Statistics.JobErrorCode = stats?.ErrorCode ?? 0;
+					this.JobService.Statistics.JobErrorCode = stats.ErrorCode;
 					this.JobService.Statistics.JobErrorMessage = message;
-					this.RaiseIssue(new TransferIssue
-					{
-						Attributes = IssueAttributes.Job | (fatal ? IssueAttributes.Error : this.GetWarningErrorAttribute()) | AsperaErrorHelper.GetIssueAttributes(stats?.ErrorCode, stats?.ErrorDescription ?? string.Empty, this.Configuration),
-						Code = stats?.ErrorCode,
-						MaxRetryAttempts = this.Configuration.MaxJobRetryAttempts,
-						Message = message,
-						RetryAttempt = this.JobService.Statistics.RetryAttempt,
-						Timestamp = DateTime.Now,
-					});
+					this.RaiseIssue(this.CreateIssueBuilder()
+						.CreateFromStatistics(stats)
+						.WithAttributes(IssueAttributes.Job | (fatal ? IssueAttributes.Error : this.GetWarningErrorAttribute()) | AsperaErrorHelper.GetIssueAttributes(stats.ErrorCode, stats.ErrorDescription ?? string.Empty, this.Configuration))
+						.WithMaxRetryAttempts(this.Configuration.MaxJobRetryAttempts)
+						.WithRetryAttempt(this.JobService.Statistics.RetryAttempt)
+						.Build());
 					break;
 
 				case TransferEvent.Stop:

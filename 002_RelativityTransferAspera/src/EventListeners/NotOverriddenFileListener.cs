@@ -23,7 +23,7 @@ namespace Relativity.Transfer.Aspera.EventListeners
 			{
 				Attributes = IssueAttributes.File | IssueAttributes.Overwrite | IssueAttributes.Warning,
 				MaxRetryAttempts = this.Configuration.MaxJobRetryAttempts,
-				Message = $"The file was not overwritten: the '{this.Configuration.OverwritePolicy}' overwrite policy kept the file already at the target.",
+				Message = AsperaErrorHelper.GetErrorMessage(AsperaErrorCodes.AlreadyExistsError, null),
 				Path = path,
 				RetryAttempt = this.JobService.Statistics.RetryAttempt,
 				Timestamp = DateTime.Now,

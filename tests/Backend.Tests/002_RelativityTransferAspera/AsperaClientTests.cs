@@ -25,7 +25,7 @@ namespace Backend.Tests.RelativityTransferAspera
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "local", "sub"));
 			Directory.CreateDirectory(Path.Combine(this.root, "remote"));
-			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo"));
+			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo", @"\\files\share\Aspera"));
 		}
 
 		public void Dispose()
@@ -79,6 +79,18 @@ namespace Backend.Tests.RelativityTransferAspera
 			Assert.Equal(TransferStatus.Failed, result.Status);
 			Assert.Equal(14, Assert.Single(issues).Code);
 			Assert.Contains("Unable to connect to the host", issues[0].Message);
+		}
+
+		[Fact]
+		public void AUncTargetUnderTheWorkspacesFileShareIsResolvedByItsDocRootLevels()
+		{
+			File.WriteAllText(Path.Combine(this.root, "local", "a.txt"), "alpha");
+			ITransferClient client = this.FindClient(new Uri(Path.Combine(this.root, "remote")).AbsoluteUri);
+			client.Configuration["aspera-doc-root-levels"] = "2";
+			ITransferResult result = Run(client, TransferRequest.ForUploadJob(@"\\files\share\Aspera\EDDS1\docs"), null, new TransferPath(Path.Combine(this.root, "local", "a.txt")) { TargetPath = @"\\files\share\Aspera\EDDS1\docs" });
+
+			Assert.Equal(TransferStatus.Successful, result.Status);
+			Assert.Equal("alpha", File.ReadAllText(Path.Combine(this.root, "remote", "share", "Aspera", "EDDS1", "docs", "a.txt")));
 		}
 
 		private static ITransferResult Run(ITransferClient client, ITransferRequest request, List<ITransferIssue> issues, params TransferPath[] paths)
