@@ -23,7 +23,7 @@ namespace ServerStandIn
 		private const string FileIoApi = "/relativity.rest/api/relativity-data-transfer-legacy/v1/workspaces/{workspaceID}/file-io/";
 		private const string WebDistributedApi = "/relativity.rest/api/relativity-data-transfer-legacy/v1/workspaces/{workspaceID}/web-distributed/";
 
-		public void MapFileIoRoutes()
+		private void MapFileIoRoutes()
 		{
 			this.Map("POST", FileIoApi + "begin-fill", c => this.FileIo(c, (data, request) => this.Fill((string)request["documentDirectory"], (string)request["fileName"], (string)request["b"], true)));
 			this.Map("POST", FileIoApi + "file-fill", c => this.FileIo(c, (data, request) => this.Fill((string)request["documentDirectory"], (string)request["fileName"], (string)request["b"], false)));

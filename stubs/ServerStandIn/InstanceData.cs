@@ -1,7 +1,7 @@
 // Stand-in for the Relativity instance's own data (users, instance settings, credentials, resource pools and
-// servers, workspaces), which the server keeps in its database: here they are read from <dataFolder>/instance.json
-// on every call, so an edit takes effect at once. A file share server's UNCPath is a folder on this machine
-// (relative to the data folder when not rooted).
+// servers, workspaces, choices), which the server keeps in its database: here they are read from
+// <dataFolder>/instance.json on every call, so an edit takes effect at once, and the managers write their changes
+// back to it. A file share server's UNCPath is a folder on this machine (relative to the data folder when not rooted).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -29,9 +29,14 @@ namespace ServerStandIn
 		public List<JObject> Workspaces { get; set; } = new List<JObject>();
 
 		/// <summary>
+		/// The choices of the workspaces' choice fields, each with its WorkspaceID.
+		/// </summary>
+		public List<JObject> Choices { get; set; } = new List<JObject>();
+
+		/// <summary>
 		/// The version the instance details service reports.
 		/// </summary>
-		public string Version { get; set; } = "12.3.0.0";
+		public string Version { get; set; }
 
 		/// <summary>
 		/// Whether the transfer API's configuration endpoint exists (older instances lack it).
@@ -148,6 +153,8 @@ namespace ServerStandIn
 
 	public partial class StandInServer
 	{
+		private readonly object instanceFileLock = new object();
+
 		/// <summary>
 		/// The instance data, or a 401 reply when the request's basic authentication names no user.
 		/// </summary>
@@ -161,6 +168,23 @@ namespace ServerStandIn
 			}
 
 			return data;
+		}
+
+		/// <summary>
+		/// Reads instance.json, runs the change on its list of that name (a new list when it has none) and writes the
+		/// file back, one change at a time.
+		/// </summary>
+		private T ChangeInstanceList<T>(string list, Func<JArray, T> change)
+		{
+			lock (this.instanceFileLock)
+			{
+				string path = Path.Combine(this.DataFolder, "instance.json");
+				JObject instance = File.Exists(path) ? JObject.Parse(File.ReadAllText(path)) : new JObject();
+				JArray items = instance[list] as JArray ?? (JArray)(instance[list] = new JArray());
+				T result = change(items);
+				File.WriteAllText(path, instance.ToString(Formatting.Indented));
+				return result;
+			}
 		}
 	}
 }

@@ -1,13 +1,13 @@
-// Stand-in for the server's instance settings manager (workspace/{workspaceID}/instancesettings under the REST
-// API): create, read, update and delete over instancesettings.json in the data folder, checking each value against
-// its value type and an update's lastModifiedOn against the stored one.
+// Stand-in for the server's instance settings manager (Relativity.InstanceSettings/workspace/{workspaceID}/instancesettings
+// under the REST API): create, read, update and delete on instance.json's InstanceSettings (the list the transfer
+// core's look-ups read), checking each value against its value type and an update's lastModifiedOn against the
+// stored one. Every route needs basic authentication of a user of instance.json.
 using System;
+using System.Collections.Generic;
 using System.Globalization;
-using System.IO;
 using System.Linq;
 using System.Net;
 using System.Text;
-using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using Relativity.Services.Exceptions;
 
@@ -15,7 +15,7 @@ namespace ServerStandIn
 {
 	public partial class StandInServer
 	{
-		private const string InstanceSettingsRoute = "/relativity.rest/api/workspace/{workspaceID}/instancesettings";
+		private const string InstanceSettingsRoute = "/relativity.rest/api/Relativity.InstanceSettings/workspace/{workspaceID}/instancesettings";
 
 		/// <summary>
 		/// The value types by their number less one, as a client sends them.
@@ -25,16 +25,12 @@ namespace ServerStandIn
 			"Text", "Integer32", "Integer64", "NonNegativeInteger32", "NonNegativeInteger64", "PositiveInteger32", "PositiveInteger64", "TrueFalse",
 		};
 
-		private readonly object instanceSettingsLock = new object();
-
-		private string InstanceSettingsFile => Path.Combine(this.DataFolder, "instancesettings.json");
-
 		private void MapInstanceSettingRoutes()
 		{
-			this.Map("POST", InstanceSettingsRoute, context =>
+			this.Map("POST", InstanceSettingsRoute, context => this.WithData(context, data =>
 			{
 				JObject request = ReadInstanceSetting(context, out _);
-				ReplyJson(context, this.ChangeInstanceSettings(settings =>
+				ReplyJson(context, this.ChangeInstanceList("InstanceSettings", settings =>
 				{
 					if (settings.Any(s => SameName(s, request)))
 					{
@@ -42,24 +38,26 @@ namespace ServerStandIn
 					}
 
 					int id = settings.Select(s => (int)s["ArtifactID"]).DefaultIfEmpty(1000000).Max() + 1;
-					var created = new JObject { ["ArtifactID"] = id, ["CreatedOn"] = DateTime.UtcNow, ["CreatedBy"] = UserOf(context) };
+					var created = new JObject { ["ArtifactID"] = id, ["CreatedOn"] = DateTime.UtcNow, ["CreatedBy"] = UserOf(context.Request.Headers["Authorization"]) };
 					Apply(created, request, context);
 					settings.Add(created);
 					return id;
 				}));
-			});
-			this.Map("GET", InstanceSettingsRoute + "/{instanceSettingID}", context =>
+			}));
+			this.Map("GET", InstanceSettingsRoute + "/{instanceSettingID}", context => this.WithData(context, data =>
 			{
 				int id = int.Parse(RouteValue(context, "instanceSettingID"), CultureInfo.InvariantCulture);
-				ReplyJson(context, this.ChangeInstanceSettings(settings => FindSetting(settings, id)));
-			});
-			this.Map("PUT", InstanceSettingsRoute, context =>
+				JObject setting = FindSetting(data.InstanceSettings, id);
+				setting["ValueType"] = setting["ValueType"] ?? "Text";
+				ReplyJson(context, setting);
+			}));
+			this.Map("PUT", InstanceSettingsRoute, context => this.WithData(context, data =>
 			{
 				JObject request = ReadInstanceSetting(context, out JObject body);
-				this.ChangeInstanceSettings(settings =>
+				this.ChangeInstanceList("InstanceSettings", settings =>
 				{
 					JObject stored = FindSetting(settings, (int)request["ArtifactID"]);
-					if (body["lastModifiedOn"] != null && (DateTime)body["lastModifiedOn"] != (DateTime)stored["LastModifiedOn"])
+					if (body["lastModifiedOn"] != null && (DateTime)body["lastModifiedOn"] != ((DateTime?)stored["LastModifiedOn"] ?? DateTime.MinValue))
 					{
 						throw new ConflictException($"Instance setting {stored["ArtifactID"]} was modified on {stored["LastModifiedOn"]:o}, after {body["lastModifiedOn"]:o}.");
 					}
@@ -73,27 +71,13 @@ namespace ServerStandIn
 					return stored;
 				});
 				Reply(context, 200, string.Empty);
-			});
-			this.Map("DELETE", InstanceSettingsRoute + "/{instanceSettingID}", context =>
+			}));
+			this.Map("DELETE", InstanceSettingsRoute + "/{instanceSettingID}", context => this.WithData(context, data =>
 			{
 				int id = int.Parse(RouteValue(context, "instanceSettingID"), CultureInfo.InvariantCulture);
-				this.ChangeInstanceSettings(settings => settings.Remove(FindSetting(settings, id)));
+				this.ChangeInstanceList("InstanceSettings", settings => settings.Remove(FindSetting(settings, id)));
 				Reply(context, 200, string.Empty);
-			});
-		}
-
-		/// <summary>
-		/// Reads the settings file, runs the change on it and writes it back, one request at a time.
-		/// </summary>
-		private T ChangeInstanceSettings<T>(Func<JArray, T> change)
-		{
-			lock (this.instanceSettingsLock)
-			{
-				JArray settings = File.Exists(this.InstanceSettingsFile) ? JArray.Parse(File.ReadAllText(this.InstanceSettingsFile)) : new JArray();
-				T result = change(settings);
-				File.WriteAllText(this.InstanceSettingsFile, settings.ToString(Formatting.Indented));
-				return result;
-			}
+			}));
 		}
 
 		private static JObject ReadInstanceSetting(HttpListenerContext context, out JObject body)
@@ -108,7 +92,7 @@ namespace ServerStandIn
 			return request;
 		}
 
-		private static JObject FindSetting(JArray settings, int id)
+		private static JObject FindSetting(IEnumerable<JToken> settings, int id)
 		{
 			return settings.Cast<JObject>().FirstOrDefault(s => (int)s["ArtifactID"] == id)
 				?? throw new ValidationException($"Instance setting {id} does not exist.");
@@ -145,7 +129,7 @@ namespace ServerStandIn
 			stored["ValueType"] = type;
 			stored["Encrypted"] = (bool?)request["Encrypted"] ?? (bool?)stored["Encrypted"] ?? false;
 			stored["LastModifiedOn"] = DateTime.UtcNow;
-			stored["LastModifiedBy"] = UserOf(context);
+			stored["LastModifiedBy"] = UserOf(context.Request.Headers["Authorization"]);
 		}
 
 		private static bool Fits(string type, long value)
@@ -156,9 +140,9 @@ namespace ServerStandIn
 		/// <summary>
 		/// The user named in the Basic authorization header.
 		/// </summary>
-		private static JObject UserOf(HttpListenerContext context)
+		private static JObject UserOf(string authorization)
 		{
-			string header = context.Request.Headers["Authorization"] ?? string.Empty;
+			string header = authorization ?? string.Empty;
 			string user = header.StartsWith("Basic ") ? Encoding.UTF8.GetString(Convert.FromBase64String(header.Substring(6))).Split(':')[0] : string.Empty;
 			return new JObject { ["ArtifactID"] = 0, ["Name"] = user };
 		}

@@ -30,7 +30,7 @@ namespace ServerStandIn
 		// Open sessions: cookie value to user name.
 		private readonly ConcurrentDictionary<string, string> webApiSessions = new ConcurrentDictionary<string, string>();
 
-		public void MapLegacyWebApiRoutes()
+		private void MapLegacyWebApiRoutes()
 		{
 			this.Map("POST", WebApiPath + "UserManager.asmx", c => this.Soap(c, this.UserManagerCall));
 			this.Map("POST", WebApiPath + "RelativityManager.asmx", c => this.Soap(c, this.RelativityManagerCall));
@@ -233,9 +233,7 @@ namespace ServerStandIn
 				.Select(id => (string)data.FindServer((int)id)?["BCPPath"])
 				.FirstOrDefault(x => !string.IsNullOrEmpty(x))
 				?? throw new SoapFault($"The workspace {workspaceId} has no bulk-load share.");
-			string folder = Path.GetFullPath(Path.Combine(this.DataFolder, bcpPath));
-			Directory.CreateDirectory(folder);
-			return folder;
+			return Path.GetFullPath(Path.Combine(this.DataFolder, bcpPath));
 		}
 
 		private sealed class SoapFault : Exception

@@ -1,5 +1,6 @@
 // Stand-in for the server's SignalR host of long-running calls: the served SignalR server self-hosted over OWIN's
-// HttpListener host at <restPath>signalr. Any hub name is taken (the server's own hub manager stands in for
+// HttpListener host at <restPath>signalr, open to the users of instance.json (the connection's basic Authorization
+// header; else 401, as the other areas answer). Any hub name is taken (the server's own hub manager stands in for
 // SignalR's, which refuses the dotted names the client builds, "{namespace}.{module}/{service}"); a call on it goes to the handler each area maps with
 // MapHub(hub, method, handler), run after the call has its ticket; the handler's progress, result or fault go back to
 // the caller as onProgress, onResult and onError. "{method}_Cancel" with the ticket cancels the call.
@@ -13,6 +14,7 @@ using Microsoft.AspNet.SignalR;
 using Microsoft.AspNet.SignalR.Hubs;
 using Microsoft.AspNet.SignalR.Infrastructure;
 using Microsoft.AspNet.SignalR.Json;
+using Microsoft.Owin;
 using Microsoft.Owin.Hosting;
 using Newtonsoft.Json.Linq;
 using Owin;
@@ -33,6 +35,11 @@ namespace ServerStandIn
 
 		public CancellationToken Cancellation { get; internal set; }
 
+		/// <summary>
+		/// The Authorization header of the caller's connection.
+		/// </summary>
+		public string Authorization { get; internal set; }
+
 		public void Report(object progress)
 		{
 			this.Reporter(progress);
@@ -49,7 +56,7 @@ namespace ServerStandIn
 		private IDisposable signalR;
 		private IConnectionManager connections;
 
-		public void MapHub(string hubName, string method, Func<LongRunningCall, object> handler)
+		private void MapHub(string hubName, string method, Func<LongRunningCall, object> handler)
 		{
 			this.hubMethods[hubName + "." + method] = handler;
 		}
@@ -59,7 +66,16 @@ namespace ServerStandIn
 			var resolver = new DefaultDependencyResolver();
 			resolver.Register(typeof(IHubManager), () => this);
 			this.connections = resolver.Resolve<IConnectionManager>();
-			this.signalR = WebApp.Start(new StartOptions($"http://localhost:{this.Port}{RestPath}signalr/"), app => app.RunSignalR(new HubConfiguration { Resolver = resolver }));
+			this.signalR = WebApp.Start(new StartOptions($"http://localhost:{this.Port}{RestPath}signalr/"), app => app
+				.Use((context, next) => InstanceData.Load(this.DataFolder).Authenticate(context.Request.Headers["Authorization"]) != null ? next() : Refuse(context))
+				.RunSignalR(new HubConfiguration { Resolver = resolver }));
+		}
+
+		private static Task Refuse(IOwinContext context)
+		{
+			context.Response.StatusCode = 401;
+			context.Response.ContentType = "application/json";
+			return context.Response.WriteAsync("{\"Message\":\"Invalid credentials.\"}");
 		}
 
 		HubDescriptor IHubManager.GetHub(string hubName)
@@ -105,23 +121,24 @@ namespace ServerStandIn
 				Parameters = parameters.Select((parameter, i) => new ParameterDescriptor { Name = "p" + i, ParameterType = typeof(JToken) }).ToList(),
 				Invoker = cancel
 					? (Func<IHub, object[], object>)((h, args) => this.Cancel((JToken)args[0]))
-					: (h, args) => this.Run(hubName, ((Hub)h).Context.ConnectionId, this.hubMethods[hubName + "." + method], args.Cast<JToken>().ToArray()),
+					: (h, args) => this.Run(hubName, ((Hub)h).Context, this.hubMethods[hubName + "." + method], args.Cast<JToken>().ToArray()),
 			};
 		}
 
 		/// <summary>
 		/// Gives the call its ticket at once and runs the handler after.
 		/// </summary>
-		private object Run(string hubName, string connectionId, Func<LongRunningCall, object> handler, JToken[] args)
+		private object Run(string hubName, HubCallerContext context, Func<LongRunningCall, object> handler, JToken[] args)
 		{
 			var ticket = new JObject { ["RequestId"] = args.Last()["RequestId"] };
 			var cancellation = new CancellationTokenSource();
 			this.runningCalls[(Guid)ticket["RequestId"]] = cancellation;
-			IClientProxy caller = this.connections.GetHubContext(hubName).Clients.Client(connectionId);
+			IClientProxy caller = this.connections.GetHubContext(hubName).Clients.Client(context.ConnectionId);
 			var call = new LongRunningCall
 			{
 				Arguments = args.Take(args.Length - 1).ToArray(),
 				Cancellation = cancellation.Token,
+				Authorization = context.Request.Headers["Authorization"],
 				Reporter = progress => caller.Invoke("onProgress", new { Ticket = ticket, Message = progress }).Wait(),
 			};
 			Task.Run(() =>

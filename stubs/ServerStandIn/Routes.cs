@@ -13,6 +13,7 @@ namespace ServerStandIn
 			this.MapStagingRoutes();
 			this.MapLegacyWebApiRoutes();
 			this.MapFileIoRoutes();
+			this.MapChoiceRoutes();
 		}
 	}
 }

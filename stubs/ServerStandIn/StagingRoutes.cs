@@ -20,7 +20,7 @@ namespace ServerStandIn
 		private const int InvalidPath = 4;
 		private const int QueryItemsLimitExceeded = 13;
 
-		public void MapStagingRoutes()
+		private void MapStagingRoutes()
 		{
 			this.Map("POST", StagingApi + "QueryAsync", c => this.Staging(c, "FileshareId", this.Browse));
 			this.Map("POST", StagingApi + "QueryPropertiesAsync", c => this.Staging(c, "FileshareId", this.Properties));

@@ -75,7 +75,7 @@ namespace ServerStandIn
 			context.Response.Close();
 		}
 
-		public static void ReplyJson(HttpListenerContext context, object value)
+		private static void ReplyJson(HttpListenerContext context, object value)
 		{
 			Reply(context, 200, Newtonsoft.Json.JsonConvert.SerializeObject(value));
 		}
@@ -83,12 +83,12 @@ namespace ServerStandIn
 		/// <summary>
 		/// The path segment that stood where the route has {name}.
 		/// </summary>
-		public static string RouteValue(HttpListenerContext context, string name)
+		private static string RouteValue(HttpListenerContext context, string name)
 		{
 			return RouteValues.TryGetValue(context, out var values) && values.TryGetValue(name, out var value) ? Uri.UnescapeDataString(value) : null;
 		}
 
-		public static string ReadBody(HttpListenerContext context)
+		private static string ReadBody(HttpListenerContext context)
 		{
 			using (var reader = new StreamReader(context.Request.InputStream, Encoding.UTF8))
 			{

@@ -18,7 +18,7 @@ namespace ServerStandIn
 
 		private readonly object metricsLock = new object();
 
-		public void MapWorkspaceRoutes()
+		private void MapWorkspaceRoutes()
 		{
 			this.Map("GET", "/Relativity.REST/Relativity/Workspace", this.QueryWorkspaces);
 			this.Map("POST", RestApi + "Relativity.Services.ResourcePool.IResourcePoolModule/Resource%20Pool%20Service/QueryAsync", c => this.QueryData(c, d => d.ResourcePools));

@@ -36,6 +36,7 @@ namespace Backend.Tests.RelativityTransfer
 		{
 			Directory.CreateDirectory(Path.Combine(this.folder, "shares", "T001", "Files", "Temp"));
 			Directory.CreateDirectory(Path.Combine(this.folder, "shares", "files2"));
+			Directory.CreateDirectory(Path.Combine(this.folder, "bcp"));
 			File.WriteAllText(Path.Combine(this.folder, "shares", "T001", "Files", "Temp", "a.txt"), "hello");
 			File.WriteAllText(Path.Combine(this.folder, "shares", "T001", "Files", "b.txt"), "world!");
 			this.instance = JObject.FromObject(new

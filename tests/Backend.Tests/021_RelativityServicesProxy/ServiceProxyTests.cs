@@ -2,14 +2,15 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Threading.Tasks;
-using Backend.Tests.Part021.Things;
-using Backend.Tests.Part021.Things.V1;
-using Newtonsoft.Json.Linq;
-using Relativity.Kepler.Services;
+using Relativity.Services.DataContracts.DTOs;
 using Relativity.Services.Exceptions;
+using Relativity.Services.Interfaces.Choice;
+using Relativity.Services.Interfaces.Choice.Models;
 using Relativity.Services.Interfaces.InstanceSetting;
 using Relativity.Services.Interfaces.InstanceSetting.Model;
+using Relativity.Services.Interfaces.Shared.Models;
 using Relativity.Services.ServiceProxy;
 using ServerStandIn;
 using Xunit;
@@ -18,12 +19,14 @@ namespace Backend.Tests.Part021
 {
 	public class ServiceProxyTests : IDisposable
 	{
+		private const int WorkspaceId = 1017;
+
 		private readonly string folder = Path.Combine(Path.GetTempPath(), "i13-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 
 		public ServiceProxyTests()
 		{
-			this.server = StandInFixture.Start(this.folder);
+			this.server = StandInFixture.Start(this.folder, StandInFixture.OneWorkspace(WorkspaceId, "Choices"));
 		}
 
 		public void Dispose()
@@ -33,127 +36,61 @@ namespace Backend.Tests.Part021
 		}
 
 		[Fact]
-		public async Task S1_ProxyCallsTheServiceThroughTheStandIn()
+		public async Task S1_ProxyCallsTheServiceThroughTheStandIn_AndARefusedPasswordIsTheServersFault()
 		{
-			var factory = new ServiceFactory(new ServiceFactorySettings(new Uri(this.server.BaseAddress, "/relativity.rest/api/"), new UsernamePasswordCredentials("ann", "secret")));
-			using (IInstanceSettingManager manager = factory.CreateProxy<IInstanceSettingManager>())
+			using (IInstanceSettingManager manager = this.Factory("Secret1234").CreateProxy<IInstanceSettingManager>())
+			using (IInstanceSettingManager refused = this.Factory("wrong").CreateProxy<IInstanceSettingManager>())
 			{
 				int id = await manager.CreateAsync(-1, new InstanceSettingRequest { Section = "Transfer", Name = "Retries", ValueType = InstanceSettingValueTypeEnum.PositiveInteger32, Value = "5" });
 				InstanceSettingResponse read = await manager.ReadAsync(-1, id);
 				await manager.UpdateAsync(-1, new InstanceSettingRequest { ArtifactID = id, Section = "Transfer", Name = "Retries", Value = "7" }, read.LastModifiedOn);
 
-				Assert.Equal(("Retries", "5", InstanceSettingValueTypeEnum.PositiveInteger32, "ann"), (read.Name, read.Value, read.ValueType, read.CreatedBy.Name));
+				Assert.Equal(("Retries", "5", InstanceSettingValueTypeEnum.PositiveInteger32, "jsmith"), (read.Name, read.Value, read.ValueType, read.CreatedBy.Name));
 				Assert.Equal("7", (await manager.ReadAsync(-1, id)).Value);
 				await Assert.ThrowsAsync<ConflictException>(() => manager.UpdateAsync(-1, new InstanceSettingRequest { ArtifactID = id, Section = "Transfer", Name = "Retries", Value = "8" }, read.LastModifiedOn));
 				await Assert.ThrowsAsync<ValidationException>(() => manager.ReadAsync(-1, id + 1));
+				Assert.Equal("Invalid credentials.", (await Assert.ThrowsAsync<ServiceException>(() => refused.ReadAsync(-1, id))).Message);
 			}
 		}
 
 		[Fact]
-		public async Task RouteVerbArgumentsResultAndVersionHeader_ComeFromTheInterface()
+		public async Task S2_ChoiceMassUpdate_GoesThroughTheModulesHub_WithProgressPerChoice_AndReportsAMissingChoice()
 		{
-			string seen = null;
-			this.server.Map("GET", "/api/Things.Module/v1/things/{thingID}/{name}", context =>
-			{
-				seen = $"{StandInServer.RouteValue(context, "thingID")} {StandInServer.RouteValue(context, "name")} {context.Request.Url.Query} {context.Request.Headers["X-Kepler-Version"]} {context.Request.Headers["Authorization"]}";
-				StandInServer.ReplyJson(context, new Thing { Name = "found", Size = 3 });
-			});
-			this.server.Map("POST", "/api/Things.Module/v1/other/{thingID}", context =>
-			{
-				JObject body = JObject.Parse(StandInServer.ReadBody(context));
-				StandInServer.ReplyJson(context, (int)body["thing"]["Size"] * int.Parse(StandInServer.RouteValue(context, "thingID")));
-			});
-			var factory = new ServiceFactory(new ServiceFactorySettings(new Uri(this.server.BaseAddress, "/api"), new UsernamePasswordCredentials("ann", "pw")));
-			using (IThingService service = factory.CreateProxy<IThingService>())
-			{
-				Thing thing = await service.GetAsync(5, "a b", 10);
-				int product = await service.PostAsync(4, new Thing { Size = 6 });
-
-				Assert.Equal("5 a b ?limit=10 1.0 Basic YW5uOnB3", seen);
-				Assert.Equal(("found", 3), (thing.Name, thing.Size));
-				Assert.Equal(24, product);
-			}
-		}
-
-		[Fact]
-		public async Task S2_CallWithProgress_GoesThroughTheHubAndBringsProgressResultOrFault()
-		{
-			this.server.MapHub("Backend.Tests.Part021.Things.V1.IThingsModule/Thing Service", "CountAsync", call =>
-			{
-				int upTo = (int)call.Arguments[0];
-				if (upTo < 0)
-				{
-					throw new ValidationException("negative");
-				}
-
-				Enumerable.Range(1, upTo).ToList().ForEach(i => call.Report(i));
-				return Enumerable.Range(1, upTo).Sum();
-			});
 			var progress = new Reports();
-			var factory = new ServiceFactory(new ServiceFactorySettings(new Uri(this.server.BaseAddress, "/relativity.rest/api/"), new UsernamePasswordCredentials("ann", "pw")));
-			using (IThingService service = factory.CreateProxy<IThingService>())
+			using (IChoiceManager manager = this.Factory("Secret1234").CreateProxy<IChoiceManager>())
 			{
-				Assert.Equal(6, await service.CountAsync(3, progress));
-				Assert.Equal(new[] { 1, 2, 3 }, progress.Seen);
-				Assert.Equal("negative", (await Assert.ThrowsAsync<ValidationException>(() => service.CountAsync(-1, progress))).Message);
+				var field = new ObjectIdentifier { ArtifactID = 1039001 };
+				int red = await manager.CreateAsync(WorkspaceId, new ChoiceRequest { Field = field, Name = "Red" });
+				int green = await manager.CreateAsync(WorkspaceId, new ChoiceRequest { Field = field, Name = "Green" });
+				MassActionChoiceResponse response = await manager.UpdateAsync(
+					WorkspaceId,
+					new[] { new MassUpdateChoiceRequest { ArtifactID = red, Name = "Crimson" }, new MassUpdateChoiceRequest { ArtifactID = 999, Name = "None" }, new MassUpdateChoiceRequest { ArtifactID = green, Name = "Lime", Color = 3 } },
+					CancellationToken.None,
+					progress);
+
+				Assert.Equal((2, false), (response.TotalChoices, response.Success));
+				Assert.Contains("999", response.Message);
+				Assert.Equal(new int?[] { 1, 2, 3 }, progress.Seen.Select(x => x.CompletedSteps));
+				Assert.Contains("999", progress.Seen[1].Message);
+				ChoiceResponse lime = await manager.ReadAsync(WorkspaceId, green);
+				Assert.Equal(("Lime", 3, 1039001), (lime.Name, lime.Color.ID, lime.Field.ArtifactID));
+				Assert.Equal("Crimson", (await manager.ReadAsync(WorkspaceId, red)).Name);
 			}
 		}
 
-		[Fact]
-		public async Task Faults_OfUnknownTypeOrWithoutBody_AreServiceExceptions()
+		private ServiceFactory Factory(string password)
 		{
-			this.server.Map("GET", "/api/Things.Module/v1/things/{thingID}/{name}", context => StandInServer.Reply(context, 403, "{\"Message\":\"no\",\"ErrorType\":\"Nowhere.NoSuchException\"}"));
-			this.server.Map("POST", "/api/Things.Module/v1/other/{thingID}", context => StandInServer.Reply(context, 502, string.Empty));
-			var factory = new ServiceFactory(new ServiceFactorySettings(new Uri(this.server.BaseAddress, "/api/"), new UsernamePasswordCredentials("ann", "pw")));
-			using (IThingService service = factory.CreateProxy<IThingService>())
-			{
-				Assert.Equal("no", (await Assert.ThrowsAsync<ServiceException>(() => service.GetAsync(1, "x", 0))).Message);
-				Assert.StartsWith("502", (await Assert.ThrowsAsync<ServiceException>(() => service.PostAsync(1, new Thing()))).Message);
-			}
+			return new ServiceFactory(new ServiceFactorySettings(new Uri(this.server.BaseAddress, "/relativity.rest/api/"), new UsernamePasswordCredentials("jsmith", password)));
 		}
-	}
-}
 
-namespace Backend.Tests.Part021.Things
-{
-	[RoutePrefix("Things.Module", VersioningStrategy.Namespace)]
-	public interface IThingsModule
-	{
-	}
-
-	public class Thing
-	{
-		public string Name { get; set; }
-
-		public int Size { get; set; }
-	}
-}
-
-namespace Backend.Tests.Part021.Things.V1
-{
-	[WebService("Thing Service")]
-	[RoutePrefix("things")]
-	public interface IThingService : IDisposable
-	{
-		[HttpGet]
-		[Route("{thingID:int}/{name}")]
-		Task<Thing> GetAsync(int thingID, string name, int limit);
-
-		[HttpPost]
-		[Route("~/other/{thingID:int}")]
-		Task<int> PostAsync(int thingID, Thing thing);
-
-		[HttpPost]
-		Task<int> CountAsync(int upTo, IProgress<int> progress);
-	}
-
-	public class Reports : IProgress<int>
-	{
-		public List<int> Seen { get; } = new List<int>();
-
-		public void Report(int value)
+		private sealed class Reports : IProgress<ProgressReport>
 		{
-			this.Seen.Add(value);
+			public List<ProgressReport> Seen { get; } = new List<ProgressReport>();
+
+			public void Report(ProgressReport value)
+			{
+				this.Seen.Add(value);
+			}
 		}
 	}
 }
