@@ -32,11 +32,6 @@ namespace ServicesExample
 			}
 
 			var factory = new ServiceFactory(new ServiceFactorySettings(new Uri(args[0]), new UsernamePasswordCredentials(args[1], args[2])));
-			if (args[3].StartsWith("choice-"))
-			{
-				return Choices(factory, args);
-			}
-
 			using (IInstanceSettingManager manager = factory.CreateProxy<IInstanceSettingManager>())
 			{
 				try
@@ -60,6 +55,11 @@ namespace ServicesExample
 							manager.DeleteAsync(-1, int.Parse(args[4])).GetAwaiter().GetResult();
 							Console.WriteLine("deleted " + args[4]);
 							break;
+						case "choice-create":
+						case "choice-update":
+						case "choice-read":
+							Choices(factory, args);
+							break;
 						default:
 							Console.WriteLine("unknown command " + args[3]);
 							return 1;
@@ -75,44 +75,34 @@ namespace ServicesExample
 			return 0;
 		}
 
-		private static int Choices(ServiceFactory factory, string[] args)
+		/// <summary>
+		/// The choice manager's commands; a fault goes to the caller.
+		/// </summary>
+		private static void Choices(ServiceFactory factory, string[] args)
 		{
 			int workspaceId = int.Parse(args[4]);
 			using (IChoiceManager manager = factory.CreateProxy<IChoiceManager>())
 			{
-				try
+				switch (args[3])
 				{
-					switch (args[3])
-					{
-						case "choice-create":
-							var field = new ObjectIdentifier { ArtifactID = int.Parse(args[5]) };
-							foreach (string name in args.Skip(6))
-							{
-								Console.WriteLine($"created {manager.CreateAsync(workspaceId, new ChoiceRequest { Field = field, Name = name }).GetAwaiter().GetResult()} {name}");
-							}
+					case "choice-create":
+						var field = new ObjectIdentifier { ArtifactID = int.Parse(args[5]) };
+						foreach (string name in args.Skip(6))
+						{
+							Console.WriteLine($"created {manager.CreateAsync(workspaceId, new ChoiceRequest { Field = field, Name = name }).GetAwaiter().GetResult()} {name}");
+						}
 
-							break;
-						case "choice-update":
-							MassUpdateChoiceRequest[] updates = args.Skip(5).Select(x => x.Split(new[] { '=' }, 2)).Select(x => new MassUpdateChoiceRequest { ArtifactID = int.Parse(x[0]), Name = x[1] }).ToArray();
-							MassActionChoiceResponse response = manager.UpdateAsync(workspaceId, updates, CancellationToken.None, new PrintProgress()).GetAwaiter().GetResult();
-							Console.WriteLine(JsonConvert.SerializeObject(response));
-							break;
-						case "choice-read":
-							Console.WriteLine(JsonConvert.SerializeObject(manager.ReadAsync(workspaceId, int.Parse(args[5])).GetAwaiter().GetResult(), Formatting.Indented));
-							break;
-						default:
-							Console.WriteLine("unknown command " + args[3]);
-							return 1;
-					}
-				}
-				catch (Exception exception)
-				{
-					Console.WriteLine($"{exception.GetType().FullName}: {exception.Message}");
-					return 2;
+						break;
+					case "choice-update":
+						MassUpdateChoiceRequest[] updates = args.Skip(5).Select(x => x.Split(new[] { '=' }, 2)).Select(x => new MassUpdateChoiceRequest { ArtifactID = int.Parse(x[0]), Name = x[1] }).ToArray();
+						MassActionChoiceResponse response = manager.UpdateAsync(workspaceId, updates, CancellationToken.None, new PrintProgress()).GetAwaiter().GetResult();
+						Console.WriteLine(JsonConvert.SerializeObject(response));
+						break;
+					default:
+						Console.WriteLine(JsonConvert.SerializeObject(manager.ReadAsync(workspaceId, int.Parse(args[5])).GetAwaiter().GetResult(), Formatting.Indented));
+						break;
 				}
 			}
-
-			return 0;
 		}
 
 		/// <summary>
