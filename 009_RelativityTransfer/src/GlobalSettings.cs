@@ -6,6 +6,8 @@ namespace Relativity.Transfer
 	using System.Net;
 	using System.Security.Cryptography;
 
+	using Relativity.Transfer.Resources;
+
 	/// <summary>
 	/// The application-wide settings shared by every transfer client and job.
 	/// </summary>
@@ -20,9 +22,16 @@ namespace Relativity.Transfer
 			this.CloudFileShareRegexPatterns = new List<string>();
 			this.CommandLineModeEnabled = false;
 			this.FatalHttpStatusCodes = new List<HttpStatusCode> { HttpStatusCode.BadRequest, HttpStatusCode.Unauthorized, HttpStatusCode.Forbidden, HttpStatusCode.NotFound };
-			this.FatalHttpStatusCodeDetailedMessage = code => $"The HTTP request failed with the fatal status code {(int)code} ({code}).";
+			this.FatalHttpStatusCodeDetailedMessage = code => code switch
+			{
+				HttpStatusCode.BadRequest => CoreStrings.HttpBadRequestFatalMessage,
+				HttpStatusCode.Unauthorized => CoreStrings.HttpUnauthorizedFatalMessage,
+				HttpStatusCode.Forbidden => CoreStrings.HttpForbiddenFatalMessage,
+				HttpStatusCode.NotFound => CoreStrings.HttpNotFoundFatalMessage,
+				_ => string.Empty
+			};
 			this.FatalWebExceptionStatusCodes = new List<WebExceptionStatus> { WebExceptionStatus.TrustFailure };
-			this.FatalWebExceptionStatusCodeDetailedMessage = status => $"The web request failed with the fatal status {status}.";
+			this.FatalWebExceptionStatusCodeDetailedMessage = status => status == WebExceptionStatus.TrustFailure ? CoreStrings.WebExceptionTrustFailureMessage : string.Empty;
 			this.MaxBytesPerBatch = 10L * 1024 * 1024 * 1024;
 			this.MaxFilesPerBatch = 50000;
 			this.MemoryProtectionScope = MemoryProtectionScope.SameProcess;

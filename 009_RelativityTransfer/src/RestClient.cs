@@ -17,7 +17,8 @@ namespace Relativity.Transfer
 	/// Sends REST requests to the Relativity server over <see cref="HttpClient"/>. A request that fails with a
 	/// transient error (no response, a timeout, or a status code outside
 	/// <see cref="IGlobalSettings.FatalHttpStatusCodes"/>) is retried up to the maximum retry attempts with the
-	/// caller's wait schedule; a fatal status code fails at once.
+	/// caller's wait schedule; a fatal status code, or a web exception status in
+	/// <see cref="IGlobalSettings.FatalWebExceptionStatusCodes"/>, fails at once.
 	/// </summary>
 	internal class RestClient : IRestClient
 	{
@@ -115,7 +116,7 @@ namespace Relativity.Transfer
 				try
 				{
 					return await Policy
-						.Handle<HttpRequestException>()
+						.Handle<HttpRequestException>(exception => !IsFatal(exception))
 						.Or<TaskCanceledException>(exception => !token.IsCancellationRequested)
 						.Or<TransferException>(exception => !exception.Fatal)
 						.WaitAndRetryAsync(this.maxRetryAttempts, sleepDurationProvider, onRetry)
@@ -143,10 +144,21 @@ namespace Relativity.Transfer
 				}
 				catch (HttpRequestException exception)
 				{
+					bool fatal = IsFatal(exception);
 					string message = string.Format(CultureInfo.CurrentCulture, CoreStrings.HttpNoStatusExceptionMessage, exception.InnerException?.Message ?? exception.Message);
-					throw new TransferException(message, exception, false);
+					if (fatal)
+					{
+						message += " " + GlobalSettings.Instance.FatalWebExceptionStatusCodeDetailedMessage(((WebException)exception.InnerException).Status);
+					}
+
+					throw new TransferException(message.Trim(), exception, fatal);
 				}
 			}
+		}
+
+		private static bool IsFatal(HttpRequestException exception)
+		{
+			return exception.InnerException is WebException web && GlobalSettings.Instance.FatalWebExceptionStatusCodes.Contains(web.Status);
 		}
 
 		private TransferException CreateStatusCodeException(

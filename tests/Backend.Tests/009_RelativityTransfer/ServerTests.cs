@@ -4,6 +4,8 @@ namespace Backend.Tests.RelativityTransfer
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
+	using System.Net;
+	using System.Net.Http;
 	using System.Threading;
 	using System.Threading.Tasks;
 	using Newtonsoft.Json;
@@ -249,6 +251,25 @@ namespace Backend.Tests.RelativityTransfer
 
 			Assert.Equal((3, true), (calls, result.Success));
 			Assert.Equal((1, true), (fatalCalls, fatal.Fatal));
+		}
+
+		[Fact]
+		public async Task RestClient_FailsAtOnce_OnAFatalWebExceptionStatus()
+		{
+			// Under .NET Framework a server certificate that is not trusted ends the send with an HttpRequestException
+			// over a WebException (TrustFailure); Mono's handler gives none, so the request's error text raises it.
+			int calls = 0, retries = 0;
+			this.server.Map("POST", "/untrusted", c =>
+			{
+				calls++;
+				StandInServer.Reply(c, 503, "{}");
+			});
+			var client = new RestClient(new HttpConnectionInfo(this.Connection()), this.log, 30, 3);
+
+			var fatal = await Assert.ThrowsAsync<TransferException>(() => client.RequestJsonPostAsync("/untrusted", "{}", n => TimeSpan.FromMilliseconds(10), (e, t, c) => retries++, code => "untrusted", code => throw new HttpRequestException("send failed", new WebException("trust", WebExceptionStatus.TrustFailure)), CancellationToken.None));
+
+			Assert.Equal((1, 0, true), (calls, retries, fatal.Fatal));
+			Assert.EndsWith(Relativity.Transfer.Resources.CoreStrings.WebExceptionTrustFailureMessage, fatal.Message);
 		}
 
 		[Fact]
