@@ -6,29 +6,15 @@ namespace Relativity.Transfer
 	/// A file share of the server's resource pools: its identity, document root, credential and,
 	/// for cloud instances, the share number and tenant taken from its name.
 	/// </summary>
-	public abstract class RelativityFileShareBase
+	public abstract class RelativityFileShareBase : FileStorageBase
 	{
 		public int ArtifactId { get; protected set; }
 
 		public AsperaCredential AsperaCredential { get; protected set; }
 
-		public bool CloudInstance { get; protected set; }
-
-		public Credential Credential { get; protected set; }
-
 		public string DocRoot { get; protected set; }
 
-		public string Error { get; protected set; }
-
-		public string Name { get; protected set; }
-
-		public int Number { get; protected set; }
-
 		public ResourceServerType ResourceServerType { get; protected set; }
-
-		public string TenantId { get; protected set; }
-
-		public abstract string Url { get; }
 
 		/// <summary>
 		/// Tells whether the path lies in this file share, comparing with either slash.
