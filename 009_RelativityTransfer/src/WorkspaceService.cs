@@ -98,7 +98,13 @@ namespace Relativity.Transfer
 			}
 
 			IEnumerable<Workspace> workspaces = await this.GetAllWorkspacesAsync($"('Case Artifact ID' == {workspaceArtifactId})", true, token).ConfigureAwait(false);
-			return workspaces.FirstOrDefault() ?? throw new TransferException(CoreStrings.WorkspaceNotFoundExceptionMessage);
+			Workspace workspace = workspaces.FirstOrDefault() ?? throw new TransferException(CoreStrings.WorkspaceNotFoundExceptionMessage);
+			using (var cache = new MemoryCacheRepository(TransferCache.Default))
+			{
+				cache.Upsert(CoreMemoryCacheKeys.CreateWorkspaceKey(this.ConnectionInfo.Host, workspaceArtifactId), workspace);
+			}
+
+			return workspace;
 		}
 
 		public Task<IEnumerable<FileShareResourceServer>> GetFileShareResourceServersAsync()
