@@ -1,11 +1,13 @@
 namespace Relativity.Transfer
 {
 	using System;
+	using System.Collections.Concurrent;
 
 	/// <summary>
 	/// A transfer request's event hub: the jobs and clients publish the request's status, its paths'
 	/// progress and issues, retries and statistics here, and the caller subscribes to the events.
-	/// Events are raised on the publishing thread.
+	/// Events are queued and raised in order, one at a time, by the subscriber: the publishing thread that finds
+	/// none at work raises its own event and any queued meanwhile.
 	/// </summary>
 	public sealed class TransferContext
 	{
@@ -14,6 +16,12 @@ namespace Relativity.Transfer
 		public const double DefaultLargeFileProgressRateSeconds = 1.0;
 
 		private readonly object syncRoot = new object();
+
+		private readonly object subscriberRoot = new object();
+
+		private readonly ConcurrentQueue<Action> queuedEvents = new ConcurrentQueue<Action>();
+
+		private volatile int subscriberRun;
 
 		private DateTime? lastStatisticsTimestamp;
 
@@ -58,14 +66,22 @@ namespace Relativity.Transfer
 		public double StatisticsRateSeconds { get; set; }
 
 		/// <summary>
-		/// Forgets what the last run published, so a new run starts afresh.
+		/// Forgets what the last run published and drops the events still queued, so a new run starts afresh.
 		/// </summary>
-		/// <param name="stopSubscriber">Given when the run stops for a retry.</param>
+		/// <param name="stopSubscriber">Given when the run stops for a retry: the subscriber stops after the event it raises.</param>
 		public void Clear(bool stopSubscriber = false)
 		{
 			lock (this.syncRoot)
 			{
 				this.lastStatisticsTimestamp = null;
+				while (this.queuedEvents.TryDequeue(out _))
+				{
+				}
+
+				if (stopSubscriber)
+				{
+					this.subscriberRun++;
+				}
 			}
 		}
 
@@ -78,28 +94,28 @@ namespace Relativity.Transfer
 
 			if (this.LargeFileProgressEnabled)
 			{
-				this.LargeFileProgress?.Invoke(this, args);
+				this.Raise(() => this.LargeFileProgress?.Invoke(this, args));
 			}
 		}
 
 		public void PublishTransferJobRetry(ITransferRequest request, int count, int maxAttempts)
 		{
-			this.TransferJobRetry?.Invoke(this, new TransferJobRetryEventArgs(request, count, maxAttempts));
+			this.Raise(() => this.TransferJobRetry?.Invoke(this, new TransferJobRetryEventArgs(request, count, maxAttempts)));
 		}
 
 		public void PublishTransferPathIssue(ITransferRequest request, ITransferIssue issue)
 		{
-			this.TransferPathIssue?.Invoke(this, new TransferPathIssueEventArgs(request, issue));
+			this.Raise(() => this.TransferPathIssue?.Invoke(this, new TransferPathIssueEventArgs(request, issue)));
 		}
 
 		public void PublishTransferPathProgress(ITransferRequest request, TransferPathResult result)
 		{
-			this.TransferPathProgress?.Invoke(this, new TransferPathProgressEventArgs(request, result));
+			this.Raise(() => this.TransferPathProgress?.Invoke(this, new TransferPathProgressEventArgs(request, result)));
 		}
 
 		public void PublishTransferRequest(ITransferRequest request, TransferRequestStatus status)
 		{
-			this.TransferRequest?.Invoke(this, new TransferRequestEventArgs(request, status));
+			this.Raise(() => this.TransferRequest?.Invoke(this, new TransferRequestEventArgs(request, status)));
 		}
 
 		public void PublishTransferStatistics(ITransferRequest request, ITransferStatistics statistics)
@@ -128,7 +144,20 @@ namespace Relativity.Transfer
 				this.lastStatisticsTimestamp = now;
 			}
 
-			this.TransferStatistics?.Invoke(this, new TransferStatisticsEventArgs(request, statistics));
+			this.Raise(() => this.TransferStatistics?.Invoke(this, new TransferStatisticsEventArgs(request, statistics)));
+		}
+
+		private void Raise(Action raise)
+		{
+			this.queuedEvents.Enqueue(raise);
+			lock (this.subscriberRoot)
+			{
+				int run = this.subscriberRun;
+				while (run == this.subscriberRun && this.queuedEvents.TryDequeue(out Action next))
+				{
+					next();
+				}
+			}
 		}
 	}
 }
