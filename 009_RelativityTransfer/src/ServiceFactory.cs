@@ -244,7 +244,7 @@ namespace Relativity.Transfer
 		{
 			var configurationWebapiRetriever = new InstanceSettingsConfigurationWebApiRetriever(
 				this.TransferLog,
-				new WebApiInstanceSettingsRetriever(this, this.ConnectionInfo, this.TransferLog));
+				new InstanceSettingService(new WebApiInstanceSettingsRetriever(this, this.ConnectionInfo, this.TransferLog), this.ConnectionInfo, this.TransferLog));
 
 			// The Kepler retriever's REST client gets the factory timeout and a fixed 1 for its
 			// final argument, not MaxRetryAttempts.

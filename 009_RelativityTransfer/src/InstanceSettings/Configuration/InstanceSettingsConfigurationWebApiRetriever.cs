@@ -6,37 +6,29 @@ namespace Relativity.Transfer.InstanceSettings.Configuration
 
 	/// <summary>
 	/// Builds the configuration from the instance settings the legacy Web API returns: the cloud flag
-	/// (Relativity.Core/CloudInstance) and the max allowed target data rate
-	/// (Relativity.DataTransfer/TapiMaxAllowedTargetDataRateMbps).
+	/// (<see cref="InstanceSettingService.GetCloudInstanceAsync"/>) and the max allowed target data rate
+	/// (<see cref="GlobalInstanceSettings"/>).
 	/// </summary>
 	internal class InstanceSettingsConfigurationWebApiRetriever : IInstanceSettingsConfigurationRetriever
 	{
-		private const string DataTransferSection = "Relativity.DataTransfer";
-		private const string MaxAllowedTargetDataRateSetting = "TapiMaxAllowedTargetDataRateMbps";
-
 		private readonly ITransferLog transferLog;
-		private readonly IInstanceSettingRetriever instanceSettingRetriever;
+		private readonly IInstanceSettingService instanceSettingService;
 
-		public InstanceSettingsConfigurationWebApiRetriever(ITransferLog transferLog, IInstanceSettingRetriever instanceSettingRetriever)
+		public InstanceSettingsConfigurationWebApiRetriever(ITransferLog transferLog, IInstanceSettingService instanceSettingService)
 		{
 			this.transferLog = transferLog ?? throw new ArgumentNullException(nameof(transferLog));
-			this.instanceSettingRetriever = instanceSettingRetriever ?? throw new ArgumentNullException(nameof(instanceSettingRetriever));
+			this.instanceSettingService = instanceSettingService ?? throw new ArgumentNullException(nameof(instanceSettingService));
 		}
 
 		public async Task<InstanceSettingsConfiguration> GetConfigurationAsync(CancellationToken token)
 		{
-			InstanceSetting cloudInstance = await this.instanceSettingRetriever
-				.GetSingleAsync(InstanceSettingService.CloudInstanceSectionName, InstanceSettingService.CloudInstanceName, token)
-				.ConfigureAwait(false);
-			InstanceSetting maxRate = await this.instanceSettingRetriever
-				.GetSingleAsync(DataTransferSection, MaxAllowedTargetDataRateSetting, token)
-				.ConfigureAwait(false);
-
-			// A missing or unparsable value reads as "not cloud" and "no limit".
+			// A missing or unparsable value reads as "not cloud" and "no limit"; so does a negative rate.
+			bool cloudInstance = await this.instanceSettingService.GetCloudInstanceAsync(token).ConfigureAwait(false);
+			int? maxRate = await new GlobalInstanceSettings(this.instanceSettingService, this.transferLog).GetMaxAllowedTargetDataRateMbpsAsync().ConfigureAwait(false);
 			var configuration = new InstanceSettingsConfiguration
 			{
-				IsCloudInstance = cloudInstance != null && bool.TryParse(cloudInstance.Value, out bool isCloud) && isCloud,
-				MaxAllowedTargetDataRateMbpsAsync = maxRate != null && uint.TryParse(maxRate.Value, out uint rate) ? rate : (uint?)null
+				IsCloudInstance = cloudInstance,
+				MaxAllowedTargetDataRateMbpsAsync = maxRate >= 0 ? (uint?)maxRate : null
 			};
 
 			this.transferLog.LogDebug(
