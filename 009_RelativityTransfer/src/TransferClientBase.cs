@@ -4,6 +4,8 @@ namespace Relativity.Transfer
 	using System.Threading;
 	using System.Threading.Tasks;
 
+	using Relativity.Transfer.Resources;
+
 	/// <summary>
 	/// The base of the transfer clients (file share, HTTP, Aspera, Azure): it holds the connection,
 	/// configuration, log and workspace, configures the client once before its first support check or
@@ -214,7 +216,7 @@ namespace Relativity.Transfer
 		/// </summary>
 		protected virtual IPathEnumerator OnCreateRemotePathEnumerator()
 		{
-			throw new NotSupportedException($"The {this.DisplayName} transfer client does not enumerate remote paths.");
+			throw new NotSupportedException(CoreStrings.RemotePathEnumeratorNotSupported);
 		}
 
 		protected abstract Task<IConnectionCheckResult> OnExecConnectionCheckAsync(DiagnosticsContext context, CancellationToken token);
