@@ -43,12 +43,13 @@ namespace Relativity.Transfer
 			// from scratch.
 			this.CleanupResources();
 
-			//if incoming catalog is null, default to the plug-in directory's catalog
+			//if incoming catalog is null, default to the assembly catalog
 			if (this.ComposablePartCatalog == null)
 			{
-				// The clients are built as assemblies of their own, so with no catalog supplied
-				// the plug-in directory's transfer assemblies are scanned (GlobalSettings).
-				this.ComposablePartCatalog = new DirectoryCatalog2(this.Log);
+				// GetCallingAssembly is the assembly that called Search, so with no catalog
+				// supplied only that assembly is scanned for plugins.
+				Assembly asm = Assembly.GetCallingAssembly();
+				this.ComposablePartCatalog = new AssemblyCatalog(asm);
 			}
 
 			// The named exported values below are added to this container, so plugins can import
@@ -77,10 +78,11 @@ namespace Relativity.Transfer
 
 			this.CleanupResources();
 
-			//if incoming catalog is null, default to the plug-in directory's catalog
+			//if incoming catalog is null, default to the assembly catalog
 			if (this.ComposablePartCatalog == null)
 			{
-				this.ComposablePartCatalog = new DirectoryCatalog2(this.Log);
+				Assembly asm = Assembly.GetCallingAssembly();
+				this.ComposablePartCatalog = new AssemblyCatalog(asm);
 			}
 
 			this.CompositionContainer = new CompositionContainer(this.ComposablePartCatalog);

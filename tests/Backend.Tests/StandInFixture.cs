@@ -2,7 +2,6 @@ namespace Backend.Tests
 {
 	using System;
 	using System.IO;
-	using System.Linq;
 	using System.Net;
 	using System.Net.Sockets;
 	using Relativity.Transfer;
@@ -33,24 +32,34 @@ namespace Backend.Tests
 			return server;
 		}
 
-		/// <summary>
-		/// The one client of the kind that the plug-in service finds for user jsmith's connection to the stand-in's
-		/// workspace.
-		/// </summary>
-		public static Lazy<ITransferClient, ITransferClientMetadata> FindClient(TransferClientPluginService plugins, StandInServer server, int workspaceId, ClientConfiguration configuration, WellKnownTransferClient client, string password = "Secret1234")
+		/// <summary>The transfer host for user jsmith's connection to the stand-in's workspace.</summary>
+		public static RelativityTransferHost Host(StandInServer server, int workspaceId, string password = "Secret1234")
 		{
-			var connection = new RelativityConnectionInfo(server.BaseAddress, new BasicAuthenticationCredential("jsmith", password), workspaceId);
-			return Assert.Single(plugins.Search(connection, configuration), x => x.Metadata.Client == client);
+			return new RelativityTransferHost(new RelativityConnectionInfo(server.BaseAddress, new BasicAuthenticationCredential("jsmith", password), workspaceId), new RelativityTransfer.ListLog());
 		}
 
 		/// <summary>
-		/// Stops the stand-in. The transfer cache keys the server's look-ups by host: they go too, so that a later
-		/// test given the same port starts afresh.
+		/// The client of the kind that the host makes for the configuration, which names it; the host holds the client
+		/// and disposes of it.
+		/// </summary>
+		public static ITransferClient FindClient(RelativityTransferHost host, ClientConfiguration configuration, WellKnownTransferClient client)
+		{
+			ITransferClient found = host.CreateClient(configuration);
+			Assert.Equal(client, found?.Client);
+			return found;
+		}
+
+		/// <summary>
+		/// Stops the stand-in. The transfer cache keys the server's look-ups by host: the host's Clear drops them, so
+		/// that a later test given the same port starts afresh.
 		/// </summary>
 		public static void Stop(StandInServer server)
 		{
-			string host = server.BaseAddress.ToString().ToUpperInvariant();
-			TransferCache.Default.Where(x => x.Key.Contains("." + host)).Select(x => x.Key).ToList().ForEach(x => TransferCache.Default.Remove(x));
+			using (RelativityTransferHost host = Host(server, Workspace.AdminWorkspaceId))
+			{
+				host.Clear();
+			}
+
 			server.Dispose();
 		}
 

@@ -4,13 +4,13 @@ namespace Backend.Tests.RelativityTransferAspera
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
-	using Backend.Tests.RelativityTransfer;
 	using Relativity.Transfer;
+	using Relativity.Transfer.Aspera;
 	using ServerStandIn;
 	using Xunit;
 
 	/// <summary>
-	/// Job X8: the Aspera client found through the plug-in service, its credential from explicit Aspera keys,
+	/// Job X8: the Aspera client the transfer host makes, its credential from explicit Aspera keys,
 	/// moving a folder to the FASP stand-in's host (a folder named by a file: URL) and back.
 	/// </summary>
 	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
@@ -19,18 +19,19 @@ namespace Backend.Tests.RelativityTransferAspera
 		private const int WorkspaceId = 1000001;
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i18-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
-		private readonly TransferClientPluginService plugins = new TransferClientPluginService(new ListLog());
+		private readonly RelativityTransferHost host;
 
 		public AsperaClientTests()
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "local", "sub"));
 			Directory.CreateDirectory(Path.Combine(this.root, "remote"));
 			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo"));
+			this.host = StandInFixture.Host(this.server, WorkspaceId);
 		}
 
 		public void Dispose()
 		{
-			this.plugins.Dispose();
+			this.host.Dispose();
 			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
@@ -99,11 +100,11 @@ namespace Backend.Tests.RelativityTransferAspera
 
 		private ITransferClient FindClient(string host)
 		{
-			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
+			var configuration = new AsperaClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
 			configuration["aspera-host"] = host;
 			configuration["aspera-account-username"] = "aspera";
 			configuration["aspera-account-password"] = "secret";
-			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.Aspera).Value;
+			return StandInFixture.FindClient(this.host, configuration, WellKnownTransferClient.Aspera);
 		}
 	}
 }

@@ -11,7 +11,7 @@ namespace Backend.Tests.RelativityTransferFileShare
 	using Xunit;
 
 	/// <summary>
-	/// Jobs X4 and X5: the file share client found through the plug-in service, for a workspace of the server's
+	/// Jobs X4 and X5: the file share client the transfer host makes, for a workspace of the server's
 	/// stand-in whose default file location is a folder of this machine.
 	/// </summary>
 	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
@@ -20,18 +20,19 @@ namespace Backend.Tests.RelativityTransferFileShare
 		private const int WorkspaceId = 1000001;
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i16-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
-		private readonly TransferClientPluginService plugins = new TransferClientPluginService(new ListLog());
+		private readonly RelativityTransferHost host;
 
 		public FileShareClientTests()
 		{
 			Directory.CreateDirectory(Path.Combine(this.root, "local", "folder"));
 			Directory.CreateDirectory(Path.Combine(this.root, "back"));
 			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Demo", Path.Combine(this.root, "files")));
+			this.host = StandInFixture.Host(this.server, WorkspaceId);
 		}
 
 		public void Dispose()
 		{
-			this.plugins.Dispose();
+			this.host.Dispose();
 			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
@@ -89,7 +90,7 @@ namespace Backend.Tests.RelativityTransferFileShare
 		private ITransferClient FindClient(FileShareClientConfiguration configuration)
 		{
 			configuration.MaxHttpRetryAttempts = 1;
-			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.FileShare).Value;
+			return StandInFixture.FindClient(this.host, configuration, WellKnownTransferClient.FileShare);
 		}
 
 		private ITransferResult Run(ITransferClient client, ITransferRequest request, List<ITransferIssue> issues, params string[] paths)

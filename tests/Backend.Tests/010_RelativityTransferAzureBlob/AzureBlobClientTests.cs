@@ -3,9 +3,9 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	using System;
 	using System.IO;
 	using System.Linq;
-	using Backend.Tests.RelativityTransfer;
 	using Microsoft.Azure.Storage.Blob;
 	using Relativity.Transfer;
+	using Relativity.Transfer.AzureBlob;
 	using ServerStandIn;
 	using Xunit;
 
@@ -20,16 +20,17 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
 		private readonly CloudBlobContainer container = AzureJob.CreateContainer();
 		private readonly StandInServer server;
-		private readonly TransferClientPluginService plugins = new TransferClientPluginService(new ListLog());
+		private readonly RelativityTransferHost host;
 
 		public AzureBlobClientTests()
 		{
 			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), StandInFixture.OneWorkspace(WorkspaceId, "Azure", @"\\files\share\Azure"));
+			this.host = StandInFixture.Host(this.server, WorkspaceId);
 		}
 
 		public void Dispose()
 		{
-			this.plugins.Dispose();
+			this.host.Dispose();
 			StandInFixture.Stop(this.server);
 			this.container.DeleteIfExists();
 			Directory.Delete(this.root, true);
@@ -71,10 +72,10 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 
 		private ITransferClient FindClient(string containerName)
 		{
-			var settings = new ClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
+			var settings = new AzureBlobClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
 			settings["azure-storage-account-connection-string"] = AzureJob.Azurite;
 			settings["azure-blob-container-name"] = containerName;
-			return StandInFixture.FindClient(this.plugins, this.server, WorkspaceId, settings, WellKnownTransferClient.AzureBlob).Value;
+			return StandInFixture.FindClient(this.host, settings, WellKnownTransferClient.AzureBlob);
 		}
 
 		private ITransferResult Run(ITransferClient client, ITransferRequest request, params TransferPath[] paths)

@@ -2,7 +2,6 @@ namespace Backend.Tests.RelativityTransferHttp
 {
 	using System;
 	using System.Collections.Generic;
-	using System.ComponentModel.Composition.Hosting;
 	using System.IO;
 	using System.Linq;
 	using System.Net;
@@ -16,7 +15,7 @@ namespace Backend.Tests.RelativityTransferHttp
 	using Xunit;
 
 	/// <summary>
-	/// The HTTP client (part 016), found through the plug-in service, against the server's stand-in: jobs X6 and X7,
+	/// The HTTP client (part 016), made by the transfer host, against the server's stand-in: jobs X6 and X7,
 	/// then the rules of its file transfer service.
 	/// </summary>
 	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
@@ -103,9 +102,9 @@ namespace Backend.Tests.RelativityTransferHttp
 			var messages = new List<string>();
 			var diagnostics = new DiagnosticsContext();
 			diagnostics.DiagnosticMessage += (s, e) => messages.Add(e.Message);
-			using (var plugins = new TransferClientPluginService(new AssemblyCatalog(typeof(HttpClientConfiguration).Assembly), new ListLog()))
+			using (RelativityTransferHost host = StandInFixture.Host(this.server, WorkspaceId))
 			{
-				IConnectionCheckResult check = this.FindClient(plugins, "Secret1234", new HttpClientConfiguration()).ConnectionCheckAsync(diagnostics).Result;
+				IConnectionCheckResult check = StandInFixture.FindClient(host, new HttpClientConfiguration(), WellKnownTransferClient.Http).ConnectionCheckAsync(diagnostics).Result;
 
 				Assert.True(check.IsSuccessful, check.Message);
 				Assert.Contains(messages, m => m.Contains("Repository: " + this.FileShare));
@@ -169,10 +168,10 @@ namespace Backend.Tests.RelativityTransferHttp
 		/// </summary>
 		private ITransferResult Run(bool upload, string password, bool legacyWebApi, IEnumerable<TransferPath> paths)
 		{
-			using (var plugins = new TransferClientPluginService(new AssemblyCatalog(typeof(HttpClientConfiguration).Assembly), new ListLog()))
+			using (RelativityTransferHost host = StandInFixture.Host(this.server, WorkspaceId, password))
 			{
 				var configuration = new HttpClientConfiguration { HttpChunkSize = 1000, MaxHttpRetryAttempts = 0, MaxJobRetryAttempts = 0, UseLegacyWebApi = legacyWebApi };
-				ITransferClient client = this.FindClient(plugins, password, configuration);
+				ITransferClient client = StandInFixture.FindClient(host, configuration, WellKnownTransferClient.Http);
 				string target = upload ? this.FileShare : Path.Combine(this.root, "back");
 				ITransferRequest request = upload ? TransferRequest.ForUploadJob(target, new TransferContext()) : TransferRequest.ForDownloadJob(target, new TransferContext());
 				request.SubmitApmMetrics = false;
@@ -187,11 +186,6 @@ namespace Backend.Tests.RelativityTransferHttp
 					return job.CompleteAsync().Result;
 				}
 			}
-		}
-
-		private ITransferClient FindClient(TransferClientPluginService plugins, string password, ClientConfiguration configuration)
-		{
-			return StandInFixture.FindClient(plugins, this.server, WorkspaceId, configuration, WellKnownTransferClient.Http, password).Value;
 		}
 
 		/// <summary>

@@ -7,7 +7,10 @@ namespace Backend.Tests.RelativityTransferClient
 	using Relativity.Transfer.FileShare;
 	using Xunit;
 
-	/// <summary>Job X3: the plug-in service finds the built clients in the program's folder and a strategy chooses one.</summary>
+	/// <summary>
+	/// Job X3: the plug-in service, given the plug-in folder's catalog (as the transfer host gives it), finds the built
+	/// clients in the program's folder and a strategy chooses one.
+	/// </summary>
 	[Collection(PluginSearchCollection.Name)]
 	public class TransferClientPluginServiceTests
 	{
@@ -15,7 +18,8 @@ namespace Backend.Tests.RelativityTransferClient
 		public void FindsTheFileShareClientWithItsAttributesMetadataAndTheStrategyChoosesIt()
 		{
 			var connection = new RelativityConnectionInfo(new Uri("http://localhost:1/"), new BasicAuthenticationCredential("u", "p"), 1000001);
-			using (var plugins = new TransferClientPluginService(new ListLog()))
+			using (var catalog = new DirectoryCatalog2(new ListLog()))
+			using (var plugins = new TransferClientPluginService(catalog, new ListLog()))
 			{
 				Lazy<ITransferClient, ITransferClientMetadata>[] found = plugins.Search(connection, new FileShareClientConfiguration()).ToArray();
 				ITransferClientMetadata chosen = new TransferClientStrategy("FileShare;Http").GetSortedCandidates(connection, found.Select(x => x.Metadata)).First();

@@ -2,7 +2,6 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 {
 	using System;
 	using System.IO;
-	using Backend.Tests.RelativityTransfer;
 	using Backend.Tests.RelativityTransferAzureBlob;
 	using Relativity.Transfer;
 	using Relativity.Transfer.AzureFiles;
@@ -11,7 +10,7 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	using Xunit;
 
 	/// <summary>
-	/// Job X10 as far as it runs here (no Azure Files emulator): the client found through the plug-in service builds
+	/// Job X10 as far as it runs here (no Azure Files emulator): the client the transfer host makes builds
 	/// its job for a workspace of the server's stand-in, maps the UNC target onto the share, and the job's command checks
 	/// its settings before any file.
 	/// </summary>
@@ -20,16 +19,17 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	{
 		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
-		private readonly TransferClientPluginService plugins = new TransferClientPluginService(new ListLog());
+		private readonly RelativityTransferHost host;
 
 		public AzureFilesClientTests()
 		{
 			this.server = StandInFixture.Start(this.root, StandInFixture.OneWorkspace(1018, "Files", @"\\files\share\Files"));
+			this.host = StandInFixture.Host(this.server, 1018);
 		}
 
 		public void Dispose()
 		{
-			this.plugins.Dispose();
+			this.host.Dispose();
 			StandInFixture.Stop(this.server);
 			Directory.Delete(this.root, true);
 		}
@@ -37,13 +37,13 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 		[Fact]
 		public void TheFoundClientsJobChecksItsSettingsBeforeAnyFile()
 		{
-			var settings = new ClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
+			var settings = new AzureFilesClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
 			settings[AzureFilesClientConfigurationKeys.StorageAccountConnectionString] = "DefaultEndpointsProtocol=https;AccountName=demo;AccountKey=ZGVtbw==";
-			Lazy<ITransferClient, ITransferClientMetadata> found = StandInFixture.FindClient(this.plugins, this.server, 1018, settings, WellKnownTransferClient.AzureFiles);
+			ITransferClient found = StandInFixture.FindClient(this.host, settings, WellKnownTransferClient.AzureFiles);
 			var request = TransferRequest.ForUploadJob(@"\\files\share\Files\EDDS1018");
 			request.SubmitApmMetrics = false;
 
-			using (ITransferJob job = found.Value.CreateJobAsync(request).Result)
+			using (ITransferJob job = found.CreateJobAsync(request).Result)
 			{
 				var path = new TransferPath(Path.Combine(this.root, "instance.json"));
 				var e = Assert.Throws<TransferException>(() => job.AddPath(path));
@@ -52,7 +52,7 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 				Assert.Equal("/Files/EDDS1018", path.TargetPath);
 			}
 
-			Assert.Equal("Azure Files", found.Metadata.DisplayName);
+			Assert.Equal("Azure Files", found.DisplayName);
 		}
 	}
 }
