@@ -1,4 +1,5 @@
-// The Aspera client (part 002) found through the plug-in service (part 017): uploads a folder to the Aspera
+// The Aspera client (part 002) from the transfer host (part 017), by its configuration (the host's strategy would
+// pass it over: its support check needs the ascp program and an SSH server): uploads a folder to the Aspera
 // host and downloads it back. The credential comes from explicit Aspera keys (the auto-config's aspera-host,
 // aspera-account-username and aspera-account-password settings). The FASP engine is the stand-in
 // stubs/AsperaTransfer, whose "remote" host is a folder of this machine named by a file: URL.
@@ -9,6 +10,7 @@ namespace TransferExample
 	using System.IO;
 	using System.Linq;
 	using Relativity.Transfer;
+	using Relativity.Transfer.Aspera;
 
 	public static class AsperaCommands
 	{
@@ -30,19 +32,18 @@ namespace TransferExample
 				return 1;
 			}
 
-			var configuration = new ClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
+			var configuration = new AsperaClientConfiguration { MaxJobRetryAttempts = 0, MaxHttpRetryAttempts = 1 };
 			foreach (string setting in settings)
 			{
 				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
+			using (RelativityTransferHost host = Clients.Host(args, new ConsoleLog(true, true, true)))
 			try
 			{
-				ITransferClient client = Clients.Find(plugins, args, configuration, WellKnownTransferClient.Aspera);
+				ITransferClient client = Clients.Create(host, configuration);
 				if (client == null)
 				{
-					Console.WriteLine("no Aspera client beside the program");
 					return 3;
 				}
 

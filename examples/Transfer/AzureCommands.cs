@@ -1,4 +1,4 @@
-// The Azure Blob client (part 010) found through the plug-in service (part 017): uploads files and folders into a
+// The Azure Blob client (part 010) from the transfer host (part 017): uploads files and folders into a
 // blob container (azurite here), lists the container, and downloads a blob folder back. The workspace (its default
 // file share maps UNC target paths onto blob paths) comes from the server or its stand-in.
 namespace TransferExample
@@ -57,12 +57,17 @@ namespace TransferExample
 				return 0;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
+			using (RelativityTransferHost host = Clients.Host(args, new ConsoleLog(true, true, true)))
 			{
 				var configuration = new ClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0 };
 				configuration[args[5].StartsWith("http", StringComparison.OrdinalIgnoreCase) ? "azure-blob-sas-uri" : "azure-storage-account-connection-string"] = args[5];
 				configuration["azure-blob-container-name"] = args[6];
-				ITransferClient client = Clients.Find(plugins, args, configuration, WellKnownTransferClient.AzureBlob);
+				ITransferClient client = Clients.Find(host, configuration, WellKnownTransferClient.AzureBlob);
+				if (client == null)
+				{
+					return 2;
+				}
+
 				var context = new TransferContext();
 				context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message} ({e.Issue.Attributes})");
 				bool upload = args[0] == "az-upload";

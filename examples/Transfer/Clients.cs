@@ -1,25 +1,38 @@
 namespace TransferExample
 {
 	using System;
-	using System.Collections.Generic;
-	using System.Linq;
 	using Relativity.Transfer;
 
-	/// <summary>The transfer clients the commands find through the plug-in service (part 017).</summary>
+	/// <summary>The transfer clients the commands get from the transfer host (part 017).</summary>
 	internal static class Clients
 	{
-		/// <summary>
-		/// Finds the installed clients through the plug-in service, prints them, and takes the wanted one with a
-		/// <see cref="TransferClientStrategy"/> for the connection the arguments give (url, user, password, workspace);
-		/// null when it is not beside the program. The plug-in service's container owns the client and disposes of it.
-		/// </summary>
-		public static ITransferClient Find(TransferClientPluginService plugins, string[] args, ClientConfiguration configuration, WellKnownTransferClient wanted)
+		/// <summary>The transfer host for the connection the arguments give (url, user, password, workspace).</summary>
+		public static RelativityTransferHost Host(string[] args, ITransferLog log)
 		{
-			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4]));
-			List<Lazy<ITransferClient, ITransferClientMetadata>> clients = plugins.Search(connection, configuration).ToList();
-			Console.WriteLine("clients: " + string.Join(", ", clients.Select(x => $"{x.Metadata.Name} ({x.Metadata.DisplayName})")));
-			ITransferClientMetadata chosen = new TransferClientStrategy(new[] { wanted }).GetSortedCandidates(connection, clients.Select(x => x.Metadata)).FirstOrDefault();
-			return chosen == null ? null : clients.First(x => x.Metadata == chosen).Value;
+			return new RelativityTransferHost(new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), int.Parse(args[4])), log);
+		}
+
+		/// <summary>
+		/// The wanted client as the host chooses it (a <see cref="TransferClientStrategy"/> naming it: the installed
+		/// client of the kind, when its support check passes), printed; null when there is none. The host holds the
+		/// client and disposes of it.
+		/// </summary>
+		public static ITransferClient Find(RelativityTransferHost host, ClientConfiguration configuration, WellKnownTransferClient wanted)
+		{
+			return Print(host.CreateClientAsync(configuration, new TransferClientStrategy(new[] { wanted })).Result, wanted.ToString());
+		}
+
+		/// <summary>The client the host makes for the configuration's client identifier, printed; null when it is not installed.</summary>
+		public static ITransferClient Create(RelativityTransferHost host, ClientConfiguration configuration)
+		{
+			return Print(host.CreateClient(configuration), configuration.ClientId.ToString());
+		}
+
+		/// <summary>Prints the client, or that none was had for what was wanted.</summary>
+		public static ITransferClient Print(ITransferClient client, string wanted)
+		{
+			Console.WriteLine(client == null ? $"no client for {wanted} (none beside the program, or its support check fails)" : $"client: {client.Name} ({client.DisplayName})");
+			return client;
 		}
 
 		/// <summary>The client's connection check, printing the check's messages and its outcome.</summary>

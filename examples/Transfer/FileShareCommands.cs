@@ -1,4 +1,4 @@
-// The file share client (part 003) found through the plug-in service (part 017): uploads files and folders
+// The file share client (part 003) from the transfer host (part 017): uploads files and folders
 // into a workspace's file share (a folder of this machine, as the server or its stand-in names it), downloads them
 // back, and checks the connection.
 namespace TransferExample
@@ -32,13 +32,17 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				return 1;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
-			try
+			using (RelativityTransferHost host = Clients.Host(args, new ConsoleLog(true, true, true)))
 			{
-				ITransferClient client = FindClient(plugins, args, null, settings);
-				ISupportCheckResult support = client.SupportCheckAsync().Result;
+				// The host passes the client over when its support check fails (e.g. a workspace that does not exist).
+				ITransferClient client = Clients.Find(host, Configuration(null, settings), WellKnownTransferClient.FileShare);
+				if (client == null)
+				{
+					return 2;
+				}
+
 				string fileShare = ((FileShareClientConfiguration)client.Configuration).FileShareUncPath;
-				Console.WriteLine($"file share {fileShare}: supported {support.IsSupported} {support.ErrorMessage}");
+				Console.WriteLine($"file share {fileShare}");
 				string target = upload ? fileShare : Path.GetFullPath(args[5]);
 				var context = new TransferContext();
 				context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message} ({e.Issue.Attributes})");
@@ -64,12 +68,6 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 					return result.Status == TransferStatus.Successful ? 0 : 2;
 				}
 			}
-			catch (AggregateException e) when (e.InnerException is TransferException)
-			{
-				// A workspace that does not exist or a wrong password stops the client's auto-configuration.
-				Console.WriteLine($"error: {e.InnerException.Message}");
-				return 2;
-			}
 		}
 
 		/// <summary>
@@ -86,10 +84,10 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				return 1;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog(true, true, true)))
+			using (RelativityTransferHost host = Clients.Host(args, new ConsoleLog(true, true, true)))
 			try
 			{
-				ITransferClient client = FindClient(plugins, args, args.Length > 5 ? Path.GetFullPath(args[5]) : null, settings);
+				ITransferClient client = Clients.Create(host, Configuration(args.Length > 5 ? Path.GetFullPath(args[5]) : null, settings));
 				ISupportCheckResult support = client.SupportCheckAsync().Result;
 				Console.WriteLine($"file share {((FileShareClientConfiguration)client.Configuration).FileShareUncPath}: supported {support.IsSupported} {support.ErrorMessage}");
 				return Clients.ConnectionCheck(client) && support.IsSupported ? 0 : 2;
@@ -101,8 +99,8 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 			}
 		}
 
-		/// <summary>The file share client for the connection the arguments give, configured by the settings.</summary>
-		private static ITransferClient FindClient(TransferClientPluginService plugins, string[] args, string fileShareUncPath, string[] settings)
+		/// <summary>The file share client's configuration (which names the client), with the settings.</summary>
+		private static FileShareClientConfiguration Configuration(string fileShareUncPath, string[] settings)
 		{
 			var configuration = new FileShareClientConfiguration { FileNotFoundErrorsRetry = false, MaxHttpRetryAttempts = 1 };
 			if (fileShareUncPath != null)
@@ -115,7 +113,7 @@ Arguments <setting>=<value> (e.g. overwrite-files=False) go into the client's co
 				configuration[setting.Substring(0, setting.IndexOf('='))] = setting.Substring(setting.IndexOf('=') + 1);
 			}
 
-			return Clients.Find(plugins, args, configuration, WellKnownTransferClient.FileShare);
+			return configuration;
 		}
 	}
 }

@@ -1,4 +1,4 @@
-// The HTTP ("web") client (part 016) found through the plug-in service (part 017): uploads files in chunks into a
+// The HTTP ("web") client (part 016) from the transfer host (part 017): uploads files in chunks into a
 // workspace's default file share (each under a new GUID name), downloads such files back by their GUIDs, and checks
 // the connection, against the server or its stand-in.
 namespace TransferExample
@@ -57,9 +57,14 @@ namespace TransferExample
 				configuration.HttpChunkSize = int.Parse(args[5]);
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog(false, false, true)))
+			using (RelativityTransferHost host = Clients.Host(args, new ConsoleLog(false, true, true)))
 			{
-				ITransferClient client = Clients.Find(plugins, args, configuration, WellKnownTransferClient.Http);
+				ITransferClient client = Clients.Find(host, configuration, WellKnownTransferClient.Http);
+				if (client == null)
+				{
+					return 2;
+				}
+
 				var context = new TransferContext();
 				context.TransferPathIssue += (s, e) => Console.WriteLine($"issue: {e.Issue.Path?.SourcePath}: {e.Issue.Message} ({e.Issue.Attributes})");
 				Workspace workspace = client.GetWorkspaceAsync().Result;
@@ -100,9 +105,9 @@ namespace TransferExample
 				return 1;
 			}
 
-			using (var plugins = new TransferClientPluginService(new ConsoleLog(false, false, true)))
+			using (RelativityTransferHost host = Clients.Host(args, new ConsoleLog(false, false, true)))
 			{
-				ITransferClient client = Clients.Find(plugins, args, new HttpClientConfiguration { MaxHttpRetryAttempts = 1, UseLegacyWebApi = legacy }, WellKnownTransferClient.Http);
+				ITransferClient client = Clients.Create(host, new HttpClientConfiguration { MaxHttpRetryAttempts = 1, UseLegacyWebApi = legacy });
 				return Clients.ConnectionCheck(client) ? 0 : 2;
 			}
 		}

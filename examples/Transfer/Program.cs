@@ -16,7 +16,7 @@ namespace TransferExample
 			{
 				case "enumerate":
 					return EnumerateCommand.Run(args);
-				case "workspace": case "storage": case "settings": case "lookups": case "login": case "kepler": case "staging": case "apm": case "check":
+				case "workspace": case "storage": case "client": case "settings": case "lookups": case "login": case "kepler": case "staging": case "apm": case "check":
 					return ServerCommands.Run(args);
 				case "fs-upload": case "fs-download": return FileShareCommands.Transfer(args);
 				case "fs-check": return FileShareCommands.Check(args);

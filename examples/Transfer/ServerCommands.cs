@@ -1,26 +1,27 @@
-// Example of the transfer core's server look-ups (jobs S3-S8) against a Relativity instance or the stand-in
-// (stubs/ServerStandIn): every command takes <url> <user> <password> and prints what the services return.
+// Example of the transfer host (part 017, job H1) and the transfer core's server look-ups (jobs S3-S8) against a
+// Relativity instance or the stand-in (stubs/ServerStandIn): every command takes <url> <user> <password> and prints
+// what the host or the services return.
 namespace TransferExample
 {
 	using System;
 	using System.Linq;
 	using System.Threading;
 	using Relativity.Transfer;
-	using Relativity.Transfer.FileShare;
 	using Relativity.Transfer.WebApi;
 
 	public static class ServerCommands
 	{
 		private const string Usage = @"usage: Transfer.exe <command> <url> <user> <password> ...
-  workspace <id>                         the workspace, its file shares and SQL servers
-  storage <workspaceId>|pool:<name>      the file storage search (valid and invalid shares)
+  workspace <id>                         the host's version check, the workspace, its file shares and SQL servers, the host's Clear
+  storage <workspaceId>|pool:<name>      the host's file storage search (valid and invalid shares)
+  client <workspaceId> [<strategy>|<clientId>]   the client the host chooses (strategy: e.g. Aspera;FileShare;Http, the default) or makes for the id
   settings [<section> <name>]            instance settings, cloud flag, max target rate; 'settings ... rate <mbps>' throttles a rate
   lookups                                resource pools and their servers, file share servers, credentials
   login [<workspaceId>]                  legacy WebAPI: log in, read the settings, the workspace's bulk-load share
   kepler [<workspaceId>]                 the same through the legacy import/export services behind the REST API
   staging <fileShareId> list <path> | delete <path>...   staging file operations
   apm <metricName> <count>               submit an APM counter
-  check <workspaceId>                    connection check with diagnostics messages";
+  check <workspaceId>                    the host's DNS aliases, each client's connection check with diagnostics messages";
 
 		public static int Run(string[] args)
 		{
@@ -36,19 +37,21 @@ namespace TransferExample
 			var connection = new RelativityConnectionInfo(new Uri(args[1]), new BasicAuthenticationCredential(args[2], args[3]), workspaceId);
 			var factory = new ServiceFactory(connection, configuration, log);
 			string[] rest = args.Skip(4).ToArray();
+			using (var host = new RelativityTransferHost(connection, log))
 			try
 			{
 				switch (args[0])
 				{
-					case "workspace": PrintWorkspace(factory.CreateWorkspaceService().GetWorkspaceAsync(workspaceId).Result); break;
-					case "storage": Storage(connection, configuration, log, rest[0]); break;
+					case "workspace": ShowWorkspace(host, configuration); break;
+					case "storage": Storage(host, configuration, rest[0]); break;
+					case "client": return Client(host, rest.Skip(1).FirstOrDefault()) == null ? 2 : 0;
 					case "settings": Settings(factory, log, rest); break;
 					case "lookups": Lookups(factory); break;
 					case "login": Login(factory, connection, workspaceId); break;
 					case "kepler": Kepler(factory, workspaceId); break;
 					case "staging": Staging(factory, rest); break;
 					case "apm": factory.CreateApmMetricsService().SubmitCountAsync(new ApmMetric { Name = rest[0] }, long.Parse(rest[1])).Wait(); Console.WriteLine($"submitted {rest[0]} = {rest[1]}"); break;
-					case "check": return Check(connection, configuration, log);
+					case "check": return Check(host, connection);
 					default: Console.WriteLine(Usage); return 1;
 				}
 
@@ -62,19 +65,25 @@ namespace TransferExample
 			}
 		}
 
-		private static void PrintWorkspace(Workspace workspace)
+		private static void ShowWorkspace(RelativityTransferHost host, ClientConfiguration configuration)
 		{
+			host.VersionCheckAsync(configuration).Wait();
+			Console.WriteLine("version check passed");
+			Workspace workspace = host.GetWorkspaceAsync(configuration).Result;
 			Console.WriteLine($"workspace {workspace.ArtifactId} '{workspace.Name}', default file share {workspace.DefaultFileShareUncPath}");
 			workspace.FileShareResourceServers.ToList().ForEach(x => Console.WriteLine($"  file share {x.ArtifactId} '{x.Name}' {x.UncPath}"));
 			workspace.SqlResourceServers.ToList().ForEach(x => Console.WriteLine($"  sql server {x.ArtifactId} '{x.Name}' ({x.ResourceServerType.Name}) bcp {x.BcpPath}"));
+			long cached = TransferCache.Default.GetCount();
+			host.Clear();
+			Console.WriteLine($"cached look-ups: {cached}, after the host's Clear: {TransferCache.Default.GetCount()}");
 		}
 
-		private static void Storage(RelativityConnectionInfo connection, ClientConfiguration configuration, ITransferLog log, string target)
+		private static void Storage(RelativityTransferHost host, ClientConfiguration configuration, string target)
 		{
 			var context = target.StartsWith("pool:", StringComparison.Ordinal)
 				? new FileStorageSearchContext { ResourcePoolName = target.Substring(5) }
 				: new FileStorageSearchContext { WorkspaceId = int.Parse(target) };
-			FileStorageSearchResults results = new FileStorageSearch(connection, configuration, log).SearchAsync(context).Result;
+			FileStorageSearchResults results = host.CreateFileStorageSearch(configuration).SearchAsync(context).Result;
 			Console.WriteLine($"cloud instance: {results.CloudInstance}");
 			results.FileShares.ToList().ForEach(x => Console.WriteLine($"  file share {x.ArtifactId} '{x.Name}' {x.Url}"));
 			results.InvalidFileShares.ToList().ForEach(x => Console.WriteLine($"  invalid file share {x.ArtifactId} '{x.Name}': {x.Error}"));
@@ -168,20 +177,40 @@ namespace TransferExample
 		}
 
 		/// <summary>
-		/// The host's DNS aliases, then the file share client's connection check on the workspace's file share (found
-		/// through the REST services): a test file into a folder beside it and back.
+		/// A client by the strategy's candidates (the first whose support check passes; the log's warnings, on the error
+		/// output, tell why one is passed over), or by its client identifier.
 		/// </summary>
-		private static int Check(RelativityConnectionInfo connection, ClientConfiguration configuration, ITransferLog log)
+		private static ITransferClient Client(RelativityTransferHost host, string choice)
+		{
+			var configuration = new ClientConfiguration { MaxHttpRetryAttempts = 1, HttpTimeoutSeconds = 30 };
+			if (Guid.TryParse(choice, out Guid id))
+			{
+				configuration.ClientId = id;
+				return Clients.Create(host, configuration);
+			}
+
+			ITransferClientStrategy strategy = choice == null ? TransferClientStrategies.DefaultStrategy : new TransferClientStrategy(choice);
+			return Clients.Print(host.CreateClientAsync(configuration, strategy).Result, choice ?? "the default strategy");
+		}
+
+		/// <summary>
+		/// The host's DNS aliases, then each installed client's connection check (the file share client's: a test
+		/// file into a folder beside the workspace's file share and back; the HTTP client's: through the file services).
+		/// </summary>
+		private static int Check(RelativityTransferHost host, RelativityConnectionInfo connection)
 		{
 			Console.WriteLine($"host {connection.Host.Host} aliases: {string.Join(",", new DnsService().GetAliases(connection.Host.Host))}");
 			var context = new DiagnosticsContext();
 			context.DiagnosticMessage += (s, e) => Console.WriteLine($"  {e.Message}");
-			using (var check = new FileShareConnectionService(connection, configuration, ServiceObjectLocator.GetService<IFileSystemService>(), log, context))
+			var diagnostics = new DiagnosticsConfiguration(context) { MaxHttpRetryAttempts = 1, HttpTimeoutSeconds = 30 };
+			bool passed = true;
+			foreach (IConnectionCheckResult result in host.ConnectionChecksAsync(diagnostics).Result)
 			{
-				IConnectionCheckResult result = check.ExecConnectionCheckAsync().Result;
-				Console.WriteLine($"connection check {(result.IsSuccessful ? "passed" : "failed: " + result.Message)}");
-				return result.IsSuccessful ? 0 : 2;
+				Console.WriteLine($"client {result.ClientId}: connection check {(result.IsSuccessful ? "passed" : "failed: " + result.Message)}");
+				passed &= result.IsSuccessful;
 			}
+
+			return passed ? 0 : 2;
 		}
 	}
 }
