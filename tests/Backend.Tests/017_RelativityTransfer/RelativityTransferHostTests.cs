@@ -24,6 +24,7 @@ namespace Backend.Tests.RelativityTransferClient
 			string files = Path.Combine(this.root, "files");
 			Directory.CreateDirectory(Path.Combine(files, "EDDS" + WorkspaceId));
 			this.server = StandInFixture.Start(Path.Combine(this.root, "data"), $@"{{
+  ""Version"": ""12.3.0.0"",
   ""Users"": [ {{ ""UserName"": ""jsmith"", ""Password"": ""Secret1234"" }} ],
   ""ResourceServers"": [ {{ ""ArtifactID"": 2001, ""Name"": ""files1"", ""ServerType"": {{ ""Name"": ""Fileshare"" }}, ""UNCPath"": ""{files.Replace("\\", "\\\\")}"" }} ],
   ""Workspaces"": [ {{ ""Case Artifact ID"": {WorkspaceId}, ""Name"": ""Demo"", ""Default File Location"": ""files1"", ""FileShareResourceServers"": [ 2001 ], ""SqlResourceServers"": [] }} ]
