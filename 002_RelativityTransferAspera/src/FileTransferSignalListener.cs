@@ -160,7 +160,7 @@ namespace Relativity.Transfer.Aspera
 				this.sessionStatistics.TotalRequestFiles = this.repository.Count;
 			}
 
-			this.Status = TransferStatus.NotStarted;
+			this.Status = TransferStatus.None;
 
 			// Set the wait handles to their initial state
 			this.startJobWaitHandle.Reset();
@@ -347,18 +347,18 @@ namespace Relativity.Transfer.Aspera
 			switch (transferEvent)
 			{
 				case TransferEvent.Cancelled:
-					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Canceled);
+					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Cancelled);
 					break;
 				case TransferEvent.Destination:
-					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Transferring);
+					this.PublishTransferPathProgress(fileStats, TransferPathStatus.Processing);
 					break;
 				case TransferEvent.File:
 
 					// A zero-byte file may produce no Destination event, so it is marked
-					// Transferring here to get a start time before its final status is set.
+					// Processing here to get a start time before its final status is set.
 					if (fileStats.sizeBytes == 0)
 					{
-						this.PublishTransferPathProgress(fileStats, TransferPathStatus.Transferring);
+						this.PublishTransferPathProgress(fileStats, TransferPathStatus.Processing);
 					}
 
 					var status = this.UpdateJobTransferPath(fileStats);
@@ -429,7 +429,7 @@ namespace Relativity.Transfer.Aspera
 
 			if (stats.state == FileState.Completed)
 			{
-				transferPath.Status = TransferPathStatus.Successful;
+				transferPath.Status = TransferPathStatus.CompletedSuccessfully;
 				// A file that failed with a retryable error was counted as failed once; completing
 				// it on a retry takes that count back.
 				if (transferPath.RetryCount > 0)
@@ -454,15 +454,15 @@ namespace Relativity.Transfer.Aspera
 				case 41: // FASP_ERR_CONNECT
 				case 55: // FASP_ERR_NO_FILE
 				case 56: // FASP_ERR_FILE_ATTR
-					transferPath.Status = TransferPathStatus.Fatal;
+					transferPath.Status = TransferPathStatus.NonRetryableError;
 					this.sessionStatistics.TotalFatalErrors++;
 					break;
 				case 28: // FASP_ERR_FILE_EOF
-					transferPath.Status = TransferPathStatus.Skipped;
+					transferPath.Status = TransferPathStatus.NonRetryableWarning;
 					break;
 				default:
 					{
-						transferPath.Status = TransferPathStatus.Failed;
+						transferPath.Status = TransferPathStatus.RetryableError;
 						transferPath.RetryCount++;
 
 						if (transferPath.RetryCount == 1)
@@ -576,7 +576,7 @@ namespace Relativity.Transfer.Aspera
 
 			var issue = new TransferIssue
 			{
-				Attributes = IssueAttributes.None | this.GetWarningErrorAttribute() | ToIssueTags(statistics.ErrorCode),
+				Attributes = IssueAttributes.Off | this.GetWarningErrorAttribute() | ToIssueTags(statistics.ErrorCode),
 				Code = statistics.ErrorCode,
 				MaxRetryAttempts = this.configuration.MaxJobRetryAttempts,
 				Message = AsperaErrorHelper.GetDisplayErrorMessage(statistics),
@@ -611,16 +611,16 @@ namespace Relativity.Transfer.Aspera
 
 			switch (status)
 			{
-				case TransferPathStatus.Canceled:
+				case TransferPathStatus.Cancelled:
 					transferPath.StartTime = DateTime.Now;
 					transferPath.EndTime = DateTime.Now;
 					break;
-				case TransferPathStatus.Transferring:
+				case TransferPathStatus.Processing:
 					transferPath.StartTime = DateTime.Now;
 					break;
-				case TransferPathStatus.Failed:
-				case TransferPathStatus.Fatal:
-				case TransferPathStatus.Successful:
+				case TransferPathStatus.RetryableError:
+				case TransferPathStatus.NonRetryableError:
+				case TransferPathStatus.CompletedSuccessfully:
 					transferPath.EndTime = DateTime.Now;
 					break;
 			}
@@ -647,15 +647,15 @@ namespace Relativity.Transfer.Aspera
 				return;
 			}
 
-			// Successful requires no session error, no failed files and at least one transferred
-			// file, so a session that moved nothing is reported as Failed.
+			// Completed requires no session error, no failed files and at least one transferred
+			// file, so a session that moved nothing is reported as CompletedWithErrors.
 			if (!this.sessionStatistics.SessionError && this.sessionStatistics.TotalFailedFiles == 0 && this.sessionStatistics.TotalTransferredFiles > 0)
 			{
-				this.Status = TransferStatus.Successful;
+				this.Status = TransferStatus.Completed;
 				return;
 			}
 
-			this.Status = TransferStatus.Failed;
+			this.Status = TransferStatus.CompletedWithErrors;
 		}
 
 		private JobTransferPath GetJobTransferPath(string path)
@@ -665,7 +665,7 @@ namespace Relativity.Transfer.Aspera
 			var cleanPath = AsperaPathHelper.Convert(path);
 
 			// The lookup first tries the separator-converted path and then the raw Aspera path; a
-			// path not found is added with the next order number and status Transferring.
+			// path not found is added with the next order number and status Processing.
 			var result = this.repository.SelectByKey(this.CreateTransferPath(cleanPath, noOrder)) ?? this.repository.SelectByKey(this.CreateTransferPath(path, noOrder));
 
 			if (null == result)
@@ -674,7 +674,7 @@ namespace Relativity.Transfer.Aspera
 				result = new JobTransferPath
 				{
 					Path = this.CreateTransferPath(path, order),
-					Status = TransferPathStatus.Transferring,
+					Status = TransferPathStatus.Processing,
 				};
 				this.repository.Upsert(result);
 			}
@@ -716,10 +716,10 @@ namespace Relativity.Transfer.Aspera
 
 				case 19:
 				case 34: // FASP_INFO_CONNECTION_ONLY
-					return IssueAttributes.Canceled;
+					return IssueAttributes.Cancelled;
 
 				case 5: // FASP_ERR_LICENSE
-					return IssueAttributes.Licensing | IssueAttributes.Error;
+					return IssueAttributes.License | IssueAttributes.Error;
 
 				case 35: // FASP_ERR_NO_TRANSFER_RATE
 				case 36: // FASP_ERR_BAD_TRANSFER_RATE
@@ -729,7 +729,7 @@ namespace Relativity.Transfer.Aspera
 					return IssueAttributes.Connect | IssueAttributes.Error;
 
 				case 55: // FASP_ERR_NO_FILE
-					return IssueAttributes.FileNotFound | IssueAttributes.Error;
+					return IssueAttributes.NotFound | IssueAttributes.Error;
 
 				case 56: // FASP_ERR_FILE_ATTR
 					return IssueAttributes.Invalid | IssueAttributes.Error;
@@ -742,7 +742,7 @@ namespace Relativity.Transfer.Aspera
 					return IssueAttributes.Job;
 
 				case 25: // FASP_ERR_DISK_FULL
-					return IssueAttributes.StorageOutOfSpace | IssueAttributes.Transfer;
+					return IssueAttributes.Disk | IssueAttributes.Transfer;
 
 				default:
 					return IssueAttributes.None;

@@ -119,40 +119,5 @@ namespace Relativity.Transfer
 		/// The issue may go away on a retry.
 		/// </summary>
 		Retry = 1 << 20,
-
-		/// <summary>
-		/// The issue is related to the transfer session itself.
-		/// </summary>
-		Transfer = 1 << 21,
-
-		/// <summary>
-		/// The issue is related to an internal fault of the transfer engine.
-		/// </summary>
-		Logic = 1 << 22,
-
-		/// <summary>
-		/// The issue is related to the transfer pausing (congestion control).
-		/// </summary>
-		Pause = 1 << 23,
-
-		/// <summary>
-		/// The issue is related to an invalid transfer argument.
-		/// </summary>
-		Argument = 1 << 24,
-
-		/// <summary>
-		/// The issue is related to a missing or invalid transfer rate.
-		/// </summary>
-		TransferRate = 1 << 25,
-
-		/// <summary>
-		/// The issue is related to a failed connection.
-		/// </summary>
-		Connect = 1 << 26,
-
-		/// <summary>
-		/// The issue is related to invalid file attributes.
-		/// </summary>
-		Invalid = 1 << 27,
 	}
 }

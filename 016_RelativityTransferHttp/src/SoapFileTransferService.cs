@@ -135,13 +135,13 @@ namespace Relativity.Transfer.Http
 			var result = new TransferPathResult
 			{
 				Path = path,
-				Status = TransferPathStatus.Transferring,
+				Status = TransferPathStatus.InProcess,
 				StartTime = DateTime.Now
 			};
 
 			if (token.IsCancellationRequested)
 			{
-				result.Status = TransferPathStatus.Canceled;
+				result.Status = TransferPathStatus.Cancelled;
 				result.EndTime = DateTime.Now;
 				return result;
 			}
@@ -160,7 +160,7 @@ namespace Relativity.Transfer.Http
 				{
 					if (token.IsCancellationRequested)
 					{
-						result.Status = TransferPathStatus.Canceled;
+						result.Status = TransferPathStatus.Cancelled;
 						result.EndTime = DateTime.Now;
 						return result;
 					}
@@ -210,7 +210,7 @@ namespace Relativity.Transfer.Http
 				}
 
 				result.EndTime = DateTime.Now;
-				result.Status = token.IsCancellationRequested ? TransferPathStatus.Canceled : TransferPathStatus.Successful;
+				result.Status = token.IsCancellationRequested ? TransferPathStatus.Cancelled : TransferPathStatus.Completed;
 				return result;
 			}
 		}
@@ -230,13 +230,13 @@ namespace Relativity.Transfer.Http
 			var result = new TransferPathResult
 			{
 				Path = path,
-				Status = TransferPathStatus.Transferring,
+				Status = TransferPathStatus.InProcess,
 				StartTime = DateTime.Now
 			};
 
 			if (token.IsCancellationRequested)
 			{
-				result.Status = TransferPathStatus.Canceled;
+				result.Status = TransferPathStatus.Cancelled;
 				result.EndTime = DateTime.Now;
 				return result;
 			}
@@ -259,7 +259,7 @@ namespace Relativity.Transfer.Http
 			// The byte count comes from the file on disk after the download.
 			result.BytesTransferred = fileItem.Length;
 			result.EndTime = DateTime.Now;
-			result.Status = token.IsCancellationRequested ? TransferPathStatus.Canceled : TransferPathStatus.Successful;
+			result.Status = token.IsCancellationRequested ? TransferPathStatus.Cancelled : TransferPathStatus.Completed;
 
 			return result;
 		}

@@ -21,7 +21,6 @@
 #define ERROR_PATH_NOT_FOUND 3
 #define ERROR_ACCESS_DENIED 5
 #define ERROR_NO_MORE_FILES 18
-#define ERROR_FILE_EXISTS 80
 #define ERROR_DIRECTORY 267
 #define INVALID_HANDLE ((void *)(intptr_t)-1)
 #define INVALID_ATTRIBUTES 0xFFFFFFFFu
@@ -134,7 +133,6 @@ static int win32_error(int unix_error)
 	case ENOTDIR: return ERROR_PATH_NOT_FOUND;
 	case EACCES:
 	case EPERM: return ERROR_ACCESS_DENIED;
-	case EEXIST: return ERROR_FILE_EXISTS;
 	default: return unix_error;
 	}
 }
@@ -325,20 +323,12 @@ uint32_t GetFileAttributesW(const uint16_t *file_name)
 	return attributes;
 }
 
-/* access and share are System.IO.FileAccess and FileShare values, disposition a FileMode value (as the Win32 ones). */
+/* Opens an existing file for reading, as its one caller (ReadAccessChecker) asks; the other arguments are not used. */
 void *CreateFileW(const uint16_t *file_name, uint32_t access, uint32_t share, void *security, uint32_t disposition, uint32_t flags, void *template_file)
 {
-	(void)share; (void)security; (void)flags; (void)template_file;
-	int open_flags = (access & 3) == 3 ? O_RDWR : (access & 2) ? O_WRONLY : O_RDONLY;
-	switch (disposition) {
-	case 1: open_flags |= O_CREAT | O_EXCL; break;  /* CREATE_NEW */
-	case 2: open_flags |= O_CREAT | O_TRUNC; break; /* CREATE_ALWAYS */
-	case 4: open_flags |= O_CREAT; break;           /* OPEN_ALWAYS */
-	case 5: open_flags |= O_TRUNC; break;           /* TRUNCATE_EXISTING */
-	default: break;                                 /* OPEN_EXISTING */
-	}
+	(void)access; (void)share; (void)security; (void)disposition; (void)flags; (void)template_file;
 	char *path = to_local_path(file_name);
-	int fd = open(path, open_flags, 0666);
+	int fd = open(path, O_RDONLY);
 	int error = errno;
 	free(path);
 	if (fd < 0) {

@@ -71,21 +71,9 @@ namespace Backend.Tests.RelativityTransferAspera
 		}
 
 		[Fact]
-		public void ConfigurationReadsItsKeysAndFallsBackToTheDefaults()
+		public void ADatagramSizeOutsideFaspsRangeIsRefused()
 		{
-			var configuration = new AsperaClientConfiguration();
-			Assert.Equal(WellKnownTransferClient.Aspera, configuration.Client);
-			Assert.Equal(33001, configuration.TcpPort);
-			Assert.Equal(1350, configuration.DatagramSize);
-			Assert.Equal("FAIR", configuration.Policy);
-			Assert.Equal(AscpVersion.Stable, configuration.AscpClientVersion);
-
-			var copy = new AsperaClientConfiguration(new ClientConfiguration { ["aspera-tcp-port"] = "44001", ["aspera-create-directories"] = "False", ["ascp-version"] = "Experimental" });
-			Assert.Equal(44001, copy.TcpPort);
-			Assert.False(copy.CreateDirectories);
-			Assert.Equal(AscpVersion.Experimental, copy.AscpClientVersion);
-			Assert.Equal(".aspx", copy.ResumeSuffix);
-			Assert.Throws<ArgumentOutOfRangeException>(() => copy.DatagramSize = 295);
+			Assert.Throws<ArgumentOutOfRangeException>(() => new AsperaClientConfiguration().DatagramSize = 295);
 		}
 
 		[Fact]

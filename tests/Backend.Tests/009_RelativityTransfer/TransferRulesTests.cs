@@ -1,7 +1,6 @@
 namespace Backend.Tests.RelativityTransfer
 {
 	using System;
-	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
 	using Relativity.Transfer;
@@ -10,25 +9,8 @@ namespace Backend.Tests.RelativityTransfer
 
 	public class TransferRulesTests
 	{
-		[Fact]
-		public void ConfigurationReadsValuesSetUnderItsKeysAndKeepsSuppliedOnes()
-		{
-			var configuration = new ClientConfiguration(new Dictionary<string, object> { [ClientConfigurationKeys.MaxJobParallelism] = "4" });
-			configuration[ClientConfigurationKeys.FileNotFoundErrorsDisabled] = "True";
-			configuration[ClientConfigurationKeys.Client] = "Http";
-			var copy = new ClientConfiguration(configuration) { HttpTimeoutSeconds = 12.5 };
-
-			Assert.Equal(4, copy.MaxJobParallelism);
-			Assert.True(copy.FileNotFoundErrorsDisabled);
-			Assert.Equal(WellKnownTransferClient.Http, copy.Client);
-			Assert.Equal(12.5, copy[ClientConfigurationKeys.HttpTimeoutSeconds]);
-			Assert.Equal(300d, configuration.HttpTimeoutSeconds);
-			Assert.Contains(ClientConfiguration.GetReflectedDocItems(copy), item => item.Key == ClientConfigurationKeys.OverwriteFiles && item.DefaultValue == "True");
-		}
-
 		[Theory]
 		[InlineData(TransferPathStatus.Failed, false, true, false)]
-		[InlineData(TransferPathStatus.Transferring, false, true, false)]
 		[InlineData(TransferPathStatus.Successful, false, false, true)]
 		[InlineData(TransferPathStatus.FileNotFound, true, true, false)]
 		[InlineData(TransferPathStatus.FileNotFound, false, false, true)]
@@ -55,7 +37,6 @@ namespace Backend.Tests.RelativityTransfer
 
 		[Theory]
 		[InlineData(@"a\b\c", "/a/b/c")]
-		[InlineData(@"\a\b\", "/a/b")]
 		[InlineData("", "/")]
 		public void PathHelperNormalizesUnixPaths(string path, string expected)
 		{

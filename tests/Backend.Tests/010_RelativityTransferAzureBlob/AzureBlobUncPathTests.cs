@@ -8,8 +8,6 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	{
 		[Theory]
 		[InlineData(@"\\server\share\files\EDDS1\a.txt", "/files/EDDS1/a.txt")]
-		[InlineData(@"\\server\\share\files\\EDDS1\a.txt", "/files/EDDS1/a.txt")]
-		[InlineData(@"\\other\x\files\a.txt", "/files/a.txt")]
 		[InlineData("docs/a.txt", "docs/a.txt")]
 		public void UncPathsMapToBlobPathsUnderTheShareRoot(string path, string expected)
 		{

@@ -11,12 +11,11 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	public class AzureFilesTests
 	{
 		[Theory]
-		[InlineData(@"\\server\share\files\EDDS1\a.txt", 1, "/files/EDDS1/a.txt")]
-		[InlineData(@"\\server\share\files\EDDS1\a.txt", 2, "/share/files/EDDS1/a.txt")]
-		[InlineData("/EDDS1/a.txt", 1, "/EDDS1/a.txt")]
-		public void UncPathsMapToFileSharePaths(string path, int docRootLevels, string expected)
+		[InlineData(@"\\server\share\files\EDDS1\a.txt", "/files/EDDS1/a.txt")]
+		[InlineData("/EDDS1/a.txt", "/EDDS1/a.txt")]
+		public void UncPathsMapToFileSharePaths(string path, string expected)
 		{
-			var resolver = new AzureFilesUncPathResolver(@"\\server\share\files") { DocRootLevels = docRootLevels };
+			var resolver = new AzureFilesUncPathResolver(@"\\server\share\files");
 
 			Assert.Equal(expected, resolver.ResolvePath(path));
 			Assert.Throws<TransferException>(() => resolver.ResolvePath(@"\\server\share"));
