@@ -1,8 +1,11 @@
 /*
  * Stand-in for kernel32 (Windows): the find-file, attribute and create-file calls of the transfer core's
- * path enumeration (Relativity.Transfer.Enumeration.Native.NativeMethods), done on this machine's file system.
- * Mono maps the "kernel32" DllImports of Relativity.Transfer.dll here (Relativity.Transfer.dll.config).
- * Paths come in as UTF-16 Windows paths: a \\?\ prefix is dropped and back slashes become slashes.
+ * path enumeration (Relativity.Transfer.Enumeration.Native.NativeMethods), and the find-file, attribute and
+ * disk-space calls of part 020's Utility.Directory and Utility.DriveSpace, done on this machine's file system.
+ * Mono maps the "kernel32" DllImports of Relativity.Transfer.dll here (Relativity.Transfer.dll.config), and
+ * the "kernel32.dll" ones of kCura.dll (kCura.dll.config).
+ * Paths come in as Windows paths (UTF-16, or UTF-8 where the declaration is Auto): a \\?\ prefix is dropped
+ * and back slashes become slashes.
  * The Win32 error code of a call is left in errno, which Mono hands to Marshal.GetLastWin32Error.
  */
 #define _GNU_SOURCE
@@ -10,11 +13,13 @@
 #include <errno.h>
 #include <fcntl.h>
 #include <fnmatch.h>
+#include <stddef.h>
 #include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <sys/stat.h>
+#include <sys/statvfs.h>
 #include <unistd.h>
 
 #define ERROR_FILE_NOT_FOUND 2
@@ -45,6 +50,13 @@ typedef struct {
 	uint16_t alternate_file_name[14];
 } find_data;
 
+/* WIN32_FIND_DATA of part 020's Directory, a CharSet.Auto class, as Mono lays it out off Windows: UTF-8 names. */
+typedef struct {
+	uint32_t fields[11];
+	char file_name[260];
+	char alternate_file_name[14];
+} find_data_utf8;
+
 typedef struct {
 	int magic;
 	char *directory;
@@ -58,6 +70,20 @@ typedef struct {
 	int fd;
 } file_handle;
 
+/* UTF-8 Windows path -> local path, in place. */
+static char *local_path(char *path)
+{
+	for (char *c = path; *c; c++)
+		if (*c == '\\')
+			*c = '/';
+	/* \\?\UNC\server\share -> //server/share; \\?\C:\x or \\?\/x -> C:/x or /x */
+	if (strncmp(path, "//?/UNC/", 8) == 0)
+		memmove(path + 2, path + 8, strlen(path + 8) + 1);
+	else if (strncmp(path, "//?/", 4) == 0)
+		memmove(path, path + 4, strlen(path + 4) + 1);
+	return path;
+}
+
 /* UTF-16 Windows path -> UTF-8 local path. */
 static char *to_local_path(const uint16_t *path)
 {
@@ -69,8 +95,6 @@ static char *to_local_path(const uint16_t *path)
 		uint32_t c = path[i];
 		if (c >= 0xD800 && c < 0xDC00 && i + 1 < length && path[i + 1] >= 0xDC00 && path[i + 1] < 0xE000)
 			c = 0x10000 + ((c - 0xD800) << 10) + (path[++i] - 0xDC00);
-		if (c == '\\')
-			c = '/';
 		if (c < 0x80) {
 			*out++ = (char)c;
 		} else if (c < 0x800) {
@@ -88,12 +112,7 @@ static char *to_local_path(const uint16_t *path)
 		}
 	}
 	*out = 0;
-	/* \\?\UNC\server\share -> //server/share; \\?\C:\x or \\?\/x -> C:/x or /x */
-	if (strncmp(result, "//?/UNC/", 8) == 0)
-		memmove(result + 2, result + 8, strlen(result + 8) + 1);
-	else if (strncmp(result, "//?/", 4) == 0)
-		memmove(result, result + 4, strlen(result + 4) + 1);
-	return result;
+	return local_path(result);
 }
 
 /* UTF-8 name -> UTF-16, cut to capacity - 1 units. */
@@ -312,6 +331,35 @@ int FindClose(void *handle)
 	return 1;
 }
 
+/*
+ * Part 020's Directory declares FindFirstFile and FindNextFile with CharSet.Unicode (a UTF-16 pattern, and Mono
+ * would take the W entries) over its CharSet.Auto find data: kCura.dll.config sends them to these entries.
+ */
+static void to_utf8_data(find_handle *handle, const find_data *wide, find_data_utf8 *data)
+{
+	memset(data, 0, sizeof(*data));
+	memcpy(data->fields, wide, offsetof(find_data, file_name));
+	strncpy(data->file_name, handle->names[handle->next - 1], sizeof(data->file_name) - 1);
+}
+
+void *FindFirstFileUtf8(const uint16_t *pattern, find_data_utf8 *data)
+{
+	find_data wide;
+	void *handle = FindFirstFileW(pattern, &wide);
+	if (handle != INVALID_HANDLE)
+		to_utf8_data(handle, &wide, data);
+	return handle;
+}
+
+int FindNextFileUtf8(void *handle, find_data_utf8 *data)
+{
+	find_data wide;
+	if (!FindNextFileW(handle, &wide))
+		return 0;
+	to_utf8_data(handle, &wide, data);
+	return 1;
+}
+
 uint32_t GetFileAttributesW(const uint16_t *file_name)
 {
 	struct stat info;
@@ -340,4 +388,26 @@ void *CreateFileW(const uint16_t *file_name, uint32_t access, uint32_t share, vo
 	handle->fd = fd;
 	errno = 0;
 	return handle;
+}
+
+/*
+ * Part 020's DriveSpace: "Declare Auto" resolves to this undecorated name under Mono, with the directory in
+ * UTF-8. The bytes free to this user, the total and the bytes free on the file system that holds it.
+ */
+int GetDiskFreeSpaceEx(const char *directory, uint64_t *available, uint64_t *total, uint64_t *free_bytes)
+{
+	struct statvfs info;
+	char *path = local_path(strdup(directory));
+	int result = statvfs(path, &info);
+	int error = errno;
+	free(path);
+	if (result != 0) {
+		errno = win32_error(error);
+		return 0;
+	}
+	*available = (uint64_t)info.f_bavail * info.f_frsize;
+	*total = (uint64_t)info.f_blocks * info.f_frsize;
+	*free_bytes = (uint64_t)info.f_bfree * info.f_frsize;
+	errno = 0;
+	return 1;
 }

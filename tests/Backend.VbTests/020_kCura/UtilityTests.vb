@@ -47,6 +47,31 @@ Namespace Part020
 			System.IO.Directory.Delete(folder, True)
 		End Sub
 
+		' K5: a folder's entries through kernel32's find calls (the stand-in under Mono), a folder that is not there,
+		' and the space of the folder's drive, which a path that is not there cannot give.
+		<Fact>
+		Public Sub FolderEntriesAndDriveSpace()
+			Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+			System.IO.Directory.CreateDirectory(folder)
+			Dim folders As kCura.Utility.Directory = kCura.Utility.Directory.Instance
+			Assert.True(folders.IsEmpty(folder))
+			System.IO.Directory.CreateDirectory(Path.Combine(folder, "sub"))
+			System.IO.File.WriteAllText(Path.Combine(folder, "a.txt"), "a")
+			Assert.False(folders.IsEmpty(folder))
+			Dim entries As DirectoryElements = folders.GetFilesAndDirectories(folder, 2)
+			Assert.Equal(DirectoryElements.Results.Valid, entries.Result)
+			Assert.Equal({"a.txt"}, entries.Files.ToArray())
+			Assert.Equal({"sub"}, entries.Directories.ToArray())
+			Assert.Equal(DirectoryElements.Results.TooManyFilesAndFolders, folders.GetFilesAndDirectories(folder, 1).Result)
+			Assert.Equal(DirectoryElements.Results.Invalid, folders.GetFilesAndDirectories(Path.Combine(folder, "none"), 2).Result)
+
+			Dim space As New DriveSpace(folder, 0)
+			Assert.InRange(space.UserFreeSpace, 1, space.TotalFreeSpace)
+			Assert.InRange(space.TotalFreeSpace, space.UserFreeSpace, space.TotalSpace)
+			Assert.Throws(Of DriveSpaceException)(Function() New DriveSpace(Path.Combine(folder, "none"), 0))
+			System.IO.Directory.Delete(folder, True)
+		End Sub
+
 		' K6: a cached value is built once and built again after it expires.
 		<Fact>
 		Public Sub CacheValueExpires()
