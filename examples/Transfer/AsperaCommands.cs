@@ -14,7 +14,7 @@ namespace TransferExample
 	{
 		private const string Usage = @"usage: Transfer.exe aspera-upload <url> <user> <password> <workspaceId> <remoteFolder> <localFolder> [<downloadFolder> [<remoteName>...]]
     aspera-host=<file:///folder> aspera-account-username=<name> aspera-account-password=<password> [<setting>=<value>...]
-  uploads the local folder's files into the remote folder, then downloads them (and the named remote files) back";
+  uploads the local folder into the remote folder, then downloads its files (and the named remote files) back";
 
 		/// <summary>
 		/// aspera-upload: a job of the Aspera client from the local folder to the remote folder, then, when a
@@ -50,9 +50,7 @@ namespace TransferExample
 				string local = Path.GetFullPath(args[6]);
 				List<TransferPath> uploaded = new List<TransferPath>();
 				// The client's local enumerator keeps the folder and its sub-folders under the remote folder.
-#pragma warning disable 618
-				var context = new PathEnumeratorContext(configuration, local, remote, PathEnumeratorOption.AllDirectories) { PreserveFolders = true };
-#pragma warning restore 618
+				var context = new PathEnumeratorContext(configuration, local, remote, PathEnumeratorOption.AllDirectories);
 				int status = Run(client, TransferRequest.ForUploadJob(remote), client.CreatePathEnumerator(true).EnumerateAsync(context).Result.Paths, uploaded);
 				if (args.Length < 8)
 				{
