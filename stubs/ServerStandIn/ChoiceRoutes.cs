@@ -27,8 +27,7 @@ namespace ServerStandIn
 
 				ReplyJson(context, this.ChangeInstanceList("Choices", choices =>
 				{
-					if (choices.Any(c => (int)c["WorkspaceID"] == workspaceId && (int?)c.SelectToken("Field.ArtifactID") == (int?)request.SelectToken("Field.ArtifactID")
-						&& string.Equals((string)c["Name"], (string)request["Name"], StringComparison.OrdinalIgnoreCase)))
+					if (NameTaken(choices, workspaceId, request, null))
 					{
 						throw new ValidationException($"The field already has a choice named {request["Name"]}.");
 					}
@@ -55,44 +54,55 @@ namespace ServerStandIn
 		}
 
 		/// <summary>
-		/// Updates each choice asked for that exists, reporting each one; those that do not exist are named in the reports
-		/// and in the response's message.
+		/// Updates each choice asked for that exists and keeps its name unique in its field, reporting each one; the
+		/// others are named, with the reason, in the reports and in the response's message.
 		/// </summary>
 		private object MassUpdateChoices(LongRunningCall call)
 		{
 			int workspaceId = (int)call.Arguments[0];
 			JArray requests = (JArray)call.Arguments[1];
 			JObject user = UserOf(call.Authorization);
-			var missing = new List<int>();
+			var failed = new List<string>();
 			for (int i = 0; i < requests.Count; i++)
 			{
 				var request = (JObject)requests[i];
 				int id = (int)request["ArtifactID"];
-				bool updated = this.ChangeInstanceList("Choices", choices =>
+				string problem = this.ChangeInstanceList("Choices", choices =>
 				{
 					JObject choice = FindChoice(choices, workspaceId, id);
-					if (choice != null)
+					if (choice == null || NameTaken(choices, workspaceId, new JObject { ["Field"] = choice["Field"], ["Name"] = request["Name"] }, choice))
 					{
-						UpdateChoice(choice, request, user);
+						return choice == null ? "does not exist" : $"name {request["Name"]} taken";
 					}
 
-					return choice != null;
+					UpdateChoice(choice, request, user);
+					return null;
 				});
-				if (!updated)
+				if (problem != null)
 				{
-					missing.Add(id);
+					failed.Add($"{id} ({problem})");
 				}
 
-				call.Report(new { Message = updated ? $"Choice {id} updated." : $"Choice {id} does not exist.", CompletedSteps = i + 1, TotalSteps = requests.Count });
+				call.Report(new { Message = problem == null ? $"Choice {id} updated." : $"Choice {id} not updated: {problem}.", CompletedSteps = i + 1, TotalSteps = requests.Count });
 			}
 
-			int total = requests.Count - missing.Count;
+			int total = requests.Count - failed.Count;
 			return new
 			{
 				TotalChoices = total,
-				Success = missing.Count == 0,
-				Message = missing.Count == 0 ? $"{total} choices updated." : $"{total} of {requests.Count} choices updated; not found: {string.Join(", ", missing)}.",
+				Success = failed.Count == 0,
+				Message = failed.Count == 0 ? $"{total} choices updated." : $"{total} of {requests.Count} choices updated; not updated: {string.Join(", ", failed)}.",
 			};
+		}
+
+		/// <summary>
+		/// Whether another choice of the workspace's field than the one given already bears the request's name.
+		/// </summary>
+		private static bool NameTaken(IEnumerable<JToken> choices, int workspaceId, JObject request, JObject except)
+		{
+			return !string.IsNullOrEmpty((string)request["Name"]) && choices.Any(c => c != except && (int)c["WorkspaceID"] == workspaceId
+				&& (int?)c.SelectToken("Field.ArtifactID") == (int?)request.SelectToken("Field.ArtifactID")
+				&& string.Equals((string)c["Name"], (string)request["Name"], StringComparison.OrdinalIgnoreCase));
 		}
 
 		private static JObject FindChoice(IEnumerable<JToken> choices, int workspaceId, int id)
