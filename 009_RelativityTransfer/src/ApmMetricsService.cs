@@ -254,7 +254,7 @@ namespace Relativity.Transfer
 					this.Log.LogError(exception, "Retry - {Timespan} - Failed to submit the metric information to the '{Host}' Relativity instance.", timespan, this.ConnectionInfo.Host);
 				};
 			Func<HttpStatusCode, string> action = code => "APM log count";
-			Func<HttpStatusCode, string> reason = code => string.Format(CultureInfo.CurrentCulture, CoreStrings.LogCountHttpPostExceptionMessage, this.ConnectionInfo.Host);
+			Func<HttpStatusCode, string> reason = code => string.Format(CultureInfo.CurrentCulture, CoreStrings.LogCountHttpPostExceptionMessage, count, this.ConnectionInfo.Host);
 			// CancellationToken.None is passed, so a metric post cannot be cancelled by the caller
 			// once started.
 			Task<string> responseMessage = client.RequestJsonPostAsync("/relativity.rest/api/Relativity.Telemetry.Services.Metrics.IMetricsModule/APM%20Manager/LogCountAsync", serialized, waitAndRetry, retry, action, reason, CancellationToken.None);
@@ -288,7 +288,7 @@ namespace Relativity.Transfer
 					this.Log.LogError(exception, "Retry - {Timespan} - Failed to submit the timer metric information to the '{Host}' Relativity instance.", timespan, this.ConnectionInfo.Host);
 				};
 			Func<HttpStatusCode, string> action = code => "APM log timer count";
-			Func<HttpStatusCode, string> reason = code => string.Format(CultureInfo.CurrentCulture, CoreStrings.LogCountHttpPostExceptionMessage, this.ConnectionInfo.Host);
+			Func<HttpStatusCode, string> reason = code => string.Format(CultureInfo.CurrentCulture, CoreStrings.LogCountHttpPostExceptionMessage, milliseconds, this.ConnectionInfo.Host);
 			Task<string> responseMessage = client.RequestJsonPostAsync("/relativity.rest/api/Relativity.Telemetry.Services.Metrics.IMetricsModule/APM%20Manager/LogTimerAsync", serialized, waitAndRetry, retry, action, reason, CancellationToken.None);
 			this.Log.LogDebug("Successfully submitted the '{Name}' timer metric (Milliseconds = {Milliseconds}) to the '{Host}' Relativity instance.", metric.Name, milliseconds, this.ConnectionInfo.Host);
 			return responseMessage;

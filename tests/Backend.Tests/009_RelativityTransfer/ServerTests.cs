@@ -128,7 +128,7 @@ namespace Backend.Tests.RelativityTransfer
 		}
 
 		[Fact]
-		public async Task S5_ApmMetrics_CountAndTimerAreRecordedByTheServer()
+		public async Task S5_ApmMetrics_CountAndTimerAreRecordedByTheServer_AndBadCredentialsFailFatally()
 		{
 			IApmMetricsService apm = this.Factory().CreateApmMetricsService();
 			var metric = new ApmMetric { Name = "Transfer.Test" };
@@ -140,6 +140,8 @@ namespace Backend.Tests.RelativityTransfer
 			JObject[] recorded = File.ReadAllLines(Path.Combine(this.folder, "apm-metrics.jsonl")).Select(JObject.Parse).ToArray();
 			Assert.Equal(("Transfer.Test", "Http", 3L), ((string)recorded[0]["metric"]["Name"], (string)recorded[0]["metric"]["CustomData"]["Client"], (long)recorded[0]["count"]));
 			Assert.Equal(12.5, (double)recorded[1]["milliseconds"]);
+			var denied = await Assert.ThrowsAsync<TransferException>(() => this.Factory("wrong").CreateApmMetricsService().SubmitCountAsync(metric, 3));
+			Assert.True(denied.Fatal);
 		}
 
 		[Fact]
