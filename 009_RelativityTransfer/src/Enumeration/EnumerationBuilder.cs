@@ -11,6 +11,7 @@ namespace Relativity.Transfer.Enumeration
 	using Relativity.Transfer.Enumeration.Filters;
 	using Relativity.Transfer.Enumeration.Interfaces;
 	using Relativity.Transfer.Enumeration.Native;
+	using Relativity.Transfer.Paths;
 
 	/// <summary>
 	/// Builds an <see cref="IEnumerationOrchestrator"/> that enumerates local paths in parallel through the native
@@ -30,7 +31,7 @@ namespace Relativity.Transfer.Enumeration
 		private ITransferLog _log = new NullTransferLog();
 
 		/// <summary>
-		/// Sets the local folders to enumerate; the batches' paths are made relative to their deepest common folder.
+		/// Sets the local folders to enumerate; the batches' target paths keep each folder's name under the target folder.
 		/// </summary>
 		public EnumerationBuilder WithSourcePaths(params string[] sourcePaths)
 		{
@@ -123,7 +124,15 @@ namespace Relativity.Transfer.Enumeration
 
 			List<INode> sources = this._sourcePaths.Select(path => NodeFor(Path.GetFullPath(path))).ToList();
 			var target = (IDirectory)NodeFor(this._targetPath);
-			var parameters = new BatchingParameters(CommonRoot(sources), target, (IDirectory)NodeFor(Path.GetFullPath(this._batchFolder)), this._direction);
+			// The batches' target paths keep each source's own name, as the path-size filter measures them: they are
+			// made relative to the deepest folder holding every source.
+			INode root = sources.First().Parent;
+			while (root != null && sources.Any(source => root.FindRelativePath(source) == null))
+			{
+				root = root.Parent;
+			}
+
+			var parameters = new BatchingParameters(root, target, (IDirectory)NodeFor(Path.GetFullPath(this._batchFolder)), this._direction);
 			var aggregator = new BatchAggregator(
 				parameters,
 				this._batchHandler,
@@ -156,33 +165,6 @@ namespace Relativity.Transfer.Enumeration
 			}
 
 			return node;
-		}
-
-		/// <summary>
-		/// The deepest folder holding every source; a single source is its own.
-		/// </summary>
-		private static INode CommonRoot(IList<INode> sources)
-		{
-			INode root = sources.FirstOrDefault();
-			while (root != null && !sources.All(source => IsAtOrUnder(source, root)))
-			{
-				root = root.Parent;
-			}
-
-			return root;
-		}
-
-		private static bool IsAtOrUnder(INode node, INode folder)
-		{
-			for (; node != null; node = node.Parent)
-			{
-				if (node.Equals(folder))
-				{
-					return true;
-				}
-			}
-
-			return false;
 		}
 	}
 }

@@ -47,9 +47,9 @@ namespace Backend.Tests.RelativityTransfer
 
 			Assert.Equal(new[] { 2L, 2L }, files.Select(f => f.TotalFileCount + f.TotalDirectoryCount));
 			var targets = files.SelectMany(f => f.Paths).ToDictionary(p => p.SourcePath, p => p.TargetPath);
-			Assert.Equal("/target", targets[Path.Combine(this.root, "src", "one.txt")]);
-			Assert.Equal("/target/a", targets[Path.Combine(this.root, "src", "a", "two.bin")]);
-			Assert.Equal("/target" + deep.Substring(Path.Combine(this.root, "src").Length), targets[Path.Combine(deep, "three.txt")]);
+			Assert.Equal("/target/src", targets[Path.Combine(this.root, "src", "one.txt")]);
+			Assert.Equal("/target/src/a", targets[Path.Combine(this.root, "src", "a", "two.bin")]);
+			Assert.Equal("/target" + deep.Substring(this.root.Length), targets[Path.Combine(deep, "three.txt")]);
 			TransferPathDto empty = files.SelectMany(f => f.Paths).Single(p => p.SourcePath == Path.Combine(this.root, "src", "empty"));
 			Assert.Equal(TransferPathAttributes.Directory | TransferPathAttributes.Empty, empty.PathAttributes);
 			Assert.Equal(new[] { 0, 1, 2, 3 }, files.SelectMany(f => f.Paths).Select(p => p.Order).OrderBy(o => o));
