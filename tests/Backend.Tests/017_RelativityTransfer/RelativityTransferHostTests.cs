@@ -10,7 +10,8 @@ namespace Backend.Tests.RelativityTransferClient
 	using ServerStandIn;
 	using Xunit;
 
-	/// <summary>Job H1: the transfer host against the server's stand-in, then the host's rules.</summary>
+	/// <summary>Jobs H1 and X3: the transfer host against the server's stand-in (the clients found by the plug-in service and
+	/// chosen by a strategy or by the configuration), then the host's rules.</summary>
 	[Collection(PluginSearchCollection.Name)]
 	public sealed class RelativityTransferHostTests : IDisposable
 	{
@@ -80,5 +81,16 @@ namespace Backend.Tests.RelativityTransferClient
 			ArgumentException e = Assert.Throws<ArgumentException>(() => this.host.CreateClient(new ClientConfiguration()));
 			Assert.StartsWith(CoreStrings.ClientIdArgumentExceptionMessage, e.Message);
 		}
+	}
+
+	/// <summary>
+	/// The tests that search for clients through the plug-in service run one after the other: under Mono, MEF's
+	/// discovery and metadata views built by several threads at once may crash the process or leave a broken
+	/// metadata type in MEF's cache, which fails every later search of the run.
+	/// </summary>
+	[CollectionDefinition(Name)]
+	public sealed class PluginSearchCollection
+	{
+		public const string Name = "Plug-in search";
 	}
 }
