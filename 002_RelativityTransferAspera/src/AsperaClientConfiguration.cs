@@ -157,8 +157,8 @@ namespace Relativity.Transfer.Aspera
 		/// </summary>
 		public AsperaClientConfiguration() : base()
 		{
-			// Every constructor except the ClientConfiguration copy runs Initialize, which
-			// replaces any values passed in with the defaults.
+			// Every constructor except the ClientConfiguration copy runs Initialize; the one taking
+			// properties copies them again over the defaults.
 			this.Initialize();
 		}
 
@@ -170,9 +170,10 @@ namespace Relativity.Transfer.Aspera
 		/// </param>
 		public AsperaClientConfiguration(IDictionary<string, object> properties) : base(properties)
 		{
-			// Initialize runs after base(properties), so caller-supplied values for the keys it
-			// sets are overwritten by the defaults.
+			// Initialize runs after base(properties), so the caller-supplied values are copied
+			// again on top of the defaults.
 			this.Initialize();
+			this.Copy(properties);
 		}
 
 		/// <summary>
