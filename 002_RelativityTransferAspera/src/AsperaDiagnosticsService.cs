@@ -553,6 +553,7 @@ namespace Relativity.Transfer.Aspera
 						}
 
 						this.LogError(errorMessage, exception);
+						result.ErrorMessage = errorMessage;
 					}
 				}
 			}
