@@ -369,9 +369,9 @@ namespace Relativity.Transfer.Aspera
 				// If the description equals the not-enough-space resource, the item is always
 				// failed, whatever the retry settings say.
 				case AsperaErrorCodes.NoPermissionsError:
-					// Unlike GetErrorMessage, this call is made on errorDescription itself, so a
-					// null description with NoPermissionsError throws NullReferenceException.
-					if (errorDescription.Equals(AsperaStrings.ThereIsNotEnoughtSpaceError))
+					// As in GetErrorMessage, a null description with NoPermissionsError keeps the
+					// permissions attributes.
+					if (string.Equals(errorDescription, AsperaStrings.ThereIsNotEnoughtSpaceError))
 					{
 						return IssueAttributes.StorageOutOfSpace | IssueAttributes.Permanent;
 					}
