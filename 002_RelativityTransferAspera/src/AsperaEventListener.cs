@@ -16,6 +16,7 @@ namespace Relativity.Transfer.Aspera
         private readonly Task eventHandlerTask;
         private readonly ConcurrentQueue<AsperaEvent> unhandledEvents = new ConcurrentQueue<AsperaEvent>();
         private bool shouldListen;
+        private Exception handlerException;
         private int noEventsWaitTime = 100; // ms
 
         public AsperaEventListener(CancellationToken token, IAsperaEventHandler eventHandler)
@@ -34,7 +35,15 @@ namespace Relativity.Transfer.Aspera
                 AsperaEvent e;
                 if (this.unhandledEvents.TryDequeue(out e))
                 {
-                    this.asperaEventHandler.HandleEvent(e);
+                    try
+                    {
+                        this.asperaEventHandler.HandleEvent(e);
+                    }
+                    catch (Exception exception)
+                    {
+                        // The remaining events are still handled; StopListening throws the first failure.
+                        this.handlerException = this.handlerException ?? exception;
+                    }
                 }
                 else
                 {
@@ -64,14 +73,17 @@ namespace Relativity.Transfer.Aspera
         public void StopListening(TimeSpan timeout)
         {
             this.shouldListen = false;
-            if (this.eventHandlerTask.IsCompleted)
+            if (!this.eventHandlerTask.IsCompleted)
             {
-                return;
+                // Returns once the timeout passes even if events remain queued; a 2.5 s timeout waits
+                // 2500 ms.
+                this.eventHandlerTask.Wait((int)timeout.TotalMilliseconds);
             }
 
-            // Returns once the timeout passes even if events remain queued; a 2.5 s timeout waits
-            // 2500 ms.
-            this.eventHandlerTask.Wait((int)timeout.TotalMilliseconds);
+            if (this.handlerException != null)
+            {
+                throw new AggregateException(this.handlerException);
+            }
         }
     }
 }
