@@ -149,9 +149,9 @@ namespace Relativity.Transfer.Aspera
 
 				string target;
 
-				// Download targets are local paths but are joined with forward slashes. Upload
-				// targets go to the remote side through the file system service.
-				if (path.Direction == TransferDirection.Download)
+				// Upload targets are remote paths and are joined with forward slashes. Download
+				// targets are local paths and go through the file system service.
+				if (path.Direction == TransferDirection.Upload)
 				{
 					target = PathHelper.CombineUnix(path.TargetPath, filename);
 				}
