@@ -405,15 +405,15 @@ namespace Relativity.Transfer.Aspera
 				retryTimeoutS = Convert.ToInt32(this.configuration.HttpTimeoutSeconds),
 				saveBeforeOverwriteEnabled = this.configuration.SaveBeforeOverwriteEnabled,
 				targetRateKbps = this.configuration.TargetDataRateMbps * 1000, // megabits to kilobits per second
-				token = asperaTokenString,
 				tcpPort = this.configuration.TcpPort,
 				udpPort = this.configuration.UdpPortStartRange,
 				datagramSize = this.configuration.DatagramSize
 			};
 
-			// The full parameter set, including the token string, is written to the log at
+			// The parameter set, without the token string, is written to the log at
 			// information level.
 			this.log.LogInformation(transferParameters.Dump());
+			transferParameters.token = asperaTokenString;
 			return transferParameters;
 		}
 	}
