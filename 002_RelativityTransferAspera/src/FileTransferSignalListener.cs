@@ -576,7 +576,7 @@ namespace Relativity.Transfer.Aspera
 
 			var issue = new TransferIssue
 			{
-				Attributes = IssueAttributes.Off | this.GetWarningErrorAttribute() | ToIssueTags(statistics.ErrorCode),
+				Attributes = IssueAttributes.Job | this.GetWarningErrorAttribute() | ToIssueTags(statistics.ErrorCode),
 				Code = statistics.ErrorCode,
 				MaxRetryAttempts = this.configuration.MaxJobRetryAttempts,
 				Message = AsperaErrorHelper.GetDisplayErrorMessage(statistics),
