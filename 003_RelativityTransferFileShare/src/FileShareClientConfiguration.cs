@@ -45,7 +45,8 @@ namespace Relativity.Transfer.FileShare
 		/// <inheritdoc />
 		protected FileShareClientConfiguration([NotNull] SerializationInfo info, StreamingContext context) : base(info, context)
 		{
-			this.Initialize(overwrite: true);
+			// The settings are restored after this constructor (the dictionary's OnDeserialization), so
+			// nothing is written here: an entry added now would be left behind as a null key.
 		}
 
 		[ConfigurationDoc("fileshare-copy-directories", "Enables or disables whether directories should be copied to the target path.", true)]
