@@ -38,9 +38,9 @@ namespace Relativity.Kepler.Transport
     public async Task<Stream> GetStreamAsync()
 		{
 			_stream = new MemoryStream();
-			// Position is wherever the delegate leaves it. After a plain copy it sits at the end
-			// of the data.
+			// Position is reset to the start once the delegate has written the data.
 			await this.SendStream(_stream).ConfigureAwait(false);
+			_stream.Position = 0;
 			return _stream;
 		}
 
