@@ -102,40 +102,48 @@ namespace Fentaza.EDRMExporter
                         toClose.Add(curStream);
                     }
 
-                    nativeFileStream.CopyTo(curStream);
-                    // FlushFinalBlock on the outermost CryptoStream finalises the chain; the
-                    // hashes are read only after it.
                     try
-                    { //Inner streams may throw exceptions on flush
-                        ((CryptoStream)curStream).FlushFinalBlock();
-                    }
-                    catch
                     {
-                        curStream.Flush();
-                    }
-
-                    if (knownMd5 == null)
-                        document.FileMD5Hash = Utilities.ToHexString(md5.Hash);
-                    else
-                        document.FileMD5Hash = knownMd5;
-
-                    if (edrmRoot.sha1Enabled || knownMd5 != null)
-                        document.Properties.Add(new EDRMProperty() { Name = "SHA-1", Value = Utilities.ToHexString(sha1.Hash) });
-
-                    if (edrmRoot.sha512Enabled || knownMd5 != null)
-                        document.Properties.Add(new EDRMProperty() { Name = "SHA-512", Value = Utilities.ToHexString(sha512.Hash) });
-
-                    document.hasNative = true;
-
-                    // Closed innermost first from the entry stream outward; errors are ignored
-                    // since the data is already written.
-                    foreach (Stream s in toClose)
-                    {
+                        nativeFileStream.CopyTo(curStream);
+                        // FlushFinalBlock on the outermost CryptoStream finalises the chain; the
+                        // hashes are read only after it.
                         try
-                        {
-                            s.Close();
+                        { //Inner streams may throw exceptions on flush
+                            ((CryptoStream)curStream).FlushFinalBlock();
                         }
-                        catch (Exception){ }
+                        catch
+                        {
+                            curStream.Flush();
+                        }
+
+                        if (knownMd5 == null)
+                            document.FileMD5Hash = Utilities.ToHexString(md5.Hash);
+                        else
+                            document.FileMD5Hash = knownMd5;
+
+                        if (edrmRoot.sha1Enabled || knownMd5 != null)
+                            document.Properties.Add(new EDRMProperty() { Name = "SHA-1", Value = Utilities.ToHexString(sha1.Hash) });
+
+                        if (edrmRoot.sha512Enabled || knownMd5 != null)
+                            document.Properties.Add(new EDRMProperty() { Name = "SHA-512", Value = Utilities.ToHexString(sha512.Hash) });
+
+                        document.hasNative = true;
+                    }
+                    finally
+                    {
+                        // Closed innermost first from the entry stream outward; errors are ignored
+                        // so every stream and hash object is released.
+                        foreach (Stream s in toClose)
+                        {
+                            try
+                            {
+                                s.Close();
+                            }
+                            catch (Exception){ }
+                        }
+                        md5.Dispose();
+                        sha1.Dispose();
+                        sha512.Dispose();
                     }
                 }
                 Documents.Add(document);
