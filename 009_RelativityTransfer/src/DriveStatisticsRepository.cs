@@ -96,8 +96,16 @@ namespace Relativity.Transfer
 
 			// This is a fraction from 0 to 1, not a percentage, and uses the space available to
 			// the current user. For example, 40 GB available of 200 GB gives 0.2.
-			freeFraction = (float)driveInfo.AvailableFreeSpace / (float)driveInfo.TotalSize;
-			return driveInfo.AvailableFreeSpace;
+			try
+			{
+				freeFraction = (float)driveInfo.AvailableFreeSpace / (float)driveInfo.TotalSize;
+				return driveInfo.AvailableFreeSpace;
+			}
+			catch (IOException)
+			{
+				freeFraction = 1.0f;
+				return long.MaxValue;
+			}
 		}
 
 		/// <summary>
