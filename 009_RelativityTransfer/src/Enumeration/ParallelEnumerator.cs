@@ -4,6 +4,7 @@ namespace Relativity.Transfer.Enumeration
 	using System.Collections.Concurrent;
 	using System.Collections.Generic;
 	using System.Linq;
+	using System.Runtime.CompilerServices;
 	using System.Runtime.ExceptionServices;
 	using System.Text;
 	using System.Threading;
@@ -21,11 +22,6 @@ namespace Relativity.Transfer.Enumeration
 		private readonly INodeEnumerableFactory _nodeEnumerableFactory;
 		private readonly ITransferLog _logger;
 
-		/// <summary>
-		/// Caught exception by a producer. If this enumerator is reused this member will not have been reset after running a second time.
-		/// </summary>
-		private Exception _exception;
-
 		public ParallelEnumerator(
 			INodeEnumerableFactory nodeEnumerableFactory,
 			ITransferLog logger)
@@ -37,14 +33,16 @@ namespace Relativity.Transfer.Enumeration
 		public IEnumerator<INode> GetEnumerator(IEnumerable<INode> nodes, CancellationToken token)
 		{
 			var assertedNodes = AssertAndLog(nodes);
-			var producedNodes = CreateProducers(assertedNodes, token);
+			// Caught exception by a producer, kept apart for each run.
+			var caughtException = new StrongBox<Exception>();
+			var producedNodes = CreateProducers(assertedNodes, caughtException, token);
 
 			// Producing starts before the consumer asks for its first item, so the work already
 			// runs when this returns.
-			return GetEnumeratorForConsumer(producedNodes);
+			return GetEnumeratorForConsumer(producedNodes, caughtException);
 		}
 
-		private BlockingCollection<INode> CreateProducers(IEnumerable<INode> nodes, CancellationToken token)
+		private BlockingCollection<INode> CreateProducers(IEnumerable<INode> nodes, StrongBox<Exception> caughtException, CancellationToken token)
 		{
 			var parallelOptions = ParallelHelper.CreateDefaultOptions(token);
 			_logger.LogInformation("Enumeration is going to be run on max degree of parallelism of {MaxDegreeOfParallelism}.", parallelOptions.MaxDegreeOfParallelism);
@@ -80,7 +78,7 @@ namespace Relativity.Transfer.Enumeration
 				{
 					// Saved for the consumer because the exception of a task that is never awaited
 					// would otherwise be lost.
-					_exception = e;
+					caughtException.Value = e;
 					_logger.LogError(e, "Exception occured during enumeration.");
 					throw;
 				}
@@ -95,28 +93,28 @@ namespace Relativity.Transfer.Enumeration
 			return producedNodes;
 		}
 
-		private IEnumerator<INode> GetEnumeratorForConsumer(BlockingCollection<INode> producedNodes)
+		private IEnumerator<INode> GetEnumeratorForConsumer(BlockingCollection<INode> producedNodes, StrongBox<Exception> caughtException)
 		{
 			foreach (var node in producedNodes.GetConsumingEnumerable())
 			{
 				// Checked before each item so a producer failure reaches the consumer as early as
 				// possible.
-				ThrowCaughtExceptionToConsumer();
+				ThrowCaughtExceptionToConsumer(caughtException.Value);
 				yield return node;
 			}
 
 			// Catches a failure recorded after the last item was taken.
-			ThrowCaughtExceptionToConsumer();
+			ThrowCaughtExceptionToConsumer(caughtException.Value);
 		}
 
-		private void ThrowCaughtExceptionToConsumer()
+		private static void ThrowCaughtExceptionToConsumer(Exception exception)
 		{
-			if (_exception == null)
+			if (exception == null)
 			{
 				//Don't throw an exception if there isn't one captured
 				return;
 			}
-			if (_exception is AggregateException aggregateException)
+			if (exception is AggregateException aggregateException)
 			{
 				// ExceptionDispatchInfo keeps the original stack trace when throwing on the
 				// consumer thread.
@@ -124,7 +122,7 @@ namespace Relativity.Transfer.Enumeration
 			}
 			else
 			{
-				ExceptionDispatchInfo.Capture(_exception).Throw();
+				ExceptionDispatchInfo.Capture(exception).Throw();
 			}
 		}
 
