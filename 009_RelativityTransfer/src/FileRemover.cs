@@ -83,9 +83,24 @@ namespace Relativity.Transfer
 					messageBuilder.Append(", Id: {ProcessId}");
 					details.Add(process.Id);
 					messageBuilder.Append(", Start time (UTC): {ProcessStartTime}");
-					details.Add(process.StartTime.ToUniversalTime());
+					try
+					{
+						details.Add(process.StartTime.ToUniversalTime());
+					}
+					catch (Exception e) when (e is Win32Exception || e is InvalidOperationException)
+					{
+						details.Add("INFORMATION UNAVAILABLE");
+					}
+
 					messageBuilder.Append(", User name: {ProcessUser}");
-					details.Add(process.StartInfo.UserName);
+					try
+					{
+						details.Add(process.StartInfo.UserName);
+					}
+					catch (InvalidOperationException)
+					{
+						details.Add("INFORMATION UNAVAILABLE");
+					}
 					messageBuilder.Append(", Process file: {ProcessFile}");
 					// Reading the main module of another process can throw Win32Exception, for
 					// example across bitness or without access, so a placeholder keeps the
