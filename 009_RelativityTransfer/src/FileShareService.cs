@@ -264,9 +264,12 @@ namespace Relativity.Transfer
 				SourcePaths = paths.Select(path => new FileOperationSourcePath { Path = path, IsFile = isFile }),
 			};
 			var message = new FileShareMessage<DeleteFileRequestDto>(request);
-			// The response is not checked for an error code here, so delete failures reported in
-			// the body are not raised.
-			await _fileShareRestClient.RequestPostAsync<FileShareResponseBaseDto, DeleteFileRequestDto>(message, _END_POINT + _COMMAND_DELETE, token).ConfigureAwait(false);
+			// Delete failures reported in the body are raised only when exceptions are turned on.
+			FileShareResponseBaseDto response = await _fileShareRestClient.RequestPostAsync<FileShareResponseBaseDto, DeleteFileRequestDto>(message, _END_POINT + _COMMAND_DELETE, token).ConfigureAwait(false);
+			if (!IsValidResponse(response.ErrorCode) && _throwExceptions)
+			{
+				throw new FileShareException(response.ErrorCode, response.Error);
+			}
 		}
 	}
 }
