@@ -149,8 +149,8 @@ namespace Relativity.Transfer
         /// <returns>An instance of <see cref="JobTransferPath"/>; otherwise, null.</returns>
         public JobTransferPath SelectByKey(string path)
         {
-            // The same key value is tried against both the primary dictionary and the alternate
-            // map. This relies on the generators producing matching values for a string path.
+            // The primary key is tried against the primary dictionary and the alternate key
+            // against the alternate map.
             long primaryKey = this.primaryKeyGenerator.GetKey(path);
 
             // check the primary key, fallback to lookup the alternate key map and then
@@ -166,7 +166,7 @@ namespace Relativity.Transfer
                 return null;
             }
 
-            long alternateKey = primaryKey;
+            long alternateKey = this.alternateKeyGenerator.GetKey(path);
             return this.alternateKeyMap.TryGetValue(alternateKey, out primaryKey)
                        ? this.SelectByPrimaryKey(primaryKey)
                        : null;
