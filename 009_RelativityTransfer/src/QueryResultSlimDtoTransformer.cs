@@ -43,8 +43,9 @@ namespace Relativity.Transfer
 				fieldNames = resultAttributes.Select(x => ((JsonPropertyAttribute)x).PropertyName);
 			}
 
-			// Names with no matching field are skipped here but not in fieldNames, so Zip can pair
-			// a later name with an earlier value.
+			// Names with no matching field are removed from fieldNames first, so Zip pairs
+			// each name with its own value.
+			fieldNames = fieldNames.Where(name => fields.FindIndex(dto => dto.Name.Equals(name)) != -1).ToList();
 			IEnumerable<object> fieldValues = fieldNames.Select(name => fields.FindIndex(dto => dto.Name.Equals(name)))
 														.Where(index => index != -1)
 														.Select(idx => source.Values[idx]);
