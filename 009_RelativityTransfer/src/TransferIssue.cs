@@ -37,6 +37,7 @@ namespace Relativity.Transfer
 
             this.Attributes = issue.Attributes;
             this.Code = issue.Code;
+            this.Index = issue.Index;
             this.MaxRetryAttempts = issue.MaxRetryAttempts;
             this.Message = issue.Message;
             this.Path = issue.Path;
@@ -133,15 +134,12 @@ namespace Relativity.Transfer
         {
             unchecked
             {
-                // The hash mixes MaxRetryAttempts and RetryAttempt, which equality ignores, so two
-                // equal issues can produce different hash codes; this matters when issues are used
-                // as dictionary or set keys.
+                // The hash uses only the fields that equality compares, so equal issues produce
+                // the same hash code when used as dictionary or set keys.
                 var hashCode = this.Code.GetHashCode();
                 hashCode = (hashCode * 397) ^ this.Index;
-                hashCode = (hashCode * 397) ^ this.MaxRetryAttempts;
                 hashCode = (hashCode * 397) ^ (this.Message != null ? this.Message.GetHashCode() : 0);
                 hashCode = (hashCode * 397) ^ (this.Path != null ? this.Path.GetHashCode() : 0);
-                hashCode = (hashCode * 397) ^ this.RetryAttempt;
                 hashCode = (hashCode * 397) ^ this.Attributes.GetHashCode();
                 hashCode = (hashCode * 397) ^ this.IsRetryable.GetHashCode();
                 return hashCode;
