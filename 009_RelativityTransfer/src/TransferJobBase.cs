@@ -20,10 +20,10 @@ namespace Relativity.Transfer
 	public abstract class TransferJobBase : ITransferJob
 	{
 		/// <summary>
-		/// The lock object is static, so all jobs in the process share it. Property access and
-		/// retry handling on different jobs therefore run one at a time.
+		/// The lock object belongs to each job. Property access and retry handling on the same
+		/// job therefore run one at a time.
 		/// </summary>
-		private static readonly object SyncRoot = new object();
+		private readonly object SyncRoot = new object();
 		private static readonly TimeSpan DefaultJobStartTime = TimeSpan.FromMinutes(5);
 		private readonly int maxJobRetryAttempts;
 		private readonly bool validateSourcePaths;
@@ -440,7 +440,7 @@ namespace Relativity.Transfer
 
 			return Task.Run(() =>
 			{
-				WaitAndRetryWrapperAsync(nameof(AddPathsAsync), token, () => CoreStrings.TransferJobBaseAddPathsFailureMessage, () => AddPathsHelper(paths, token), resetRetryAttempt: true, bypassHandlingCheck: false);
+				return WaitAndRetryWrapperAsync(nameof(AddPathsAsync), token, () => CoreStrings.TransferJobBaseAddPathsFailureMessage, () => AddPathsHelper(paths, token), resetRetryAttempt: true, bypassHandlingCheck: false);
 			}, token);
 		}
 
@@ -523,7 +523,7 @@ namespace Relativity.Transfer
 			// inside the returned task.
 			ValidateDataRateParameters(minRateMbps, ref targetRateMbps);
 
-			return Task.Run(() =>
+			return Task.Run(async () =>
 			{
 				if (CheckDisposed(false))
 				{
@@ -531,7 +531,7 @@ namespace Relativity.Transfer
 				}
 				else
 				{
-					WaitAndRetryWrapperAsync(nameof(ChangeDataRateAsync), token, () => CoreStrings.TransferJobChangeDataRateFailureLogMessage, () =>
+					await WaitAndRetryWrapperAsync(nameof(ChangeDataRateAsync), token, () => CoreStrings.TransferJobChangeDataRateFailureLogMessage, () =>
 					{
 						OnChangeDataRate(minRateMbps, targetRateMbps, token);
 						ChangedMinDataRateMbps = minRateMbps;
