@@ -462,18 +462,18 @@ namespace Relativity.Transfer
 			// Unchecked lets the multiply and xor steps wrap on overflow instead of throwing.
 			unchecked
 			{
-				var result = this.SourcePath != null ? this.SourcePath.GetHashCode() : 0;
+				var result = this.SourcePath != null ? StringComparer.OrdinalIgnoreCase.GetHashCode(this.SourcePath) : 0;
 				result = (result * 397) ^ this.Bytes.GetHashCode();
 				result = (result * 397) ^ this.Direction.GetHashCode();
 				result = (result * 397) ^ this.PathAttributes.GetHashCode();
-				result = (result * 397) ^ (!string.IsNullOrEmpty(this.TargetFileName) ? this.TargetFileName.GetHashCode() : 0);
-				result = (result * 397) ^ (!string.IsNullOrEmpty(this.TargetPath) ? this.TargetPath.GetHashCode() : 0);
+				result = (result * 397) ^ (!string.IsNullOrEmpty(this.TargetFileName) ? StringComparer.OrdinalIgnoreCase.GetHashCode(this.TargetFileName) : 0);
+				result = (result * 397) ^ (!string.IsNullOrEmpty(this.TargetPath) ? StringComparer.OrdinalIgnoreCase.GetHashCode(this.TargetPath) : 0);
 
 				// Data adds to the hash only when present, so paths without data hash from their
 				// fields alone.
 				if (this.Data != null)
 				{
-					result = (result * 397) ^ this.Data.GetHashCode();
+					result = result ^ this.Data.Count;
 				}
 
 				return result;
