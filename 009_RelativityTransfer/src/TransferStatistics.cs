@@ -188,8 +188,8 @@ namespace Relativity.Transfer
 
 			this.transferRequest = request;
 			this.TransferTimeSeconds = 0;
-			// The private field is set directly here, whereas the copy constructor leaves it at
-			// its default value.
+			// The private field is set directly here, whereas the copy constructor copies it from
+			// the source.
 			this.transferRateMbps = 0;
 		}
 
@@ -205,8 +205,11 @@ namespace Relativity.Transfer
 				throw new ArgumentNullException(nameof(source));
 			}
 
-			// Order, Progress, TotalFilesIdentifiedAsMalware and TransferRateMbps are not copied,
-			// so a copy made by DeepCopy has those four at their defaults.
+			// Order, Progress, TotalFilesIdentifiedAsMalware and TransferRateMbps are copied as well.
+			this.Order = source.Order;
+			this.Progress = source.Progress;
+			this.TotalFilesIdentifiedAsMalware = source.TotalFilesIdentifiedAsMalware;
+			this.TransferRateMbps = source.TransferRateMbps;
 			this.AverageTransferRateMbps = source.AverageTransferRateMbps;
 			this.EndTime = source.EndTime;
 			this.Id = source.Id;
