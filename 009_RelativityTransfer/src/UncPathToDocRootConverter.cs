@@ -39,9 +39,9 @@ namespace Relativity.Transfer
                 ValidateNamingConvention(docRootPath);
             }
 
-            // The search is ordinal and case-sensitive, and it uses the last occurrence. For
-            // example, "//h/Files/a/Files/x.pdf" becomes "//h/Files/a/".
-            int filesPartIndex = docRootPath.LastIndexOf(FilesPart);
+            // The search is ordinal and case-sensitive, and it uses the first occurrence. For
+            // example, "//h/Files/a/Files/x.pdf" becomes "//h/".
+            int filesPartIndex = docRootPath.IndexOf(FilesPart, StringComparison.Ordinal);
             if (filesPartIndex < 0)
             {
                 // The part we are looking for is not in the path, so we should treat the path as a docroot URL
