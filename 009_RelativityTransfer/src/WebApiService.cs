@@ -186,11 +186,10 @@ namespace Relativity.Transfer
 				this.CheckLogin(exception);
 			});
 
-			Task<string> policyTask = getBcpShareSpaceAsyncPolicy.ExecuteAsync(ct =>
+			Task<string> policyTask = getBcpShareSpaceAsyncPolicy.ExecuteAsync(async ct =>
 			{
 				Task<string> task = Task.Factory.FromAsync<string>((callback, stateObject) => this.ServiceInstance.BeginGetBcpSharePath(workspaceId, callback, stateObject), this.ServiceInstance.EndGetBcpSharePath, null);
-				task.Wait(token);
-				return task;
+				return await task.ConfigureAwait(false);
 			}, token);
 
 			return policyTask;
