@@ -21,8 +21,8 @@ namespace Relativity.Transfer.AzureBlob
 		/// </summary>
 		public AzureBlobClientConfiguration()
 		{
-			// Every constructor calls Initialize first, so later copied or deserialized values
-			// override these defaults.
+			// Every constructor but the deserializing one calls Initialize first, so later copied
+			// values override these defaults.
 			this.Initialize();
 		}
 
@@ -47,9 +47,6 @@ namespace Relativity.Transfer.AzureBlob
 		protected AzureBlobClientConfiguration(SerializationInfo info, StreamingContext context)
 			: base(info, context)
 		{
-			// Initialize runs after base deserialization, so it writes its values over whatever
-			// was deserialized for these keys.
-			this.Initialize();
 		}
 
 		/// <summary>
