@@ -137,9 +137,9 @@ namespace Relativity.Transfer.AzureBlob
 			});
 
 			TransferPathResult tpr = new TransferPathResult { Path = path };
-			// The blob name is the target file name if one is set, otherwise the source file name.
-			// It is used for both upload and download.
-			string fileName = !string.IsNullOrEmpty(path.TargetFileName) ?
+			// For uploads the blob name is the target file name if one is set, otherwise the source file name.
+			// Downloads always use the source file name as the blob name.
+			string fileName = path.Direction == TransferDirection.Upload && !string.IsNullOrEmpty(path.TargetFileName) ?
 				path.TargetFileName : this.FileSystemService.GetFileName(path.SourcePath);
 			try
 			{
