@@ -256,7 +256,7 @@ namespace OILink
 				{
 					_Status.setAvailable(true);
 					// GetVersionInfo throws when the versions do not match. That exception is not
-					// an IOException, so it escapes init after _Status was marked available.
+					// an IOException, so it escapes init after the cached status is cleared.
 					_Status.VersionInfo = newProcess.GetVersionInfo();
 					OutsideInGlobals.Logger?.LogInformation("OILink executable to use: {@path}", oilinkfile.FullName);
 					return (_Status); // return success.
@@ -277,6 +277,11 @@ namespace OILink
 			{
 				// distinguish this as a system problem						
 				_Status.setProblem(e.Message + Environment.NewLine + sb);
+			}
+			catch (Exception)
+			{
+				_Status = null;
+				throw;
 			}
 			finally
 			{
@@ -1088,9 +1093,9 @@ namespace OILink
 
 		public void DAOpenNextDocument(IOIHandle hexp, IOIMemMapFile MemMapFileInfo)
 		{
-			// This FileInfo-less overload passes InputType.InputFile for a memory-mapped source,
-			// unlike the overload that takes an fiId.
-			DAOpenNextDocument(hexp, new MemMapFileToBasicIO(MemMapFileInfo), 0, InputType.InputFile);
+			// This FileInfo-less overload passes InputType.InputMemMap for a memory-mapped source,
+			// like the overload that takes an fiId.
+			DAOpenNextDocument(hexp, new MemMapFileToBasicIO(MemMapFileInfo), 0, InputType.InputMemMap);
 		}
 
 		public void DAOpenNextDocument(IOIHandle hexp, IOIMemMapFile MemMapFileInfo, int fiId)
@@ -2500,9 +2505,8 @@ namespace OILink
 		//       and re-use them.
 		oilinkmessages.ToClient readPBMessage()
 		{
-			// This checks the private _UseSharedMemory, while setup and teardown check the public
-			// UseSharedMemory. Both flags start true.
-			if (_UseSharedMemory)
+			// This checks the public UseSharedMemory, as setup and teardown do.
+			if (UseSharedMemory)
 			{
 				return readSMMessage();
 			}
@@ -2696,7 +2700,7 @@ namespace OILink
 
 		void sendPBMessage(oilinkmessages.ToNative mes, IOILinkByteBuffer buf = null)
 		{
-			if (_UseSharedMemory)
+			if (UseSharedMemory)
 			{
 				sendSMMessage(mes, buf);
 				return;
@@ -2785,7 +2789,7 @@ namespace OILink
 			// In shared-memory mode the raw bytes follow the last received message at _DataOffset.
 			// The mutex is not released here, so this must run right after the readSMMessage that
 			// set that offset.
-			if (_UseSharedMemory)
+			if (UseSharedMemory)
 			{
 				//This is all small potatoes in regards to whats been 'shared' so read from the shared memory, but don't release the mutex
 				//This is performant, but the native side needs to be sure not to DEADLOCK in an uncaught exception scenario..
