@@ -2,6 +2,7 @@ namespace Relativity.Services
 {
 	using System;
 	using System.Collections.Generic;
+	using System.Globalization;
 	using System.Linq;
 	using Relativity.Services.Exceptions;
 
@@ -151,11 +152,11 @@ namespace Relativity.Services
 				{
 					// In joins every value, e.g. 1, 2, 3 becomes "[1,2,3]"; other operators use
 					// only the first value, and an empty list leaves the value blank.
-					value = $"[{string.Join(",", fc.Value)}]";
+					value = $"[{string.Join(",", fc.Value.Select(v => v.ToString(CultureInfo.InvariantCulture)))}]";
 				}
 				else
 				{
-					value = fc.Value.Any() ? $"{fc.Value[0]}" : string.Empty;
+					value = fc.Value.Any() ? fc.Value[0].ToString(CultureInfo.InvariantCulture) : string.Empty;
 				}
 
 				queryString = $"'{identifier}' {paramOp} {value}";
