@@ -46,7 +46,6 @@ namespace Relativity.Services.FileField
 		/// <returns> The downloaded file stream.</returns>
 		[HttpPost]
 		[Route("download")]
-		[AllowAnonymous]
 		Task<IKeplerStream> DownloadAsync(
 			int workspaceID,
 			RelativityObjectRef objectRef,
@@ -63,7 +62,6 @@ namespace Relativity.Services.FileField
 		/// <returns>A <see cref="FileRef"/>.</returns>
 		[HttpPost]
 		[Route("upload")]
-		[AllowAnonymous]
 		Task<FileRef> UploadAsync(
 			int workspaceID,
 			FieldRef field,
@@ -83,7 +81,6 @@ namespace Relativity.Services.FileField
 		/// <returns>A <see cref="FileRef"/>.</returns>
 		[HttpPost]
 		[Route("upload")]
-		[AllowAnonymous]
 		Task<FileRef> UploadAsync(
 			int workspaceID,
 			FieldRef field,
@@ -105,7 +102,6 @@ namespace Relativity.Services.FileField
 		/// <returns>A <see cref="FileRef"/>.</returns>
 		[HttpPost]
 		[Route("upload")]
-		[AllowAnonymous]
 		Task<FileRef> UploadAsync(
 			int workspaceID,
 			FieldRef field,
