@@ -58,9 +58,9 @@ namespace Relativity.Services.HierarchyExtensions
 
 		public T GetItemsParent(T item)
 		{
-			// Only finds a parent when the item is its first child, because it needs left ==
-			// parent.Left + 1.
-			return _items.FirstOrDefault(o => o.Left == item.Left - 1);
+			// The parent is the nearest enclosing item, the one with the greatest left whose
+			// range still contains the item.
+			return _items.Where(o => o.Left < item.Left && o.Right > item.Right).OrderByDescending(o => o.Left).FirstOrDefault();
 		}
 
 		private bool IsNull(T item)
