@@ -111,8 +111,8 @@ namespace Relativity.Services.Security.Models
         public override int GetHashCode()
         {
             // Mixes fields by multiplying by 397 and xoring; the int arithmetic wraps on overflow.
-            // The list hashes are reference-based, so two equal clients with separate list
-            // instances usually hash differently.
+            // The list hashes combine the element hashes in order, matching the sequence
+            // comparison in Equals.
             return (((((((((this.AccessTokenLifetimeInMinutes * 397 ^ (this.Description != null ? this.Description.GetHashCode() : 0)) * 397 ^ 
                 this.Enabled.GetHashCode()) * 397 ^ 
                 this.Flow.GetHashCode()) * 397 ^ 
@@ -121,8 +121,8 @@ namespace Relativity.Services.Security.Models
                 (this.Name != null ? this.Name.GetHashCode() : 0)) * 397 ^ 
                 (this.Secret != null ? this.Secret.GetHashCode() : 0)) * 397 ^ 
                 (this.ContextUser.HasValue ? this.ContextUser.GetHashCode() : 0)) * 397 ^ 
-                (this.RedirectUris != null ? this.RedirectUris.GetHashCode() : 0)) * 397 ^ 
-                (this.Scopes != null ? this.Scopes.GetHashCode() : 0);
+                (this.RedirectUris != null ? this.RedirectUris.Aggregate(0, (h, u) => h * 397 ^ (u != null ? u.GetHashCode() : 0)) : 0)) * 397 ^ 
+                (this.Scopes != null ? this.Scopes.Aggregate(0, (h, s) => h * 397 ^ (s != null ? s.GetHashCode() : 0)) : 0);
         }       
     }
 }
