@@ -65,7 +65,7 @@ namespace Relativity.Services.Serialization
 						// An empty upload id leaves the Guid null; any other text must parse as a
 						// Guid or the constructor throws.
 						if (
-							!string.IsNullOrEmpty( (string) source.uploadedFileGuid.ToString() ))
+							!string.IsNullOrEmpty( Convert.ToString( (object) source.uploadedFileGuid ) ))
 						{
 							storedGuid = new Guid(source.uploadedFileGuid.ToString());
 							guid = storedGuid;
@@ -76,7 +76,7 @@ namespace Relativity.Services.Serialization
 						Guid storedGuid;
 
 						if (
-							!string.IsNullOrEmpty( (string) source.UploadedFileGuid.ToString() ))
+							!string.IsNullOrEmpty( Convert.ToString( (object) source.UploadedFileGuid ) ))
 						{
 							storedGuid = new Guid( source.UploadedFileGuid.ToString() );
 							guid = storedGuid;
