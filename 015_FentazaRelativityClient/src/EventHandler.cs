@@ -167,9 +167,9 @@ namespace Fentaza.Relativity.Client
                     }
                     else
                     {
-                        // If the line number was not an int, tableLineId is -1 and this indexer
-                        // throws before any patching happens.
-                        resultTableFailedRow = dataTable.Rows[tableLineId];
+                        // If the line number was missing or not an int, tableLineId is -1 and no
+                        // row is looked up, so no patching happens.
+                        resultTableFailedRow = tableLineId >= 0 ? dataTable.Rows[tableLineId] : null;
                     }
 
                     if (loadfileLineId >= 0)
