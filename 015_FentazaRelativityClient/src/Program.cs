@@ -294,7 +294,10 @@ namespace Fentaza.Relativity.Client
 					{
 						if (run == 0 || ev.fatalErrorEncountered)
 						{
-							ev.retriableRows.Clear();
+							foreach (int loadfileLineId in ev.tableLineIdToLoadfileLineId)
+							{
+								ev.retriableRows.Remove(loadfileLineId + 1);
+							}
 
 							Console.WriteLine("[thread " + ev.threadId + "] initializing");
 							Thread thread;
