@@ -44,6 +44,7 @@ namespace Relativity.Transfer.Http
 		public HttpClientConfiguration(ClientConfiguration configuration)
 			: base(configuration)
 		{
+			this.Initialize(false);
 		}
 
 		/// <summary>
