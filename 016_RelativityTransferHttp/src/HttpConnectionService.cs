@@ -35,14 +35,13 @@ namespace Relativity.Transfer.Http
 		/// </summary>
 		public override Guid ClientId => new Guid("18F9E382-288C-4B6D-8AE8-FBA4D88CD841");
 
-		protected override Task RunPreTestsAsync(CancellationToken token)
+		protected override async Task RunPreTestsAsync(CancellationToken token)
 		{
-			base.RunPortsTestAsync(token);
+			await base.RunPortsTestAsync(token).ConfigureAwait(false);
 
 			// Login runs before the upload and download tests, which need an authenticated
 			// session.
 			this.fileTransferService.Login();
-			return Task.FromResult(true);
 		}
 
 		protected override async Task TestUploadAsync(CancellationToken token)
