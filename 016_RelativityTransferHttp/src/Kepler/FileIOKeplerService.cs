@@ -446,7 +446,7 @@ namespace Relativity.Transfer.Http.Kepler
 			try
 			{
 				long totalRequestBytes = 0;
-				string contentLengthHeaderName = HttpResponseHeader.ContentLength.ToString();
+				string contentLengthHeaderName = "Content-Length";
 				// A missing header, missing header collection or unparsable value all yield 0,
 				// which makes the caller skip progress reporting.
 				if (keplerStream.Headers?[contentLengthHeaderName] != null)
