@@ -324,7 +324,7 @@ namespace Relativity.Transfer.Http
 			int bytesRead = 0;
 			try
 			{
-				fileData = new byte[readLength + 1];
+				fileData = new byte[readLength];
 
 				// Read the file chunk from the stream.
 				bytesRead = sourceStream.Read(fileData, 0, readLength);
