@@ -46,7 +46,6 @@ namespace Relativity.Transfer.AzureFiles
 		protected AzureFilesClientConfiguration(SerializationInfo info, StreamingContext context)
 			: base(info, context)
 		{
-			this.Initialize();
 		}
 
 		/// <summary>
