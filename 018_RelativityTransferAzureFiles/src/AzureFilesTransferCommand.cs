@@ -199,7 +199,7 @@ namespace Relativity.Transfer.AzureFiles
 					#pragma warning restore RCS1197
 				}
 
-				fileInCloud = cloudFileDirectory.GetFileReference(targetFileName);
+				fileInCloud = cloudFileDirectory.GetFileReference(this.FileSystemService.GetFileName(path.SourcePath));
 
 				// Download to a local directory.
 				try
