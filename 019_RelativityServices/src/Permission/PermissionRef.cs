@@ -103,13 +103,10 @@ namespace Relativity.Services.Permission
 
 		public override int GetHashCode()
 		{
-			// Each step multiplies by 397 and XORs in the next field, and a null field adds 0.
-			// Unless overflow checking is enabled, the multiplication wraps.
-			var hashCode = (this.Name != null ? this.Name.GetHashCode() : 0);
-			hashCode = (hashCode * 397) ^ (this.ArtifactType != null ? this.ArtifactType.GetHashCode() : 0);
-			hashCode = (hashCode * 397) ^ this.PermissionID;
-			hashCode = (hashCode * 397) ^ (this.PermissionType != null ? this.PermissionType.GetHashCode() : 0);
-			return hashCode;
+			// Equals can match refs that differ in any single field (same PermissionID with any
+			// other values, or different PermissionIDs with a shared name or single type), so no
+			// field can feed the hash and every ref returns the same value.
+			return 0;
 		}
 	}
 }
