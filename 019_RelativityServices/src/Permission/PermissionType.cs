@@ -161,9 +161,9 @@ namespace Relativity.Services.Permission
 
 		public override int GetHashCode()
 		{
-			// Uses both ID and Name, so a default instance and Unknown hash alike: both are ID 0
-			// and "Unknown".
-			return (this.ID * 397) ^ (this.Name != null ? this.Name.GetHashCode() : 0);
+			// Uses only ID, as Equals does, so a default instance and Unknown hash alike: both are
+			// ID 0.
+			return this.ID;
 		}
 	}
 }
