@@ -54,7 +54,8 @@ namespace Relativity.Services.Proxy.LRP
 			object progressArgument = this.GetProgressArgument(method, batchArray);
 			// The progress object and any CancellationToken are sent separately through
 			// LRPOptions, so they are left out of the arguments sent to the hub.
-			object[] mainArgs = batchArray.Where(x => x != progressArgument && !(x is CancellationToken)).ToArray();
+			int progressIndex = Array.FindIndex(method.GetParameters(), p => IsProgressType(p.ParameterType));
+			object[] mainArgs = batchArray.Where((x, i) => i != progressIndex && !(x is CancellationToken)).ToArray();
 			return this.CallKepler<T>(method, mainArgs, progressArgument, cancellationArgument);
 		}
 
