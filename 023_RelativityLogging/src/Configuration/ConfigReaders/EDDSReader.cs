@@ -107,6 +107,11 @@ namespace Relativity.Logging.Configuration.ConfigReaders
 		{
 			IEnumerable<Configuration> applicableConfigs = _databaseReader.GetAllConfigurations().Where(config => config.CompareConfigurationToOptions(_options));
 
+			if (!applicableConfigs.Any())
+			{
+				return null;
+			}
+
 			// Lowest Order wins; ties go to the first one returned.
 			int lowestOrder = applicableConfigs.Min(config => config.Order);
 
