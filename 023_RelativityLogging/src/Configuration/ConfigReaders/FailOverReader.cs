@@ -213,6 +213,11 @@ namespace Relativity.Logging.Configuration.ConfigReaders
 		{
 			IEnumerable<Configuration> applicableConfigs = _databaseReader.GetAllConfigurations().Where(config => config.CompareConfigurationToOptions(_options));
 
+			if (!applicableConfigs.Any())
+			{
+				return null;
+			}
+
 			int lowestOrder = applicableConfigs.Min(config => config.Order);
 
 			return applicableConfigs.Where(config => config.Order == lowestOrder).FirstOrDefault();
