@@ -256,7 +256,7 @@ namespace Relativity.Logging.Configuration.EDDS
 		{
 			// The largest interval across all configuration rows wins, not the row matching this
 			// machine.
-			var max = GetAllConfigurations().Max(config => config.PollingInterval);
+			var max = GetAllConfigurations().Max(config => (int?)config.PollingInterval) ?? 30;
 			// The interval has a 30-second floor. For example, a largest configured value of 10
 			// gives 30, and 120 gives 120.
 			_pollingInterval = max > 30 ? max : 30;
