@@ -2,6 +2,7 @@ namespace Relativity.Logging.Configuration
 {
     using System;
     using System.Collections.Generic;
+    using System.Linq;
     using Relativity.Logging.Tools;
 
     /// <summary>
@@ -117,7 +118,7 @@ namespace Relativity.Logging.Configuration
                 && string.Equals(this.SubSystem, that.SubSystem, StringComparison.InvariantCulture)
                 && string.Equals(this.Application, that.Application, StringComparison.InvariantCulture)
                 && this.LoggingLevel == that.LoggingLevel
-                && Equals(this.Sinks, that.Sinks);
+                && (this.Sinks == null ? that.Sinks == null : that.Sinks != null && this.Sinks.SequenceEqual(that.Sinks));
         }
 
         /// <summary>
