@@ -4,6 +4,7 @@ namespace Backend.Tests.RelativityTransferFileShare
 	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
+	using System.Runtime.Serialization.Formatters.Binary;
 	using Backend.Tests.RelativityTransfer;
 	using Relativity.Transfer;
 	using Relativity.Transfer.FileShare;
@@ -85,6 +86,24 @@ namespace Backend.Tests.RelativityTransferFileShare
 
 			ISupportCheckResult missing = new FileShareDiagnosticsService(new FileShareClientConfiguration { FileShareUncPath = Path.Combine(this.root, "nothere") }, ServiceObjectLocator.GetService<IFileSystemService>(), new ListLog()).TestConnectivityAsync(default).Result;
 			Assert.False(missing.IsSupported);
+		}
+
+		[Fact]
+		public void ADeserializedConfigurationKeepsItsSettingsAndRunsAJob()
+		{
+			string unc = Path.Combine(this.root, "unc", "EDDS7");
+			Directory.CreateDirectory(unc);
+			var formatter = new BinaryFormatter();
+			var stream = new MemoryStream();
+			formatter.Serialize(stream, new FileShareClientConfiguration { FileShareUncPath = unc, CopySubDirectories = true });
+			stream.Position = 0;
+
+			ITransferClient client = this.FindClient((FileShareClientConfiguration)formatter.Deserialize(stream));
+			Assert.Equal(unc, ((FileShareClientConfiguration)client.Configuration).FileShareUncPath);
+			Assert.True(((FileShareClientConfiguration)client.Configuration).CopySubDirectories);
+			File.WriteAllText(Path.Combine(this.root, "local", "a.txt"), "alpha");
+			ITransferResult up = this.Run(client, TransferRequest.ForUploadJob(unc), null, Path.Combine(this.root, "local", "a.txt"));
+			Assert.Equal(TransferStatus.Successful, up.Status);
 		}
 
 		private ITransferClient FindClient(FileShareClientConfiguration configuration)
