@@ -157,8 +157,8 @@ namespace Relativity.Transfer.Aspera
 		/// </summary>
 		public AsperaClientConfiguration() : base()
 		{
-			// Every constructor except the ClientConfiguration copy runs Initialize; the one taking
-			// properties copies them again over the defaults.
+			// Every constructor except the ClientConfiguration copy and the deserializing one runs
+			// Initialize; the one taking properties copies them again over the defaults.
 			this.Initialize();
 		}
 
@@ -203,9 +203,7 @@ namespace Relativity.Transfer.Aspera
 		protected AsperaClientConfiguration(SerializationInfo info, StreamingContext context)
 		    : base(info, context)
 		{
-			// Deserialized values for the keys Initialize sets are replaced by the defaults after
-			// base deserialization.
-			this.Initialize();
+			// No Initialize here: the base dictionary restores its entries only after construction.
 		}
 
 		/// <summary>
