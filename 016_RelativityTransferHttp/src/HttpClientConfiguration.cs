@@ -20,8 +20,8 @@ namespace Relativity.Transfer.Http
 		/// </summary>
 		public HttpClientConfiguration()
 		{
-			// The parameterless and deserializing constructors overwrite the create-directories
-			// property with its default.
+			// The parameterless constructor overwrites the create-directories property with its
+			// default.
 			this.Initialize(true);
 		}
 
@@ -55,7 +55,7 @@ namespace Relativity.Transfer.Http
 		protected HttpClientConfiguration(SerializationInfo info, StreamingContext context)
 			: base(info, context)
 		{
-			this.Initialize(true);
+			// Nothing is written here: the settings are restored only after construction.
 		}
 
 		/// <summary>
