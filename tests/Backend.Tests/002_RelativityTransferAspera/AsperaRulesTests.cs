@@ -21,6 +21,7 @@ namespace Backend.Tests.RelativityTransferAspera
 		[InlineData(AsperaErrorCodes.NoPermissionsError, "There is not enough space on the disk.", true, IssueAttributes.StorageOutOfSpace | IssueAttributes.Permanent)]
 		[InlineData(AsperaErrorCodes.NoPermissionsError, "Access denied", false, IssueAttributes.ReadWritePermissions | IssueAttributes.Permanent)]
 		[InlineData(AsperaErrorCodes.NoPermissionsError, "Access denied", true, IssueAttributes.ReadWritePermissions)]
+		[InlineData(AsperaErrorCodes.NoPermissionsError, null, false, IssueAttributes.ReadWritePermissions | IssueAttributes.Permanent)]
 		[InlineData(AsperaErrorCodes.LicenseRateExceededError, "", false, IssueAttributes.Licensing)]
 		[InlineData(AsperaErrorCodes.GenericAscpError, "", false, IssueAttributes.None)]
 		public void ErrorCodesMapToIssueAttributes(int code, string description, bool permissionRetry, IssueAttributes expected)
