@@ -97,6 +97,23 @@ namespace Backend.Tests.RelativityTransferHttp
 		}
 
 		[Fact]
+		public void X6_DownloadReportsTheFilesProgressAgainstItsLength()
+		{
+			string name = Guid.NewGuid().ToString();
+			File.WriteAllBytes(Path.Combine(this.FileShare, name), new byte[2500]);
+			var path = new TransferPath(name) { TargetFileName = "a.bin" };
+			path.AddData(HttpTransferPathData.HttpTransferPathDataKey, new HttpTransferPathData { ArtifactId = -1, RemoteGuid = name });
+			var context = new TransferContext { LargeFileProgressEnabled = true };
+			var progress = new List<(long, long)>();
+			context.LargeFileProgress += (s, e) => progress.Add((e.TotalTransferredBytes, e.TotalBytes));
+
+			ITransferResult downloaded = this.Run(false, "Secret1234", false, new[] { path }, context);
+
+			Assert.Equal(TransferStatus.Successful, downloaded.Status);
+			Assert.Contains((2500L, 2500L), progress);
+		}
+
+		[Fact]
 		public void X7_ConnectionCheckPassesAgainstTheStandInAndRemovesItsFile()
 		{
 			var messages = new List<string>();
@@ -166,14 +183,14 @@ namespace Backend.Tests.RelativityTransferHttp
 		/// <summary>
 		/// A job of the HTTP client for the paths: uploads into the workspace's file share, downloads into "back".
 		/// </summary>
-		private ITransferResult Run(bool upload, string password, bool legacyWebApi, IEnumerable<TransferPath> paths)
+		private ITransferResult Run(bool upload, string password, bool legacyWebApi, IEnumerable<TransferPath> paths, TransferContext context = null)
 		{
 			using (RelativityTransferHost host = StandInFixture.Host(this.server, WorkspaceId, password))
 			{
 				var configuration = new HttpClientConfiguration { HttpChunkSize = 1000, MaxHttpRetryAttempts = 0, MaxJobRetryAttempts = 0, UseLegacyWebApi = legacyWebApi };
 				ITransferClient client = StandInFixture.FindClient(host, configuration, WellKnownTransferClient.Http);
 				string target = upload ? this.FileShare : Path.Combine(this.root, "back");
-				ITransferRequest request = upload ? TransferRequest.ForUploadJob(target, new TransferContext()) : TransferRequest.ForDownloadJob(target, new TransferContext());
+				ITransferRequest request = upload ? TransferRequest.ForUploadJob(target, context ?? new TransferContext()) : TransferRequest.ForDownloadJob(target, context ?? new TransferContext());
 				request.SubmitApmMetrics = false;
 				using (ITransferJob job = client.CreateJobAsync(request).Result)
 				{
