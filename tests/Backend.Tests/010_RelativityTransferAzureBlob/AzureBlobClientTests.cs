@@ -59,6 +59,18 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 		}
 
 		[Fact]
+		public void DownloadUnderAnotherLocalNameReadsTheSourcesBlob()
+		{
+			this.container.GetBlockBlobReference("docs/a.txt").UploadFromByteArray(new byte[] { 1, 2, 3 }, 0, 3);
+			string back = Path.Combine(this.root, "back");
+
+			ITransferResult down = this.Run(this.FindClient(this.container.Name), TransferRequest.ForDownloadJob(back), new TransferPath("/docs/a.txt") { TargetFileName = "renamed.txt" });
+
+			Assert.Equal(TransferStatus.Successful, down.Status);
+			Assert.Equal(new byte[] { 1, 2, 3 }, File.ReadAllBytes(Path.Combine(back, "renamed.txt")));
+		}
+
+		[Fact]
 		public void UploadToAContainerThatDoesNotExistFailsEachFile()
 		{
 			ITransferClient client = this.FindClient("missing-" + this.container.Name.Substring(1, 20));
