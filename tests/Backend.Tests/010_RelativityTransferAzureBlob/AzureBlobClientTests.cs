@@ -3,6 +3,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	using System;
 	using System.IO;
 	using System.Linq;
+	using System.Runtime.Serialization.Formatters.Binary;
 	using Microsoft.Azure.Storage.Blob;
 	using Relativity.Transfer;
 	using Relativity.Transfer.AzureBlob;
@@ -68,6 +69,20 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 
 			Assert.Equal(TransferStatus.Successful, down.Status);
 			Assert.Equal(new byte[] { 1, 2, 3 }, File.ReadAllBytes(Path.Combine(back, "renamed.txt")));
+		}
+
+		[Fact]
+		public void AConfigurationThatWentThroughSerializationUploads()
+		{
+			var stream = new MemoryStream();
+			new BinaryFormatter().Serialize(stream, new AzureBlobClientConfiguration { MaxHttpRetryAttempts = 1, MaxJobRetryAttempts = 0, StorageAccountConnectionString = AzureJob.Azurite, BlobContainerName = this.container.Name });
+			stream.Position = 0;
+			ITransferClient client = StandInFixture.FindClient(this.host, (ClientConfiguration)new BinaryFormatter().Deserialize(stream), WellKnownTransferClient.AzureBlob);
+
+			ITransferResult up = this.Run(client, TransferRequest.ForUploadJob("docs"), new TransferPath(this.Write("a.txt", 5)));
+
+			Assert.Equal(TransferStatus.Successful, up.Status);
+			Assert.True(this.container.GetBlockBlobReference("docs/a.txt").Exists());
 		}
 
 		[Fact]
