@@ -135,6 +135,22 @@ namespace Backend.Tests.RelativityTransfer
 		}
 
 		[Fact]
+		public void OrchestratorRunsAgainAfterAFailedRun()
+		{
+			Directory.CreateDirectory(this.root);
+			var orchestrator = new EnumerationBuilder()
+				.WithSourcePaths(Path.Combine(this.root, "later"))
+				.WithTargetPath("/target")
+				.WithBatchFolder(Directory.CreateDirectory(Path.Combine(this.root, "batches")).FullName)
+				.WithLog(this.log)
+				.Build();
+			Assert.Throws<PathDoesNotExistException>(() => orchestrator.ExecuteEnumerate(CancellationToken.None));
+
+			this.Write("later/one.txt", 1);
+			Assert.Equal("one.txt", Assert.Single(orchestrator.LazyEnumerate(CancellationToken.None)).Name);
+		}
+
+		[Fact]
 		public void SerializedBatchesReadBackAsTheRecordsWrittenSplitByTheFileLimit()
 		{
 			var records = Enumerable.Range(1, 5).Select(i => new TransferPathRecord { SourcePath = $"/s/{i}.txt", SourcePathId = i, TargetPath = "/t", TargetFileName = $"{i}.bin", TotalBytes = i * 10 }).ToList();
