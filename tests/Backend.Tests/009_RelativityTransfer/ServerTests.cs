@@ -165,6 +165,15 @@ namespace Backend.Tests.RelativityTransfer
 		}
 
 		[Fact]
+		public async Task S6_StagingShare_FailsToDeleteAMissingFile()
+		{
+			IFileShareService share = this.Factory().CreateFileShareService(2001);
+
+			var missing = await Assert.ThrowsAsync<FileShareException>(() => share.DeleteFilesAsync(new[] { "\\Temp\\nope.txt" }, CancellationToken.None));
+			Assert.Contains("nope.txt", missing.Message);
+		}
+
+		[Fact]
 		public async Task S7_LegacyWebApi_LogsInAndReadsSettingsAndTheBulkLoadShare_AndABadPasswordFails()
 		{
 			ServiceFactory factory = this.Factory();
