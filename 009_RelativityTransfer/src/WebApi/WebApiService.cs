@@ -215,19 +215,12 @@ namespace Relativity.Transfer.WebApi
 					});
 
 			return retryPolicy.ExecuteAsync(
-				ct =>
+				async ct =>
 					{
-						// Unlike the sibling calls, this waits synchronously on the call thread
-						// and then returns the finished task. The token cancels the wait, not the
-						// request.
-						var task = Task.Factory.FromAsync(
+						return await Task.Factory.FromAsync(
 							(callback, stateObject) => this.ServiceInstance.BeginGetBcpSharePath(workspaceId, callback, stateObject),
 							this.ServiceInstance.EndGetBcpSharePath,
-							null);
-						// A cancelled wait throws OperationCanceledException, which the policy
-						// handles like any other exception.
-						task.Wait(token);
-						return task;
+							null).ConfigureAwait(false);
 					},
 					token);
 		}
