@@ -86,6 +86,16 @@ namespace Backend.Tests.RelativityTransfer
 		}
 
 		[Fact]
+		public void StatisticsDeepCopyKeepsProgressOrderRateAndMalwareCount()
+		{
+			var statistics = new TransferStatistics(new TransferRequest()) { Order = 2, Progress = 50, TransferRateMbps = 12.5, TotalFilesIdentifiedAsMalware = 1 };
+
+			ITransferStatistics copy = statistics.DeepCopy();
+
+			Assert.Equal((2, 50d, 12.5d, 1L), (copy.Order, copy.Progress, copy.TransferRateMbps, copy.TotalFilesIdentifiedAsMalware));
+		}
+
+		[Fact]
 		public void ReportListsLatestFiveNewestFirstAndUniqueIssuesOnce()
 		{
 			var result = new TransferResult { Request = new TransferRequest(), Status = TransferStatus.Failed };
