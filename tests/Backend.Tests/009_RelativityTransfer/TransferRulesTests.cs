@@ -1,6 +1,7 @@
 namespace Backend.Tests.RelativityTransfer
 {
 	using System;
+	using System.Collections.Generic;
 	using System.IO;
 	using System.Linq;
 	using Relativity.Transfer;
@@ -93,6 +94,17 @@ namespace Backend.Tests.RelativityTransfer
 			ITransferStatistics copy = statistics.DeepCopy();
 
 			Assert.Equal((2, 50d, 12.5d, 1L), (copy.Order, copy.Progress, copy.TransferRateMbps, copy.TotalFilesIdentifiedAsMalware));
+		}
+
+		[Fact]
+		public void PathCopiesAndCaseVariantsAreFoundInASet()
+		{
+			var path = new TransferPath("/in/a.txt", "/share");
+			path.AddData("key", 1);
+			var paths = new HashSet<TransferPath> { path, new TransferPath("/in/b.txt", "/share") };
+
+			Assert.Contains(path.DeepCopy(), paths);
+			Assert.Contains(new TransferPath("/IN/B.TXT", "/Share"), paths);
 		}
 
 		[Fact]
