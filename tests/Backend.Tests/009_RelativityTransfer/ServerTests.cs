@@ -337,6 +337,12 @@ namespace Backend.Tests.RelativityTransfer
 			}
 		}
 
+		[Fact]
+		public void FileShareDocRoot_EndsBeforeTheFirstFilesFolder()
+		{
+			Assert.Equal("//files1/T001/", UncPathToDocRootConverter.Convert(@"\\files1\T001\Files\EDDS1015\Files\a.pdf"));
+		}
+
 		private static JObject Setting(int id, string section, string name, string value)
 		{
 			return JObject.FromObject(new { ArtifactID = id, Section = section, Name = name, Value = value });
