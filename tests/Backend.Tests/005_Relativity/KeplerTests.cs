@@ -46,6 +46,15 @@ namespace Backend.Tests.Part005
 			}
 		}
 
+		[Fact]
+		public async System.Threading.Tasks.Task KeplerStream_GivesItsContentToAReaderFromTheStart()
+		{
+			using (var sent = new KeplerStream(new MemoryStream(Encoding.UTF8.GetBytes("abc"))))
+			{
+				Assert.Equal("abc", new StreamReader(await sent.GetStreamAsync()).ReadToEnd());
+			}
+		}
+
 		[Theory]
 		[InlineData(5L, true)]
 		[InlineData(3000000000L, false)]
