@@ -182,5 +182,25 @@ namespace Backend.Tests.RelativityClient
             Assert.Contains(7, handler.loadfileLineIdsWithErrors);
             Assert.StartsWith("7,", report.ToString());
         }
+
+        [Fact]
+        public void OnError_WithoutALineNumber_IsReportedAndPatchesNothing()
+        {
+            var table = new DataTable();
+            table.Columns.Add("DocID");
+            table.Rows.Add("A1");
+            var retriable = new Dictionary<int, DataRow>();
+            var report = new StringWriter();
+            var handler = new Fentaza.Relativity.Client.EventHandler
+            {
+                dataTable = table, tableLineIdToLoadfileLineId = new List<int> { 0 }, loadfileErrorReportTextWriter = report,
+                loadfileLineIdsWithErrors = new HashSet<int>(), loadfileLineErrorColumns = new Dictionary<int, HashSet<int>>(), retriableRows = retriable,
+            };
+            handler.ImportJobOnError(new Hashtable { { "Message", "The extracted text file specified does not exist" }, { "Identifier", "A1" } });
+
+            Assert.Equal(",The extracted text file specified does not exist,A1", report.ToString().Trim());
+            Assert.Empty(retriable);
+            Assert.Empty(handler.loadfileLineIdsWithErrors);
+        }
     }
 }
