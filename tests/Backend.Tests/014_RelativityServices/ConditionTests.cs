@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using Relativity.Services;
 using Relativity.Services.Exceptions;
 using Xunit;
@@ -52,6 +53,22 @@ namespace Backend.Tests.Part014
 		public void ToQueryString_RejectsIncompleteConditions(Condition condition)
 		{
 			Assert.Throws<ValidationException>(() => condition.ToQueryString());
+		}
+
+		[Fact]
+		public void ToQueryString_WritesDecimalsWithAPointOnACommaCultureThread()
+		{
+			CultureInfo culture = CultureInfo.CurrentCulture;
+			CultureInfo.CurrentCulture = new CultureInfo("de-DE");
+			try
+			{
+				Assert.Equal("'Amount' IN [1.5,2]", new DecimalCondition { Field = "Amount", Operator = NumericConditionEnum.In, Value = new List<decimal> { 1.5m, 2m } }.ToQueryString());
+				Assert.Equal("'Amount' > 0.25", new DecimalCondition { Field = "Amount", Operator = NumericConditionEnum.GreaterThan, Value = new List<decimal> { 0.25m } }.ToQueryString());
+			}
+			finally
+			{
+				CultureInfo.CurrentCulture = culture;
+			}
 		}
 	}
 }
