@@ -106,5 +106,13 @@ namespace Backend.Tests.Part014
 			Assert.Equal("Smith", new UserRefHelper().DeserializeUserRef(Wire("{\"Name\":\"Smith\"}")).Name);
 			Assert.Throws<ServiceSerializationException>(() => new UserRefHelper().DeserializeUserRef(Wire("{}")));
 		}
+
+		[Fact]
+		public void FileRefHelper_ReadsAFileRefWithoutAnUpload()
+		{
+			var file = new FileRefHelper().DeserializeFileRef(Wire("{\"FileID\":3,\"Filename\":\"a.txt\",\"UploadedFileGuid\":null}"));
+
+			Assert.Equal(new object[] { 3, "a.txt", null }, new object[] { file.FileID, file.Filename, file.UploadedFileGuid });
+		}
 	}
 }
