@@ -5,6 +5,8 @@ using System.Linq;
 using System.Xml;
 using Relativity.Logging;
 using Relativity.Logging.Configuration;
+using Relativity.Logging.Configuration.ConfigReaders;
+using Relativity.Logging.Configuration.EDDS;
 using Relativity.Logging.Configuration.Serilog;
 using Relativity.Logging.Sinks.ConfigSink;
 using Relativity.Logging.Sinks.IOFile;
@@ -109,6 +111,23 @@ namespace Backend.Tests.RelativityLogging
 			reader.LoadXml("<kCuraLogging><rules enabled=\"false\"");
 
 			Assert.True(reader.GetEnabled());
+		}
+
+		private class EmptyDatabase : IReadDatabase
+		{
+			public bool IsConnectionHealthy => true;
+			public List<Sink> GetAllSinks() => new List<Sink>();
+			public List<Rule> GetAllRules() => new List<Rule>();
+			public List<Configuration> GetAllConfigurations() => new List<Configuration>();
+		}
+
+		[Fact]
+		public void DatabaseWithoutAConfigurationDisablesLogging()
+		{
+			LogConfiguration configuration = new EDDSReader(new LoggerOptions { System = "Demo" }, new EmptyDatabase()).ReadConfiguation();
+
+			Assert.False(configuration.LoggingEnabled);
+			Assert.Empty(configuration.Rules);
 		}
 
 		[Theory]
