@@ -40,6 +40,7 @@ namespace Relativity.Transfer.FileShare
 		public FileShareClientConfiguration(ClientConfiguration configuration)
 			: base(configuration)
 		{
+			this.Initialize(overwrite: false);
 		}
 
 		/// <inheritdoc />
