@@ -17,7 +17,7 @@ namespace Backend.Tests.RelativityTransferAspera
 	public class AsperaClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1000001;
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i18-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "aspera-client-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 		private readonly RelativityTransferHost host;
 

@@ -116,7 +116,7 @@ namespace Backend.Tests.RelativityTransferAspera
 		[Fact]
 		public void ConfBuilderWritesTheThreadCountsAndTheResumeSuffix()
 		{
-			string root = Path.Combine(Path.GetTempPath(), "i18-conf-" + Guid.NewGuid().ToString("N"));
+			string root = Path.Combine(Path.GetTempPath(), "aspera-conf-" + Guid.NewGuid().ToString("N"));
 			try
 			{
 				var paths = new AsperaRuntimePaths(root, "ascp");

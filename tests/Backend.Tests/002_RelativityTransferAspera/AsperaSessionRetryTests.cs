@@ -13,7 +13,7 @@ namespace Backend.Tests.RelativityTransferAspera
 	/// <summary>The Aspera command's rule for a session that fails mid-job: it is ended, and the job's retry opens a new one.</summary>
 	public class AsperaSessionRetryTests : IDisposable
 	{
-		private readonly string root = Path.Combine(Path.GetTempPath(), "rg-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "aspera-retry-" + Guid.NewGuid().ToString("N"));
 
 		public void Dispose() => Directory.Delete(this.root, true);
 

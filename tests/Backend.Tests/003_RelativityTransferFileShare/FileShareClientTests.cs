@@ -19,7 +19,7 @@ namespace Backend.Tests.RelativityTransferFileShare
 	public class FileShareClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1000001;
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i16-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "fileshare-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 		private readonly RelativityTransferHost host;
 

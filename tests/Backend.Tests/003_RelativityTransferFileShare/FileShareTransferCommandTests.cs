@@ -13,7 +13,7 @@ namespace Backend.Tests.RelativityTransferFileShare
 	/// <summary>The file share command's rules, run by the core's engine job.</summary>
 	public class FileShareTransferCommandTests : IDisposable
 	{
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i16-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "fileshare-" + Guid.NewGuid().ToString("N"));
 
 		public FileShareTransferCommandTests()
 		{

@@ -29,7 +29,7 @@ namespace Backend.Tests.RelativityTransfer
 		private const string User = "jsmith@example.com";
 		private const string Password = "Secret1234";
 
-		private readonly string folder = Path.Combine(Path.GetTempPath(), "i14-" + Guid.NewGuid().ToString("N"));
+		private readonly string folder = Path.Combine(Path.GetTempPath(), "server-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 		private readonly ListLog log = new ListLog();
 		private readonly JObject instance;

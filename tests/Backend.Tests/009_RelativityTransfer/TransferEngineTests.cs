@@ -11,7 +11,7 @@ namespace Backend.Tests.RelativityTransfer
 
 	public class TransferEngineTests : IDisposable
 	{
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i9-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "engine-" + Guid.NewGuid().ToString("N"));
 
 		public TransferEngineTests()
 		{

@@ -18,7 +18,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	public class AzureBlobClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1017;
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "azure-blob-" + Guid.NewGuid().ToString("N"));
 		private readonly CloudBlobContainer container = AzureJob.CreateContainer();
 		private readonly StandInServer server;
 		private readonly RelativityTransferHost host;

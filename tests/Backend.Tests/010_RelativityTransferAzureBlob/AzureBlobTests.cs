@@ -14,7 +14,7 @@ namespace Backend.Tests.RelativityTransferAzureBlob
 	/// <summary>The rules of the Azure Blob client's command (the job the client builds) against azurite.</summary>
 	public class AzureBlobTests : IDisposable
 	{
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "azure-blob-" + Guid.NewGuid().ToString("N"));
 		private readonly CloudBlobContainer container = AzureJob.CreateContainer();
 
 		public AzureBlobTests()

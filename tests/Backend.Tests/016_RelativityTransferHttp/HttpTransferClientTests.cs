@@ -22,7 +22,7 @@ namespace Backend.Tests.RelativityTransferHttp
 	public class HttpTransferClientTests : IDisposable
 	{
 		private const int WorkspaceId = 1017000;
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i17-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "http-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 
 		public HttpTransferClientTests()

@@ -16,7 +16,7 @@ namespace Backend.Tests.RelativityTransferClient
 	public sealed class RelativityTransferHostTests : IDisposable
 	{
 		private const int WorkspaceId = 1022000;
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i22-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "host-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 		private readonly RelativityTransferHost host;
 

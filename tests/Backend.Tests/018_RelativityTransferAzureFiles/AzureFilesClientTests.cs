@@ -17,7 +17,7 @@ namespace Backend.Tests.RelativityTransferAzureFiles
 	[Collection(Backend.Tests.RelativityTransferClient.PluginSearchCollection.Name)]
 	public sealed class AzureFilesClientTests : IDisposable
 	{
-		private readonly string root = Path.Combine(Path.GetTempPath(), "i19-" + Guid.NewGuid().ToString("N"));
+		private readonly string root = Path.Combine(Path.GetTempPath(), "azure-files-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 		private readonly RelativityTransferHost host;
 

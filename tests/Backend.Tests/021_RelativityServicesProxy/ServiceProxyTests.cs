@@ -21,7 +21,7 @@ namespace Backend.Tests.Part021
 	{
 		private const int WorkspaceId = 1017;
 
-		private readonly string folder = Path.Combine(Path.GetTempPath(), "i13-" + Guid.NewGuid().ToString("N"));
+		private readonly string folder = Path.Combine(Path.GetTempPath(), "proxy-" + Guid.NewGuid().ToString("N"));
 		private readonly StandInServer server;
 
 		public ServiceProxyTests()

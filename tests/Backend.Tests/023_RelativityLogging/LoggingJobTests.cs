@@ -26,7 +26,7 @@ namespace Backend.Tests.RelativityLogging
 	{
 		private static string NewFolder()
 		{
-			string folder = Path.Combine(Path.GetTempPath(), "log023-" + Guid.NewGuid().ToString("N"));
+			string folder = Path.Combine(Path.GetTempPath(), "logging-" + Guid.NewGuid().ToString("N"));
 			Directory.CreateDirectory(folder);
 			return folder;
 		}

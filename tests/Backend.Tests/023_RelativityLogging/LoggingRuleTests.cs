@@ -136,7 +136,7 @@ namespace Backend.Tests.RelativityLogging
 		[InlineData(3, "_3.log")]
 		public void FileSinkRollsToTheNextFileAtTheSizeCap(int fullFiles, string expectedEnd)
 		{
-			string folder = Path.Combine(Path.GetTempPath(), "roll023-" + Guid.NewGuid().ToString("N"));
+			string folder = Path.Combine(Path.GetTempPath(), "rolling-" + Guid.NewGuid().ToString("N"));
 			Directory.CreateDirectory(folder);
 			var options = new LoggerOptions { System = "Roll" };
 			string today = DateTime.UtcNow.ToString("yyyyMMdd");
