@@ -10,7 +10,7 @@ using Relativity.Kepler.Transport;
 using Relativity.Services.Exceptions;
 using Xunit;
 
-namespace Backend.Tests.Part005
+namespace Backend.Tests.Kepler
 {
 	public class KeplerTests
 	{

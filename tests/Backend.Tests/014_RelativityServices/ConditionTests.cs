@@ -5,7 +5,7 @@ using Relativity.Services;
 using Relativity.Services.Exceptions;
 using Xunit;
 
-namespace Backend.Tests.Part014
+namespace Backend.Tests.RelativityServices
 {
 	public class ConditionTests
 	{

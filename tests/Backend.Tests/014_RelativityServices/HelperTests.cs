@@ -14,7 +14,7 @@ using Relativity.Services.Search;
 using Relativity.Services.Security.Models;
 using Xunit;
 
-namespace Backend.Tests.Part014
+namespace Backend.Tests.RelativityServices
 {
 	public class HelperTests
 	{

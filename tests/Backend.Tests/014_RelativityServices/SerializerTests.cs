@@ -11,7 +11,7 @@ using Relativity.Services.Serialization;
 using Xunit;
 using Query = Relativity.Services.Query;
 
-namespace Backend.Tests.Part014
+namespace Backend.Tests.RelativityServices
 {
 	public class SerializerTests
 	{

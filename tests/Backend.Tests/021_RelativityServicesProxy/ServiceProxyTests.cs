@@ -15,7 +15,7 @@ using Relativity.Services.ServiceProxy;
 using ServerStandIn;
 using Xunit;
 
-namespace Backend.Tests.Part021
+namespace Backend.Tests.RelativityServicesProxy
 {
 	public class ServiceProxyTests : IDisposable
 	{

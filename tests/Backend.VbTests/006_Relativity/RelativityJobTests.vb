@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports Relativity
 Imports Relativity.Query
 
-Namespace Part006
+Namespace RelativityTests
 	' Tests changing process-wide state run alone: setting an environment variable while other threads read
 	' theirs can crash Mono (R4); the settings of kCura.Utility and kCura.Data (020's UtilityTests).
 	<CollectionDefinition("Environment", DisableParallelization:=True)>

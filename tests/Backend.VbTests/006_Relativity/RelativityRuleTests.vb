@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports Relativity
 Imports Relativity.Query
 
-Namespace Part006
+Namespace RelativityTests
 	Public Class RelativityRuleTests
 
 		Private Shared Function Eq(name As String, Optional type As FieldTypeHelper.FieldType = FieldTypeHelper.FieldType.Integer) As Condition

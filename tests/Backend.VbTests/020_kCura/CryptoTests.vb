@@ -1,6 +1,6 @@
 Imports kCura.Crypto
 
-Namespace Part020
+Namespace KCuraTests
 	Public Class CryptoTests
 
 		' K1: a text encrypted with a key comes back with the same key.

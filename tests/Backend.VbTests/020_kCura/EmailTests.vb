@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 
-Namespace Part020
+Namespace KCuraTests
 	Public Class EmailTests
 
 		' K9: a notification to two ";"-separated addresses goes out as one SMTP message each.

@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.IO
 
-Namespace Part020
+Namespace KCuraTests
 	Public Class ImageTests
 
 		' K12: two images become a PDF; a missing input names its position. (Mono's libgdiplus

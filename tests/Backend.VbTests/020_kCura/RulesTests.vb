@@ -1,7 +1,7 @@
 Imports kCura.Data.RowFilter
 Imports kCura.Utility
 
-Namespace Part020
+Namespace KCuraTests
 	Public Class RulesTests
 
 		' K3: CIDR prefixes and masks, octet ranges and wildcards against one client address.

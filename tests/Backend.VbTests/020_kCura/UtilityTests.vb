@@ -1,7 +1,7 @@
 Imports System.IO
 Imports kCura.Utility
 
-Namespace Part020
+Namespace KCuraTests
 	' Sets process-wide settings (the config settings, the connection string, the system time): runs alone.
 	<Collection("Environment")>
 	Public Class UtilityTests
