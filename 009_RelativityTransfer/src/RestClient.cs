@@ -192,7 +192,7 @@ namespace Relativity.Transfer
 			var client = new HttpClient(handler, true)
 			{
 				BaseAddress = this.connectionInfo.Host,
-				Timeout = TimeSpan.FromSeconds(this.timeoutSeconds > 0 ? this.timeoutSeconds : 300)
+				Timeout = TimeSpan.FromSeconds(this.timeoutSeconds > 0 ? this.timeoutSeconds : ClientConfiguration.DefaultHttpTimeoutSeconds)
 			};
 			client.DefaultRequestHeaders.Accept.Add(new MediaTypeWithQualityHeaderValue("application/json"));
 			client.DefaultRequestHeaders.Add("X-CSRF-Header", string.Empty);
