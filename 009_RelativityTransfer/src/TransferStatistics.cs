@@ -205,7 +205,6 @@ namespace Relativity.Transfer
 				throw new ArgumentNullException(nameof(source));
 			}
 
-			// Order, Progress, TotalFilesIdentifiedAsMalware and TransferRateMbps are copied as well.
 			this.Order = source.Order;
 			this.Progress = source.Progress;
 			this.TotalFilesIdentifiedAsMalware = source.TotalFilesIdentifiedAsMalware;
