@@ -43,7 +43,7 @@ Namespace Global.CacheBust
 		Public Shared Function GetPath_WithApplicationPath(rootRelativePath As String, Optional folderPath As String = "") As String
 			' With ApplicationVirtualPath "/app", "js/site.js" comes back as
 			' "/app/js/cb-<ticks>/site.js".
-			Return String.Format("{0}/{1}", System.Web.Hosting.HostingEnvironment.ApplicationVirtualPath, GetPath(rootRelativePath, folderPath))
+			Return String.Format("{0}/{1}", System.Web.Hosting.HostingEnvironment.ApplicationVirtualPath.TrimEnd("/"c), GetPath(rootRelativePath, folderPath))
 		End Function
 
 		''' <summary>
@@ -72,9 +72,10 @@ Namespace Global.CacheBust
 		''' <param name="rootRelativePath">The relative path.</param>
 		''' <returns>The computed path from the version.</returns>
 		Public Shared Function GetPathFromVersion(rootRelativePath As String) As String
-			' The entry is keyed by rootRelativePath and kept until the file at absolutePath
+			' The entry is keyed by a version prefix and rootRelativePath and kept until the file at absolutePath
 			' changes, through the CacheDependency.
-			If HttpRuntime.Cache(rootRelativePath) Is Nothing Then
+			Dim cacheKey As String = "version|" & rootRelativePath
+			If HttpRuntime.Cache(cacheKey) Is Nothing Then
 				Dim absolutePath As String = HostingEnvironment.MapPath("~/" & rootRelativePath)
 				Dim version As String =
 					System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString().Replace(".", "")
@@ -89,17 +90,18 @@ Namespace Global.CacheBust
 					' Inserted before the last slash: "js/app.js" becomes "js/cb-1234/app.js".
 					newPath = rootRelativePath.Insert(lastSlash, "/cb-" & version)
 				End If
-				HttpRuntime.Cache.Insert(rootRelativePath, newPath, New System.Web.Caching.CacheDependency(absolutePath))
+				HttpRuntime.Cache.Insert(cacheKey, newPath, New System.Web.Caching.CacheDependency(absolutePath))
 			End If
 
-			Return CStr(System.Web.HttpRuntime.Cache(rootRelativePath))
+			Return CStr(System.Web.HttpRuntime.Cache(cacheKey))
 		End Function
 
 		''' <summary>
 		''' Stamps the path with the file's last write time, so a changed file gets a new link.
 		''' </summary>
 		Private Shared Function GetPathHelper(rootRelativePath As String, Optional folderPath As String = "") As String
-			If HttpRuntime.Cache(rootRelativePath) Is Nothing Then
+			Dim cacheKey As String = "file|" & folderPath & "|" & rootRelativePath
+			If HttpRuntime.Cache(cacheKey) Is Nothing Then
 				' folderPath is used only to find the file on disk; it is left out of the returned
 				' path.
 				Dim absolutePath As String = HostingEnvironment.MapPath("~/" & folderPath & rootRelativePath)
@@ -116,10 +118,10 @@ Namespace Global.CacheBust
 				End If
 				' The dependency removes the entry when the file changes, so the next call stamps
 				' the new time.
-				HttpRuntime.Cache.Insert(rootRelativePath, newPath, New System.Web.Caching.CacheDependency(absolutePath))
+				HttpRuntime.Cache.Insert(cacheKey, newPath, New System.Web.Caching.CacheDependency(absolutePath))
 			End If
 
-			Return CStr(System.Web.HttpRuntime.Cache(rootRelativePath))
+			Return CStr(System.Web.HttpRuntime.Cache(cacheKey))
 		End Function
 	End Class
 End Namespace
