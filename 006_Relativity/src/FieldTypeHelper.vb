@@ -46,7 +46,7 @@ Public Class FieldTypeHelper
 	End Function
 
 	Public Shared Function GetText(ByVal value As Int32) As String
-		If value < 0 OrElse value > 13 Then Return String.Empty
+		If value < 0 OrElse value > 14 Then Return String.Empty
 
 		Return CType(value, Relativity.FieldTypeHelper.FieldType).ToString
 	End Function
