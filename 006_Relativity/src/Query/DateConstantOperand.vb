@@ -99,10 +99,11 @@ Public Class DateConstantOperand
 
         Select Case rangeDescriptor.ToLower
             Case "thismonth"
-                dateArray(0) = New DateTime(now.Year, now.Month, 1)
+                Dim localNow As DateTime = DateTime.Now
+                dateArray(0) = New DateTime(localNow.Year, localNow.Month, 1)
                 ' The end is midnight after the last day and is exclusive. In a 30-day month, day
                 ' 30 plus one day gives the first of the next month.
-                dateArray(1) = New DateTime(now.Year, now.Month, DateTime.DaysInMonth(now.Year, now.Month)) + New TimeSpan(1, 0, 0, 0)
+                dateArray(1) = New DateTime(localNow.Year, localNow.Month, DateTime.DaysInMonth(localNow.Year, localNow.Month)) + New TimeSpan(1, 0, 0, 0)
                 If useUtc Then
                     dateArray(0) = dateArray(0).ToUniversalTime()
                     dateArray(1) = dateArray(1).ToUniversalTime()
