@@ -12,7 +12,7 @@ Namespace Crypto
 			Try
 				Dim store As Store = Store.MachineStore
                 Dim protector As New DataProtector(store)
-                Dim stringToEncryptAsBytes = System.Text.Encoding.ASCII.GetBytes(stringToEncrypt)
+                Dim stringToEncryptAsBytes = System.Text.Encoding.UTF8.GetBytes(stringToEncrypt)
                 Return Convert.ToBase64String(protector.Encrypt(stringToEncryptAsBytes))
             Catch ex As System.Exception
                 Return "ERROR"

@@ -89,7 +89,7 @@ Namespace Data.RowDataGateway
             Dim myDecryptedByteArr As Byte() = KEProtection.Decrypt(myEncryptedByteArr)
 
             ' return As String
-            Return System.Text.ASCIIEncoding.ASCII.GetString(myDecryptedByteArr)
+            Return System.Text.Encoding.UTF8.GetString(myDecryptedByteArr)
         End Function
 
 #End Region
