@@ -25,7 +25,10 @@ Namespace Crypto
 			hashStream.FlushFinalBlock()
 
 			' Get the final crypted hash.
-			Return algorithm.Hash
+			Dim hash As Byte() = algorithm.Hash
+			hashStream.Dispose()
+			algorithm.Dispose()
+			Return hash
 
 		End Function
 
@@ -103,7 +106,10 @@ Namespace Crypto
 						info.SaltStatus = SaltInfo.ErrorStatus.NoSaltRoundsSpecified
 					Else
 						Dim rounds As Integer = 0
-						Integer.TryParse(salt.Substring(i, 2), rounds)
+						If Not Integer.TryParse(salt.Substring(i, 2), rounds) Then
+							info.IsValidBCryptSalt = False
+							info.SaltStatus = SaltInfo.ErrorStatus.NoSaltRoundsSpecified
+						End If
 						info.Rounds = rounds
 					End If
 
