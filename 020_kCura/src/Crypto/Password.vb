@@ -36,9 +36,10 @@ Namespace Crypto
 		Public Shared Function GenerateSalt() As Byte()
 			Dim salt(10) As Byte
 			Try
-				Dim random As New RNGCryptoServiceProvider
-				random.GetBytes(salt)
-				Return salt
+				Using random As New RNGCryptoServiceProvider
+					random.GetBytes(salt)
+					Return salt
+				End Using
 			Catch ex As CryptographicException
 				Throw
 			End Try

@@ -8,10 +8,11 @@ Namespace Crypto
 		<Obsolete("Contact Security (security@vendor.example) to discuss alternatives.")>
 		Public Shared Function NewGuid() As Guid
 
-			Dim random As New RNGCryptoServiceProvider()
-			Dim randomBytes(15) As Byte ' 16*8 = 128 bits
-			random.GetBytes(randomBytes)
-			Return New Guid(randomBytes)
+			Using random As New RNGCryptoServiceProvider()
+				Dim randomBytes(15) As Byte ' 16*8 = 128 bits
+				random.GetBytes(randomBytes)
+				Return New Guid(randomBytes)
+			End Using
 
 		End Function
 
