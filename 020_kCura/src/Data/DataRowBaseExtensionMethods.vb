@@ -10,12 +10,12 @@ Public Module DataRowBaseExtensionMethods
     End Function
 
     ''' <summary>
-    ''' A missing column gives the default of T.
+    ''' A missing column or a null cell gives the default of T.
     ''' </summary>
     Public Function ReadAsTypeIfColumnExists(Of T)(dataRowBase As DataRowBase, columnName As String) As T
         Dim value As T = Nothing
         If dataRowBase.Contains(columnName) Then
-            value = CType(dataRowBase.Item(columnName), T)
+            If Not Convert.IsDBNull(dataRowBase.Item(columnName)) Then value = CType(dataRowBase.Item(columnName), T)
         End If
         Return value
     End Function
