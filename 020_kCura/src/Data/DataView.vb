@@ -92,7 +92,7 @@ Namespace Data
             Dim sVal As String
             Dim iCount As Integer
             ' When Exit For leaves the loop, iCount holds the match.
-            For iCount = 0 To Count - 1
+            For iCount = 0 To Me._dataview.Count - 1
                 If _dataview.Item(iCount).Row.Item(field) IsNot DBNull.Value Then
                     sVal = CStr(_dataview.Item(iCount).Row.Item(field)).ToLower()
                 Else
@@ -134,6 +134,7 @@ Namespace Data
                     Dim value As String
                     If o.EndsWith("þ") Then
                         Dim valueIndex As Integer = CInt(o.Split(CType("þ", Char))(1))
+                        Dim previousFilter As String = Me._dataview.RowFilter
                         value = o.Split(CType("þ", Char))(0)
                         ' Single quotes are doubled so the value can sit inside a quoted RowFilter
                         ' literal.
@@ -145,12 +146,18 @@ Namespace Data
                             ' every read starts from it. The filter must be set before
                             ' Item(valueIndex), because valueIndex counts within the filtered
                             ' rows.
-                            If Me._rowFilter <> "" Then
+                            Dim condition As String
+                            If value = "" Then
+                                condition = "([" & Me._groupByFieldInfo.Name & "] IS NULL) OR ([" & Me._groupByFieldInfo.Name & "] NOT LIKE '%" & sign & "%') OR ([" & Me._groupByFieldInfo.Name & "] LIKE '%" & sign & sign & "%')"
+                            Else
                                 ' Matches the value wrapped in delimiters anywhere in the text.
                                 ' With ";" and "red" this gives LIKE '%;red;%'.
-                                Me._dataview.RowFilter = Me._rowFilter & " AND ([" & Me._groupByFieldInfo.Name & "] like '%" & sign & value & sign & "%')"
+                                condition = "[" & Me._groupByFieldInfo.Name & "] like '%" & sign & value & sign & "%'"
+                            End If
+                            If Me._rowFilter <> "" Then
+                                Me._dataview.RowFilter = Me._rowFilter & " AND (" & condition & ")"
                             Else
-                                Me._dataview.RowFilter = "[" & Me._groupByFieldInfo.Name & "] like '%" & sign & value & sign & "%'"
+                                Me._dataview.RowFilter = condition
                             End If
                         Else
                             ' The empty group holds nulls. For string columns it also holds empty
@@ -175,9 +182,13 @@ Namespace Data
                                 End If
                             End If
                         End If
-                        Return New DataRow(Me._dataview.Item(valueIndex))
+                        Try
+                            Return New DataRow(Me._dataview.Item(valueIndex))
+                        Finally
+                            Me._dataview.RowFilter = previousFilter
+                        End Try
 
-                    ElseIf Me._groupByExpandedFields.Contains(CType(_groupedByDataSource.Item(index), String)) Then
+                    ElseIf Me._groupByExpandedFields IsNot Nothing AndAlso Me._groupByExpandedFields.Contains(CType(_groupedByDataSource.Item(index), String)) Then
                         Return New DataRow(_groupedByDataSource.Item(index), Me.UniqueValuesCount(Me._groupByFieldInfo.Name, CStr(_groupedByDataSource.Item(index))), True)
                     Else
                         Return New DataRow(_groupedByDataSource.Item(index), Me.UniqueValuesCount(Me._groupByFieldInfo.Name, CStr(_groupedByDataSource.Item(index))), False)
@@ -371,7 +382,7 @@ Namespace Data
             Dim _ir As Integer = 0
             Dim _o As IEnumerator = Me._dataview.GetEnumerator()
             Do While _o.MoveNext = True
-                If CType(CType(_o.Current, DataRowView).Item(fieldName), String) = CType(value, String) Then
+                If CType(_o.Current, DataRowView).Item(fieldName) IsNot DBNull.Value AndAlso CType(CType(_o.Current, DataRowView).Item(fieldName), String) = CType(value, String) Then
                     Return _ir
                 Else
                     _ir += 1
@@ -382,8 +393,8 @@ Namespace Data
 
         ''' <summary>
         ''' Header rows are skipped and the result is trimmed to the data rows. With none, this
-        ''' returns {0}, not an empty array. Reading child entries through Me(_i) rewrites the
-        ''' view's RowFilter.
+        ''' returns {0}, not an empty array. Reading child entries through Me(_i) changes the
+        ''' view's RowFilter for the duration of each read.
         ''' </summary>
         Public Overrides Function FieldIntegerArray(ByVal columnName As String) As Integer()
             Dim _narray(Me.Count - 1) As Integer
