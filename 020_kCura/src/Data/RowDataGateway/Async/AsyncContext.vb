@@ -160,8 +160,9 @@ Namespace Data.RowDataGateway.Async
         Public Sub RollbackTransaction() Implements IAsyncContext.RollbackTransaction
             Try
                 _transaction.Rollback()
-                _transaction = Nothing
             Catch
+            Finally
+                _transaction = Nothing
             End Try
             Try
                 _connection.Close()
@@ -244,7 +245,7 @@ Namespace Data.RowDataGateway.Async
         ''' Connection state and transaction are not compared.
         ''' </summary>
         Public Overrides Function Equals(db As Object) As Boolean
-            Return db.GetHashCode = GetHashCode
+            Return db IsNot Nothing AndAlso db.GetHashCode = GetHashCode
         End Function
 
 #End Region
@@ -408,9 +409,8 @@ Namespace Data.RowDataGateway.Async
                     If query.RetryWithoutHashJoin Then
                         policy.RetryWithoutHashJoin(query.Statement,
                                                     Function(updatedText As String)
-                                                        ' Only the exact lowercase text "option (hash join)"
-                                                        ' is removed from the current command text.
-                                                        cmd.CommandText = cmd.CommandText.Replace("option (hash join)", "")
+                                                        ' The supplied text has the hash join hint removed.
+                                                        cmd.CommandText = updatedText
                                                         da = New SqlDataAdapter(cmd)
                                                         Return FillDataTable(da)
                                                     End Function)
