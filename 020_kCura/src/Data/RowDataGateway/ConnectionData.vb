@@ -85,7 +85,7 @@ Public Class ConnectionData
 			Dim cs = Config.ConnectionString()
 			Dim ar = cs.Split(";"c)
 			For Each part In ar
-				Dim names = part.Split("="c)
+				Dim names = part.Split(New Char() {"="c}, 2)
 				If names(0).ToLower() = "password" Then
 					' Note!!!  here we are taking this value at face value.  It can be anything.  
 					returnValue.Password = names(1)
