@@ -12,10 +12,9 @@ Namespace Data.RowDataGateway
 
         Private Shared _instance As IConnectionString
         ''' <summary>
-        ''' Shared, so constructing any instance overwrites the connection string used by every
-        ''' instance.
+        ''' Per instance, so each instance keeps the connection string it was constructed with.
         ''' </summary>
-        Private Shared _connectionString As String
+        Private _connectionString As String
 
 		''' <summary>
 		''' Setting the instance clears the connection info cache, so entries built from the
@@ -63,7 +62,7 @@ Namespace Data.RowDataGateway
             End If
 
             ' Runs on every call, including when the string came from the constructor, and the
-            ' result is written back to the shared field.
+            ' result is written back to the field.
             _connectionString = kCura.Config.Config.EnsureAppNameInConnectionString(_connectionString)
             Return _connectionString
         End Function
