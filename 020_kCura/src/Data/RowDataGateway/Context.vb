@@ -211,8 +211,9 @@ Namespace Data.RowDataGateway
 		Public Overrides Sub RollbackTransaction()
 			Try
 				_transaction.Rollback()
-				_transaction = Nothing
 			Catch
+			Finally
+				_transaction = Nothing
 			End Try
 			Try
 				_connection.Close()
@@ -682,6 +683,7 @@ Namespace Data.RowDataGateway
 					retryQuery.RetryWithoutHashJoin(sqlStatement, _
 						Function(updatedText As String)
 							RollbackTransaction()
+							command.Parameters.Clear()
 							Return ExecuteSqlStatementAsScalarWithInnerTransaction(updatedText, parameters, timeoutValue)
 						End Function)
 
@@ -690,6 +692,9 @@ Namespace Data.RowDataGateway
 
 					'Return after attempting all retries / throwing all retry-able exceptions.
 					result = retryQuery.RunQuery()
+					If _transaction IsNot Nothing Then
+						RollbackTransaction()
+					End If
 				Catch ex As Exception
 					LogUnknownFailureEvent(ex, logger, sqlStatement, [paramArray], timeoutValue)
 					'Try a rollback just to be safe, it will fail silently if nothing or already rolled back successfully
@@ -1139,7 +1144,7 @@ Namespace Data.RowDataGateway
 		''' rule.
 		''' </summary>
 		Public Overrides Function Equals(ByVal db As Object) As Boolean
-			Return db.GetHashCode() = Me.GetHashCode()
+			Return db IsNot Nothing AndAlso db.GetHashCode() = Me.GetHashCode()
 		End Function
 
 #Region "Bulk Copy"
