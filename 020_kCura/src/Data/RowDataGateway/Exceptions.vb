@@ -71,6 +71,12 @@ Namespace Data.RowDataGateway
       Return messageBuilder.ToString
     End Function
 
+
+    Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+      MyBase.New(info, context)
+      _originalException = CType(info.GetValue("OriginalException", GetType(Exception)), Exception)
+    End Sub
+
 #End Region
 
 #Region " Public Properties "
@@ -86,6 +92,11 @@ Namespace Data.RowDataGateway
     End Property
 
 #End Region
+
+    Public Overrides Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+      MyBase.GetObjectData(info, context)
+      info.AddValue("OriginalException", _originalException, GetType(Exception))
+    End Sub
 
     '
     ' For guidelines regarding the creation of new exception types, see
