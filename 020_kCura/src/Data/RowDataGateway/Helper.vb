@@ -291,8 +291,9 @@ END"
 	' This function is used to delete from tables that cannot be contained in the workspaces.
 	Public Sub RemoveFromTableByForeignKeyID(ByVal context As BaseContext, ByVal tableName As String, ByVal foreignKeyIDName As String, ByVal foreignKeyID As Int32, Optional prefix As String = "")
 		Try
+			Dim objectPrefix As String = If(String.IsNullOrEmpty(prefix), String.Empty, prefix & ".")
 			Dim sqlStatement As String = $"
-IF EXISTS(SELECT 1 FROM {prefix}sys.objects WHERE object_id = OBJECT_ID(N'[EDDSDBO].{SqlNameHelper.GetSqlObjectName(tableName)}') AND type = N'U')
+IF EXISTS(SELECT 1 FROM {objectPrefix}sys.objects WHERE object_id = OBJECT_ID(N'{objectPrefix}[EDDSDBO].{SqlNameHelper.GetSqlObjectName(tableName)}') AND type = N'U')
 BEGIN
 	UPDATE {prefix}.[EDDSDBO].{SqlNameHelper.GetSqlObjectName(tableName)} SET {SqlNameHelper.GetSqlObjectName(foreignKeyIDName)} = NULL WHERE {SqlNameHelper.GetSqlObjectName(foreignKeyIDName)} = @ForeignKeyValue
 END"
@@ -391,9 +392,8 @@ END"
 			Dim oSC As SqlCommand = context.GetConnection.CreateCommand
 			oSC.Transaction = context.GetTransaction
 			oSC.CommandText = $"Delete From [{tableName.Replace("]", "]]")}] Where [{foreignKeyValueName.Replace("]", "]]")}] = @ForeignKeyValue"
-			' The parameter size is fixed at 10, so SqlClient sends longer values truncated to 10
-			' characters.
-			oSC.Parameters.Add("@ForeignKeyValue", SqlDbType.VarChar, 10).Value = foreignKeyValue
+			' No size is given, so SqlClient sizes the parameter from the value.
+			oSC.Parameters.Add("@ForeignKeyValue", SqlDbType.VarChar).Value = foreignKeyValue
 			oSC.ExecuteNonQuery()
 		Catch ex As Exception
 			Throw New DeleteFailedException("DeleteFromTableByForeignKeyID Helper", ex)
@@ -505,9 +505,9 @@ END"
 			' "SELECT 'a'" becomes N'SELECT ''a'''.
 			returnSqlStatement = String.Format("{0} N'{1}'", executionStatement, returnSqlStatement.Replace("'", "''"))
 
-			' A non-Nothing collection must hold at least one parameter, because removing the
-			' trailing comma needs a character to remove.
-			If parameters IsNot Nothing Then
+			' Definitions are added only when the collection holds at least one parameter, because
+			' removing the trailing comma needs a character to remove.
+			If parameters IsNot Nothing AndAlso parameters.Any() Then
 				Dim paramDefinitionsList As New System.Text.StringBuilder
 				Dim paramConstructionList As New System.Text.StringBuilder
 				For Each param As SqlParameter In parameters
@@ -532,6 +532,7 @@ END"
 			Case SqlDbType.VarBinary
 				Return String.Format("VARBINARY({0})", param.Size)
 			Case SqlDbType.Decimal
+				If param.Precision > 0 Then Return String.Format("numeric({0}, {1})", param.Precision, param.Scale)
 				Return "numeric"
 			Case SqlDbType.NVarChar
 				' Size 100 gives NVARCHAR(400). Size 1000 gives 4000, which is not below 4000, so
@@ -602,7 +603,7 @@ Public Class RemoteDatabaseContext
 			Else
 				' "EDDS" is removed and the remainder parsed, so "EDDS1015024" gives 1015024. A
 				' non-numeric remainder throws InvalidCastException.
-				Dim workspaceID = _databaseName.Replace("EDDS", "")
+				Dim workspaceID = Regex.Replace(_databaseName, "EDDS", "", RegexOptions.IgnoreCase)
 				Return CInt(workspaceID)
 			End If
 		End Get
