@@ -38,6 +38,14 @@ Public Class ReadFailedException
 
 	Protected Sub New(ByVal info As Runtime.Serialization.SerializationInfo, ByVal context As Runtime.Serialization.StreamingContext)
 		MyBase.New(info, context)
+		_attemptedQuery = info.GetString("AttemptedQuery")
+		_databaseName = info.GetString("DatabaseName")
+	End Sub
+
+	Public Overrides Sub GetObjectData(ByVal info As Runtime.Serialization.SerializationInfo, ByVal context As Runtime.Serialization.StreamingContext)
+		MyBase.GetObjectData(info, context)
+		info.AddValue("AttemptedQuery", _attemptedQuery)
+		info.AddValue("DatabaseName", _databaseName)
 	End Sub
 
 	Public Overrides Function ToString() As String
