@@ -30,7 +30,7 @@ Namespace Notification
                     Try
                         _configDictionary = Manager.GetConfig(_SECTION_NAME)
                     Catch ex As Exception
-
+                        Throw
                     End Try
                 End If
                 Return _configDictionary
