@@ -51,7 +51,7 @@ Namespace Notification
 
                 Dim messageText As String = GetErrorMessageText()
                 messageText = messageText.Replace("{USER}", user)
-                messageText = messageText.Replace("{DATE}", Date.Now.ToShortDateString & ", " & Date.Now.ToShortTimeString)
+                messageText = messageText.Replace("{DATE}", dateTime.ToShortDateString & ", " & dateTime.ToShortTimeString)
                 messageText = messageText.Replace("{ERROR}", exceptionFullText)
 
                 SendNotification(from, emailTo, subject, messageText)
