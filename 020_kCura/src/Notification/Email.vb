@@ -205,15 +205,16 @@ Namespace Notification
 
         Public Sub SendNotification(ByVal mail As MailMessage)
             Try
-                Dim smtpClient As SmtpClientWrapper = _smtpClientFactory.CreateSmtpClient(_configuration.SMTPServer, _configuration.SMTPPort)
-                smtpClient.EnableSsl = _configuration.SMTPSSLisRequired
+                Using smtpClient As SmtpClientWrapper = _smtpClientFactory.CreateSmtpClient(_configuration.SMTPServer, _configuration.SMTPPort)
+                    smtpClient.EnableSsl = _configuration.SMTPSSLisRequired
 
-                Dim username As String = _configuration.SMTPUserName
-                If username <> String.Empty Then
-                    smtpClient.Credentials = New System.Net.NetworkCredential(username, _configuration.SMTPPassword)
-                End If
+                    Dim username As String = _configuration.SMTPUserName
+                    If username <> String.Empty Then
+                        smtpClient.Credentials = New System.Net.NetworkCredential(username, _configuration.SMTPPassword)
+                    End If
 
-                smtpClient.Send(mail)
+                    smtpClient.Send(mail)
+                End Using
             Catch ex As System.Exception
                 Throw
             End Try

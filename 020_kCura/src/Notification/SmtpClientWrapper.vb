@@ -1,6 +1,7 @@
 Imports System.Net.Mail
 Namespace Notification
 Public Class SmtpClientWrapper
+    Implements IDisposable
     Private _wrapped As SmtpClient
 
     Protected Sub New() 'This constructor is only supposed to be used by mocking frameworks like Moq.
@@ -30,6 +31,13 @@ Public Class SmtpClientWrapper
 
     Public Overridable Sub Send(mail As MailMessage)
         _wrapped.Send(mail)
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        If _wrapped IsNot Nothing Then
+            _wrapped.Dispose()
+            _wrapped = Nothing
+        End If
     End Sub
 End Class
 End Namespace
