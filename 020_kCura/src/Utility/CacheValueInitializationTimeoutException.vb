@@ -3,6 +3,7 @@ Namespace Utility
 ''' Derives from CacheItemValueInitializationException, so handlers for that type also catch
 ''' timeouts.
 ''' </summary>
+<Serializable()> _
 Public Class CacheValueInitializationTimeoutException
   Inherits CacheItemValueInitializationException
 
