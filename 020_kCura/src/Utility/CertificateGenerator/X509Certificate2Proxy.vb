@@ -141,11 +141,11 @@ Namespace Utility.CertificateGenerator
                 For i = 1 To reverseCount
                     Dim domainPiece As String = domainArr(certCount - i), machinePiece As String = computerDomainArr(machineCount - i)
                     ' A "*" label ends the comparison as a match, so labels to its left are
-                    ' ignored. Other labels are compared case-insensitively using the current
-                    ' culture.
+                    ' ignored. Other labels are compared case-insensitively using an ordinal
+                    ' comparison.
                     If domainPiece.Equals("*") Then
                         Exit For
-                    ElseIf Not domainPiece.Equals(machinePiece, StringComparison.CurrentCultureIgnoreCase) Then
+                    ElseIf Not domainPiece.Equals(machinePiece, StringComparison.OrdinalIgnoreCase) Then
                         isValid = False
                         Exit For
                     End If
