@@ -41,7 +41,8 @@ Namespace Utility.CertificateGenerator
             ' throws.
             Me._originalInstance.Add(cert.OriginalX509Certificate2)
 
-            'Don't bother resetting the _x509CollProxy every time because it's a reference type.  It'll automatically update the backing store
+            'Rebuild the _x509CollProxy because the store's Certificates collection is a copy taken when it is read
+            _x509CollProxy = New X509Certificate2CollectionProxy(_originalInstance.Certificates)
         End Sub
 
         ''' <summary>
@@ -69,8 +70,8 @@ Namespace Utility.CertificateGenerator
             ' reopen with different flags.
             If Not _isOpen Then
                 _originalInstance.Open(flags)
-                ' The collection proxy is built once per Open, from the store's certificates at
-                ' that moment.
+                ' The collection proxy is built on Open, and again after each Add, from the
+                ' store's certificates at that moment.
                 _x509CollProxy = New X509Certificate2CollectionProxy(_originalInstance.Certificates)
                 _isOpen = True
             End If
