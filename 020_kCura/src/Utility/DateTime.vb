@@ -159,7 +159,7 @@ Public Class DateTime
     ''' </summary>
     ''' <param name="d">The date value to be converted to the above format</param>
     Public Shared Function ToSqlCultureNeutralString(d As Date) As String
-        Return d.ToString(SQL_CULTURE_NEUTRAL_FORMATSTRING)
+        Return d.ToString(SQL_CULTURE_NEUTRAL_FORMATSTRING, CultureInfo.InvariantCulture)
     End Function
 
     Public Shared Function ToDotNetCultureNeutralString(d As Date) As String
