@@ -55,8 +55,8 @@ Namespace Utility.Extensions
 		<System.Runtime.CompilerServices.Extension()> _
 		Public Function Divide(Of T)(ByVal array As IEnumerable(Of T), ByVal chunkSize As Integer) As IEnumerable(Of IEnumerable(Of T))
 			Dim chunks As New List(Of IEnumerable(Of T))
-			' A negative chunk size returns the whole input as a single chunk.
-			If chunkSize < 0 Then
+			' A chunk size of zero or less returns the whole input as a single chunk.
+			If chunkSize <= 0 Then
 				chunks.Add(array)
 				Return chunks
 			End If
