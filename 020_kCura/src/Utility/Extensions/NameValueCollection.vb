@@ -26,7 +26,7 @@ Namespace Utility.Extensions
 				' The value "<ArtifactID>" under key ArtifactID, and any value wrapped in "###",
 				' are written as is rather than URL-encoded. Keys are never encoded. A key with
 				' several values yields them comma-joined.
-				If (collection.Keys(i).Equals("ArtifactID", StringComparison.CurrentCultureIgnoreCase) AndAlso collection(i).Equals("<ArtifactID>", StringComparison.CurrentCultureIgnoreCase)) OrElse
+				If (String.Equals(collection.Keys(i), "ArtifactID", StringComparison.CurrentCultureIgnoreCase) AndAlso collection(i).Equals("<ArtifactID>", StringComparison.CurrentCultureIgnoreCase)) OrElse
 					(collection(i).StartsWith("###", StringComparison.CurrentCultureIgnoreCase) AndAlso collection(i).EndsWith("###", StringComparison.CurrentCultureIgnoreCase)) Then
 					result.AppendFormat("{0}={1}", collection.Keys(i), collection(i))
 				Else
@@ -42,7 +42,7 @@ Namespace Utility.Extensions
 
 			' queryString might potentially be the full URL
 			If queryString.Contains("?") Then
-				scrubbedQueryString = queryString.Split(New Char() {"?"c})(1)
+				scrubbedQueryString = queryString.Split(New Char() {"?"c}, 2)(1)
 			End If
 
 			' Add appends, so a key that is already present keeps its old values and gains the new
