@@ -13,9 +13,9 @@ Namespace Utility
 			' Only the first matching share is used; when none matches, "" is returned.
 			For Each objSys As ManagementObject In objSearch.Get
 				returnString = objSys.Item("Path").ToString
-				objSearch.Dispose()
 				Exit For
 			Next
+			objSearch.Dispose()
 			Return returnString
 		End Function
 
