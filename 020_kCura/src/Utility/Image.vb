@@ -56,14 +56,15 @@ Namespace Utility
 						' FrameDimensionPage makes SaveAdd append this image as a new page.
 						encoderParameters.Param(0) = New EncoderParameter(encoder, CLng(EncoderValue.FrameDimensionPage))
 						'Save the second and subsequent pages
-						Dim imgn As Bitmap = CType(GetImage(inputFiles(i)), Bitmap)
-						If imgn.PixelFormat = PixelFormat.Format1bppIndexed Then
-							encoderParameters.Param(1) = New EncoderParameter(enc2, CLng(EncoderValue.CompressionCCITT4))
-						Else
-							encoderParameters.Param(1) = New EncoderParameter(enc2, CLng(EncoderValue.CompressionLZW))
-						End If
-						img1.SaveAdd(imgn, encoderParameters)
-						imgn.Dispose()
+						Using imgn As Bitmap = CType(GetImage(inputFiles(i)), Bitmap)
+							If imgn.PixelFormat = PixelFormat.Format1bppIndexed Then
+								encoderParameters.Param(1) = New EncoderParameter(enc2, CLng(EncoderValue.CompressionCCITT4))
+							Else
+								encoderParameters.Param(1) = New EncoderParameter(enc2, CLng(EncoderValue.CompressionLZW))
+							End If
+							img1.SaveAdd(imgn, encoderParameters)
+							imgn.Dispose()
+						End Using
 					End If
 
 					' On the last page, Flush closes the multi-frame file opened by the first
@@ -97,59 +98,62 @@ Namespace Utility
 				pdfWriter = iTextSharp.text.pdf.PdfWriter.GetInstance(pdfDoc, New FileStream(outputFile, FileMode.Create))
 				pdfDoc.Open()
 				For i = 0 To inputFiles.Length - 1
-					Dim bmp As Bitmap = CType(GetImage(inputFiles(i)), Bitmap)
+					Using bmp As Bitmap = CType(GetImage(inputFiles(i)), Bitmap)
 
-					'get the height and width of the page of this image
-					Dim pageWidth As Single = bmp.Width / bmp.HorizontalResolution * 72
-					Dim pageHeight As Single = bmp.Height / bmp.VerticalResolution * 72
+						'get the height and width of the page of this image
+						Dim pageWidth As Single = bmp.Width / bmp.HorizontalResolution * 72
+						Dim pageHeight As Single = bmp.Height / bmp.VerticalResolution * 72
 
-					'create the rectangle for the page
-					Dim pageRect As New iTextSharp.text.Rectangle(pageWidth, pageHeight)
+						'create the rectangle for the page
+						Dim pageRect As New iTextSharp.text.Rectangle(pageWidth, pageHeight)
 
-					'insert the rect into the doc
-					pdfDoc.SetPageSize(pageRect)
-					' SetPageSize takes effect on the next NewPage, so it must come first.
-					pdfDoc.NewPage()
+						'insert the rect into the doc
+						pdfDoc.SetPageSize(pageRect)
+						' SetPageSize takes effect on the next NewPage, so it must come first.
+						pdfDoc.NewPage()
 
-					'get the number of frames in this multi-tiff
-					Dim framecount As Integer = bmp.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)
-					'Create the main content bite
-					Dim cb As PdfContentByte = pdfWriter.DirectContent
-					If framecount > 1 Then
+						'get the number of frames in this multi-tiff
+						Dim framecount As Integer = bmp.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)
+						'Create the main content bite
+						Dim cb As PdfContentByte = pdfWriter.DirectContent
+						If framecount > 1 Then
 
-						For j As Integer = 0 To framecount - 1
-							'Add the correct page frame
-							bmp.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, j)
+							For j As Integer = 0 To framecount - 1
+								'Add the correct page frame
+								bmp.SelectActiveFrame(System.Drawing.Imaging.FrameDimension.Page, j)
+								If j > 0 Then pdfDoc.NewPage()
 
 
-							'Create the image instance for this page
-							Dim frame As New MemoryStream()
-							bmp.Save(frame, System.Drawing.Imaging.ImageFormat.Bmp)
-							img = iTextSharp.text.Image.GetInstance(frame.ToArray())
-							img.ScaleToFit(pdfDoc.PageSize.Width, pdfDoc.PageSize.Height)
-							'use half of the difference between the document page and the image dim to center on page
-							xPosition = (pdfDoc.PageSize.Width - img.ScaledWidth) / 2
-							yPosition = (pdfDoc.PageSize.Height - img.ScaledHeight) / 2
-							img.SetAbsolutePosition(xPosition, yPosition)
+								'Create the image instance for this page
+								Dim frame As New MemoryStream()
+								bmp.Save(frame, System.Drawing.Imaging.ImageFormat.Bmp)
+								img = iTextSharp.text.Image.GetInstance(frame.ToArray())
+								img.ScaleToFit(pdfDoc.PageSize.Width, pdfDoc.PageSize.Height)
+								'use half of the difference between the document page and the image dim to center on page
+								xPosition = (pdfDoc.PageSize.Width - img.ScaledWidth) / 2
+								yPosition = (pdfDoc.PageSize.Height - img.ScaledHeight) / 2
+								img.SetAbsolutePosition(xPosition, yPosition)
 
-							cb.AddImage(img)
-						Next
+								cb.AddImage(img)
+							Next
 
-						bmp.Dispose()
-					Else
-						'to get the document to open all the pages correctly,
-						'you can't re-use an image.
-						bmp.Dispose()
-						Dim fs As New FileStream(inputFiles(i), FileMode.Open)
-						img = iTextSharp.text.Image.GetInstance(fs)
-						img.ScaleToFit(pdfDoc.PageSize.Width, pdfDoc.PageSize.Height)
-						'use half of the difference between the document page and the image dim to center on page
-						xPosition = (pdfDoc.PageSize.Width - img.ScaledWidth) / 2
-						yPosition = (pdfDoc.PageSize.Height - img.ScaledHeight) / 2
-						img.SetAbsolutePosition(xPosition, yPosition)
-						cb.AddImage(img)
-						fs.Close()
-					End If
+							bmp.Dispose()
+						Else
+							'to get the document to open all the pages correctly,
+							'you can't re-use an image.
+							bmp.Dispose()
+							Using fs As New FileStream(inputFiles(i), FileMode.Open)
+								img = iTextSharp.text.Image.GetInstance(fs)
+								img.ScaleToFit(pdfDoc.PageSize.Width, pdfDoc.PageSize.Height)
+								'use half of the difference between the document page and the image dim to center on page
+								xPosition = (pdfDoc.PageSize.Width - img.ScaledWidth) / 2
+								yPosition = (pdfDoc.PageSize.Height - img.ScaledHeight) / 2
+								img.SetAbsolutePosition(xPosition, yPosition)
+								cb.AddImage(img)
+								fs.Close()
+							End Using
+						End If
+					End Using
 				Next
 				pdfDoc.Close()
 			Catch ex As Exception
