@@ -110,6 +110,7 @@ Public Class LazyMemoryCache
 				' Pushes the counter past the limit to leave the loop.
 				retryAttempts = options.MaxValueFactoryRetryAttempts + 1
 			Catch ex As NullCacheValueException
+				_memoryCache.Remove(key)
 				retVal = Nothing
 				retryAttempts = options.MaxValueFactoryRetryAttempts + 1
 			Catch ex As CacheItemValueInitializationException
@@ -196,6 +197,9 @@ Public Class LazyMemoryCache
 		Using tokenSource = New Threading.CancellationTokenSource()
 			t.Start(tokenSource.Token)
 			Dim success As Boolean = mre.WaitOne(options.MaxValueFactoryExecutionTime)
+			If success Then
+				mre.Dispose()
+			End If
 			' Checked before the timeout, so a factory failure or null result that finished in
 			' time is reported as itself.
 			If Not exceptionDispatchInfo Is Nothing Then
@@ -208,6 +212,7 @@ Public Class LazyMemoryCache
 					' Join has no time limit. The token was cancelled just before, so Join returns
 					' early only if the factory observes the token.
 					t.Join()
+					mre.Dispose()
 				End If
 				Throw New CacheValueInitializationTimeoutException(
 					$"Failure retrieving new value for key '{key}' in cache before the timeout period of {options.MaxValueFactoryExecutionTime} elapsed")
