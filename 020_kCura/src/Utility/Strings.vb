@@ -231,7 +231,7 @@ Namespace Utility
 			End Function
 
 			Public Overloads Function GetHashCode(ByVal obj As String) As Integer Implements IEqualityComparer(Of String).GetHashCode
-				Return obj.GetHashCode
+				Return StringComparer.InvariantCultureIgnoreCase.GetHashCode(obj)
 			End Function
 
 		End Class
