@@ -72,6 +72,7 @@ Namespace Utility
 				For Each key As String In a
 					s.Write(String.Format("""{0}"",""{1}"",", key & " call count", key & " runtime"))
 				Next
+				s.Write(Environment.NewLine)
 			End If
 
 			Dim count As Int32
