@@ -23,9 +23,9 @@ Namespace Utility
 		End Operator
 
 		Public Shared Operator =(ByVal type1 As Type, ByVal type2 As Type) As Boolean
-			' Two wrappers are equal when their types have the same GUID. Either one being Nothing
+			' Two wrappers are equal when they wrap the same type. Either one being Nothing
 			' throws, and Equals throws on an argument that is not a Type.
-			Return type1.ActualType.GUID = type2.ActualType.GUID
+			Return type1.ActualType.Equals(type2.ActualType)
 		End Operator
 
 		Public Overrides Function Equals(ByVal obj As Object) As Boolean
