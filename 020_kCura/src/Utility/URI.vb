@@ -12,7 +12,7 @@ Namespace Utility
 			End If
 			If Not path.StartsWith("/") Then path = "/" & path
 			If Not path.EndsWith("/") Then path = path & "/"
-			Return baseURI.Scheme & System.Uri.SchemeDelimiter & baseURI.Host & path
+			Return baseURI.Scheme & System.Uri.SchemeDelimiter & baseURI.Authority & path
 		End Function
 
 		Public Overridable Function GetFullyQualifiedPathInstanced(ByVal path As String, ByVal baseURI As System.Uri) As String
