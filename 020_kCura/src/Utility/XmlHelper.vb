@@ -322,9 +322,9 @@ Namespace Utility
 			'Note the _#1000 or _x1, _x2... schemas are okay 
 			'     and so the following regEx finds instances of:  _#0000
 			'(which are the ones that break xml parsers)
-			Dim reg As Regex = New Regex("&#(0?x((?i)(0*FFF[E-F])|(0*7F)|(0*1[0-9A-F])|(0*[0-8B-F]))|(0*6553[4-5])|(0*127)|(0*1[1-9])|(0*2[0-9])|(0*3[0-1])|(0*[0-8]));")
-			' Example: "&#4;", "&#x1F;" and "&#65535;" are replaced, while "&#9;" and "&#10;" are
-			' kept.
+			Dim reg As Regex = New Regex("&#(0?x((?i)(0*FFF[E-F])|(0*7F)|(0*1[0-9A-F])|(0*[0-8BCEF]))|(0*6553[4-5])|(0*127)|(0*1[124-9])|(0*2[0-9])|(0*3[0-1])|(0*[0-8]));")
+			' Example: "&#4;", "&#x1F;" and "&#65535;" are replaced, while "&#9;", "&#10;" and "&#13;"
+			' are kept.
 			Return reg.Replace(dirtyString, replacement)
 		End Function
 
