@@ -22,6 +22,22 @@ Namespace KCuraTests
 			Assert.Contains("Body text", received(1))
 		End Sub
 
+		' K9: an error notification tells the date it was given, not the time it is sent.
+		<Fact>
+		Public Sub ErrorNotificationTellsTheGivenDate()
+			Dim listener As New TcpListener(IPAddress.Loopback, 0)
+			listener.Start()
+			Dim received As New List(Of String)
+			Dim server = Threading.Tasks.Task.Run(Sub() ServeSmtp(listener, received, 1))
+			Dim settings As New Hashtable From {{"SMTPServer", "127.0.0.1"}, {"SMTPPort", CStr(CType(listener.LocalEndpoint, IPEndPoint).Port)}, {"SMTPUserName", ""}, {"EmailFrom", "from@example.test"}, {"EnvironmentName", "test"}}
+			Dim mail As New kCura.Notification.Email(New kCura.Notification.Config(settings), New kCura.Notification.SmtpClientWrapperFactory())
+			Dim failedAt As New Date(2020, 1, 2, 3, 4, 0)
+			mail.SendErrorNotification("jsmith", failedAt, "boom", "a@example.test")
+			Assert.True(server.Wait(10000))
+			listener.Stop()
+			Assert.Contains(failedAt.ToShortDateString & ", " & failedAt.ToShortTimeString, received(0))
+		End Sub
+
 		' Answers one SMTP session per message and keeps each message's DATA text.
 		Private Shared Sub ServeSmtp(listener As TcpListener, received As List(Of String), sessions As Integer)
 			For i As Integer = 1 To sessions

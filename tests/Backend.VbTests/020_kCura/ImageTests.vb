@@ -28,5 +28,45 @@ Namespace KCuraTests
 			System.IO.Directory.Delete(folder, True)
 		End Sub
 
+		' K12: each page of a multi-page TIFF becomes its own PDF page.
+		<Fact>
+		Public Sub TiffPagesBecomePdfPages()
+			Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+			System.IO.Directory.CreateDirectory(folder)
+			Dim tiff As String = Path.Combine(folder, "two.tif")
+			WriteGrayTiff(tiff, 2)
+			Dim pdf As String = Path.Combine(folder, "out.pdf")
+			Dim image As New kCura.Utility.Image()
+			image.ConvertImagesToMultiPagePdf({tiff}, pdf)
+			Dim content As String = System.Text.Encoding.GetEncoding(28591).GetString(System.IO.File.ReadAllBytes(pdf))
+			Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(content, "/Type\s*/Page\b").Count)
+			System.IO.Directory.Delete(folder, True)
+		End Sub
+
+		' Writes an uncompressed 8 x 8 grey TIFF of the given number of pages at 72 dpi.
+		Private Shared Sub WriteGrayTiff(file As String, pages As Integer)
+			Const side As Integer = 8, entries As Integer = 11
+			Dim pageSize As Integer = 2 + entries * 12 + 4 + 8 + side * side
+			Using writer As New BinaryWriter(System.IO.File.Create(file))
+				writer.Write(New Byte() {73, 73, 42, 0})
+				writer.Write(8)
+				For page As Integer = 0 To pages - 1
+					Dim start As Integer = 8 + page * pageSize
+					Dim rational As Integer = start + 2 + entries * 12 + 4
+					writer.Write(CShort(entries))
+					For Each tag As Integer() In {({256, 3, side}), ({257, 3, side}), ({258, 3, 8}), ({259, 3, 1}), ({262, 3, 1}), ({273, 4, rational + 8}), ({278, 3, side}), ({279, 4, side * side}), ({282, 5, rational}), ({283, 5, rational}), ({296, 3, 2})}
+						writer.Write(CShort(tag(0)))
+						writer.Write(CShort(tag(1)))
+						writer.Write(1)
+						writer.Write(tag(2))
+					Next
+					writer.Write(If(page = pages - 1, 0, start + pageSize))
+					writer.Write(72)
+					writer.Write(1)
+					writer.Write(New Byte(side * side - 1) {})
+				Next
+			End Using
+		End Sub
+
 	End Class
 End Namespace

@@ -67,9 +67,30 @@ Namespace KCuraTests
 			view.GroupByField = New kCura.Data.GroupByFieldInfo With {.Name = "Company"}
 			Assert.Equal(2, view.Count)
 			Assert.Equal(2, view.UniqueValuesCount("Company", "B"))
+			Assert.True(view(0).IsGroupHeader)
 			view.GroupByExpandedFields = "xBþ"
 			Assert.Equal(4, view.Count)
 			Assert.Equal("3", view(3)("Id"))
+			' Reading a group's row leaves the view's own rows to Find; a value not there is not found.
+			Assert.Equal(1, view.Find("2", "Id"))
+			Assert.Equal(-1, view.Find("9", "Id"))
+		End Sub
+
+		' K2: empty cells: a multi-value field's empty group lists them, and reading or searching
+		' them gives no error.
+		<Fact>
+		Public Sub DataViewEmptyCells()
+			Dim table As New System.Data.DataTable()
+			table.Columns.Add("Tags")
+			table.Columns.Add("Id")
+			table.Rows.Add(";red;", "1")
+			table.Rows.Add(DBNull.Value, DBNull.Value)
+			Dim view As New kCura.Data.DataView(table)
+			Assert.Equal(-1, view.IndexByField("blue", "Tags"))
+			view.GroupByField = New kCura.Data.GroupByFieldInfo With {.Name = "Tags", .IsMultiValue = True, .MultiValueDelimiter = ";"}
+			view.GroupByExpandedFields = "xþ"
+			Dim row As kCura.Data.DataRowBase = view(view.UnderlyingGroupByDataSource.IndexOf("þ0þ"))
+			Assert.Null(kCura.Data.ReadAsTypeIfColumnExists(Of String)(row, "Id"))
 		End Sub
 
 	End Class

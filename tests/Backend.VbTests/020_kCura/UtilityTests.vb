@@ -30,6 +30,19 @@ Namespace KCuraTests
 			Assert.Equal("jdbc:sqlserver://db01:1433;databaseName=EDDS;user=u;password=p", JdbcHelper.ConvertFromSqlClientConnectionString("Data Source=db01,1433;Initial Catalog=EDDS;User ID=u;Password=p"))
 		End Sub
 
+		' K4: scrubbing drops references to characters XML forbids and keeps the carriage return.
+		<Fact>
+		Public Sub ScrubKeepsTheCarriageReturn()
+			Assert.Equal("a&#13;&#10;b", XmlHelper.ScrubInvalidXmlStrings("a&#4;&#13;&#10;b&#x1F;"))
+		End Sub
+
+		' K4: the invariant comparer finds a key whatever its case, also in a hashed set.
+		<Fact>
+		Public Sub InvariantComparerFindsAnyCase()
+			Dim names As New HashSet(Of String)({"Custodian"}, New Strings.InvariantStringComparer())
+			Assert.Contains("CUSTODIAN", names)
+		End Sub
+
 		' K5: chunks written by the uploader add up to the whole file, and read back by the downloader.
 		<Fact>
 		Public Sub ChunkedCopyKeepsEveryByte()
@@ -113,6 +126,23 @@ Namespace KCuraTests
 			System.IO.Directory.Delete(folder, True)
 		End Sub
 
+		' K7: the report by columns has its header on the first line and the counts on the next.
+		<Fact>
+		Public Sub TimekeeperColumnsReportHasOneLineEach()
+			kCura.Utility.Config.ConfigSettings("LogAllEvents") = "True"
+			Dim keeper As New Timekeeper()
+			kCura.Utility.Config.ConfigSettings("LogAllEvents") = "False"
+			keeper.MarkStart("load")
+			keeper.MarkEnd("load")
+			Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString()) & Path.DirectorySeparatorChar
+			System.IO.Directory.CreateDirectory(folder)
+			keeper.GenerateCsvReportItemsAsColumns("", folder)
+			Dim lines As String() = System.IO.File.ReadAllLines(System.IO.Directory.GetFiles(folder)(0))
+			Assert.Equal("""load call count"",""load runtime"",", lines(0))
+			Assert.StartsWith("""1"",", lines(1))
+			System.IO.Directory.Delete(folder, True)
+		End Sub
+
 		' K8: the data layer's settings are read through the config manager; a value that is no
 		' number, or none, gives the default.
 		<Fact>
@@ -134,6 +164,14 @@ Namespace KCuraTests
 			Assert.False(result.PersistSecurityInfo)
 			kCura.Data.RowDataGateway.Config.SetConnectionString("")
 			Assert.Throws(Of kCura.Config.ConfigurationException)(Function() kCura.Data.RowDataGateway.Config.ConnectionString)
+		End Sub
+
+		' K10: each connection string keeps the text it was made with.
+		<Fact>
+		Public Sub ConnectionStringsKeepTheirOwnText()
+			Dim first As New kCura.Data.RowDataGateway.ConnectionString("Data Source=first;Initial Catalog=d")
+			Dim second As New kCura.Data.RowDataGateway.ConnectionString("Data Source=second;Initial Catalog=d")
+			Assert.Equal("first", New System.Data.SqlClient.SqlConnectionStringBuilder(first.BuildConnectionString()).DataSource)
 		End Sub
 
 	End Class
