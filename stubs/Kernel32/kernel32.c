@@ -28,6 +28,8 @@
 #define ERROR_NO_MORE_FILES 18
 #define ERROR_DIRECTORY 267
 #define INVALID_HANDLE ((void *)(intptr_t)-1)
+/* No descriptor Mono knows, so its close of the SafeFileHandle leaves every open file alone. */
+#define OPENED_HANDLE ((void *)(intptr_t)0x7fffffff)
 #define INVALID_ATTRIBUTES 0xFFFFFFFFu
 
 #define ATTR_READONLY 0x1
@@ -36,7 +38,6 @@
 #define ATTR_REPARSE_POINT 0x400
 
 #define FIND_MAGIC 0x46494e44
-#define FILE_MAGIC 0x46494c45
 
 /* WIN32_FIND_DATAW */
 typedef struct {
@@ -64,11 +65,6 @@ typedef struct {
 	int count;
 	int next;
 } find_handle;
-
-typedef struct {
-	int magic;
-	int fd;
-} file_handle;
 
 /* UTF-8 Windows path -> local path, in place. */
 static char *local_path(char *path)
@@ -311,7 +307,7 @@ int FindNextFileW(void *handle, find_data *data)
 	return next_entry(find, data);
 }
 
-/* Closes a find handle, or a handle of CreateFileW. */
+/* Closes a find handle. */
 int FindClose(void *handle)
 {
 	if (!handle || handle == INVALID_HANDLE) {
@@ -320,9 +316,6 @@ int FindClose(void *handle)
 	}
 	if (((find_handle *)handle)->magic == FIND_MAGIC) {
 		free_find(handle);
-	} else if (((file_handle *)handle)->magic == FILE_MAGIC) {
-		close(((file_handle *)handle)->fd);
-		free(handle);
 	} else {
 		errno = 6;
 		return 0;
@@ -371,7 +364,11 @@ uint32_t GetFileAttributesW(const uint16_t *file_name)
 	return attributes;
 }
 
-/* Opens an existing file for reading, as its one caller (ReadAccessChecker) asks; the other arguments are not used. */
+/*
+ * Opens an existing file for reading, as its one caller (ReadAccessChecker) asks; the other arguments are not used.
+ * The caller holds the handle in a SafeFileHandle, which Mono closes itself and not through this library, so the
+ * file is closed at once and the handle returned only stands for the open that succeeded.
+ */
 void *CreateFileW(const uint16_t *file_name, uint32_t access, uint32_t share, void *security, uint32_t disposition, uint32_t flags, void *template_file)
 {
 	(void)access; (void)share; (void)security; (void)disposition; (void)flags; (void)template_file;
@@ -383,11 +380,9 @@ void *CreateFileW(const uint16_t *file_name, uint32_t access, uint32_t share, vo
 		errno = win32_error(error);
 		return INVALID_HANDLE;
 	}
-	file_handle *handle = malloc(sizeof(file_handle));
-	handle->magic = FILE_MAGIC;
-	handle->fd = fd;
+	close(fd);
 	errno = 0;
-	return handle;
+	return OPENED_HANDLE;
 }
 
 /*

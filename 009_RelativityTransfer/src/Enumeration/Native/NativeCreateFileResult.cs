@@ -1,14 +1,16 @@
+using Microsoft.Win32.SafeHandles;
+
 namespace Relativity.Transfer.Enumeration.Native
 {
 	internal class NativeCreateFileResult
 	{
-		public NativeCreateFileResult(SafeFindHandle handle, int errorCode)
+		public NativeCreateFileResult(SafeFileHandle handle, int errorCode)
 		{
 			this.Handle = handle;
 			this.ErrorCode = errorCode;
 		}
 
-		internal SafeFindHandle Handle { get; }
+		internal SafeFileHandle Handle { get; }
 
 		internal int ErrorCode { get; }
 	}

@@ -1,3 +1,4 @@
+using Microsoft.Win32.SafeHandles;
 using System;
 using System.IO;
 using System.Runtime.InteropServices;
@@ -27,7 +28,7 @@ namespace Relativity.Transfer.Enumeration.Native
 		internal static extern uint GetFileAttributes(string lpFileName);
 
 		[DllImport(Kernel32, CharSet = CharSet.Unicode, SetLastError = true)]
-		internal static extern SafeFindHandle CreateFileW(
+		internal static extern SafeFileHandle CreateFileW(
 			[MarshalAs(UnmanagedType.LPWStr)] string filename,
 			[MarshalAs(UnmanagedType.U4)] FileAccess access,
 			[MarshalAs(UnmanagedType.U4)] FileShare share,

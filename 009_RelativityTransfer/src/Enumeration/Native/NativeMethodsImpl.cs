@@ -1,3 +1,4 @@
+using Microsoft.Win32.SafeHandles;
 using Relativity.Transfer.Enumeration.Interfaces;
 using System;
 using System.Diagnostics.CodeAnalysis;
@@ -38,7 +39,7 @@ namespace Relativity.Transfer.Enumeration.Native
 			[MarshalAs(UnmanagedType.U4)] FileAttributes flagsAndAttributes,
 			IntPtr templateFile)
 		{
-			SafeFindHandle handle = NativeMethods.CreateFileW(filename, access, share, securityAttributes, creationDisposition, flagsAndAttributes, templateFile);
+			SafeFileHandle handle = NativeMethods.CreateFileW(filename, access, share, securityAttributes, creationDisposition, flagsAndAttributes, templateFile);
 			int lastWin32Error = Marshal.GetLastWin32Error();
 			return new NativeCreateFileResult(handle, lastWin32Error);
 		}
