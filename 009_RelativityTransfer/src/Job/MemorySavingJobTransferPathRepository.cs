@@ -70,10 +70,10 @@ namespace Relativity.Transfer.Job
 			}
 
 			// we need to count successfully transferred files to calculate progress
-			if (path.Status == TransferPathStatus.Successful)
+			if (path.Status == TransferPathStatus.Successful && !path.Path.PathAttributes.HasFlag(TransferPathAttributes.Directory))
 			{
-				// A successful path is dropped from memory at once; its bytes and file count are
-				// kept in the counters used for progress.
+				// A successful file is dropped from memory at once; its bytes and file count are
+				// kept in the counters used for progress. Directories stay, counted as directories.
 				transferPathRepository.Delete(path);
 				Interlocked.Add(ref successfullyTransferredBytes, path.BytesTransferred);
 				Interlocked.Increment(ref successfullyTransferredFiles);

@@ -57,6 +57,18 @@ namespace Backend.Tests.RelativityTransfer
 			Assert.Contains(log.Messages, m => m.Contains("Transfer Report") && m.Contains("Status: Failed"));
 		}
 
+		[Fact]
+		public void SavingMemoryModeCountsADirectoryAsNoFile()
+		{
+			var service = new TransferJobService(new TransferRequest(), new ClientConfiguration { SavingMemoryMode = true }, new ListLog(), CancellationToken.None);
+			service.Save(new JobTransferPath { Path = new TransferPath(Path.Combine(this.root, "src")) { PathAttributes = TransferPathAttributes.Directory }, Status = TransferPathStatus.Successful });
+			service.Save(new JobTransferPath { Path = new TransferPath(this.Write("a.txt", "hello")) { Bytes = 5 }, Status = TransferPathStatus.Successful, BytesTransferred = 5 });
+
+			ITransferStatistics statistics = service.CalculateStatistics();
+
+			Assert.Equal((1L, 1L, 5L), (statistics.TotalRequestFiles, statistics.TotalTransferredFiles, statistics.TotalRequestBytes));
+		}
+
 		private string Write(string name, string text)
 		{
 			string path = Path.Combine(this.root, "src", name);
