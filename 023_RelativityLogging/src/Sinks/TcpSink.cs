@@ -48,30 +48,36 @@ namespace Relativity.Logging.Sinks
 					// writes, flushes and closes it.
 					_client = new TcpSinkConnection(_connectionInfo);
 				}
-				await _client.ConnectAsync().ConfigureAwait(false);
-
-				var enumerator = events.GetEnumerator();
 				try
 				{
-					while (enumerator.MoveNext())
+					await _client.ConnectAsync().ConfigureAwait(false);
+
+					var enumerator = events.GetEnumerator();
+					try
 					{
-						var logEvent = enumerator.Current;
-						// A fresh writer per event keeps each write to exactly that event's
-						// formatted text.
-						var stringWriter = new StringWriter();
-						_textFormatter.Format(logEvent, stringWriter);
-						var bytes = Utf8.GetBytes(stringWriter.ToString());
-						await _client.WriteAsync(bytes, 0, bytes.Length).ConfigureAwait(false);
+						while (enumerator.MoveNext())
+						{
+							var logEvent = enumerator.Current;
+							// A fresh writer per event keeps each write to exactly that event's
+							// formatted text.
+							var stringWriter = new StringWriter();
+							_textFormatter.Format(logEvent, stringWriter);
+							var bytes = Utf8.GetBytes(stringWriter.ToString());
+							await _client.WriteAsync(bytes, 0, bytes.Length).ConfigureAwait(false);
+						}
 					}
+					finally
+					{
+						enumerator.Dispose();
+					}
+
+					await _client.FlushAsync().ConfigureAwait(false);
 				}
 				finally
 				{
-					enumerator.Dispose();
+					// Closed even when the connection or a write fails, so no client is left open.
+					_client.Close();
 				}
-
-				await _client.FlushAsync().ConfigureAwait(false);
-
-				_client.Close();
 			}
 		}
 

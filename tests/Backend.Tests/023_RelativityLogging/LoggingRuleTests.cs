@@ -2,17 +2,22 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading.Tasks;
 using System.Xml;
 using Relativity.Logging;
 using Relativity.Logging.Configuration;
 using Relativity.Logging.Configuration.ConfigReaders;
 using Relativity.Logging.Configuration.EDDS;
 using Relativity.Logging.Configuration.Serilog;
+using Relativity.Logging.Sinks;
 using Relativity.Logging.Sinks.ConfigSink;
 using Relativity.Logging.Sinks.IOFile;
 using Relativity.Logging.Tools;
 using Serilog.Core;
 using Serilog.Events;
+using Serilog.Formatting;
 using Serilog.Parsing;
 using Xunit;
 
@@ -166,6 +171,39 @@ namespace Backend.Tests.RelativityLogging
 
 			Assert.Equal(same, comparer.Equals(x, y));
 			if (same) Assert.Equal(comparer.GetHashCode(x), comparer.GetHashCode(y));
+		}
+
+		private class MessageFormatter : ITextFormatter
+		{
+			// An event that can't be formatted fails the batch after the connection is open.
+			public void Format(LogEvent logEvent, TextWriter output) => output.Write(logEvent.MessageTemplate.Text == "unformattable" ? throw new FormatException() : logEvent.MessageTemplate.Text);
+		}
+
+		private class BatchTcpSink : TcpSink
+		{
+			public BatchTcpSink(int port) : base(new TcpSinkConnectionInfo(IPAddress.Loopback, port), new MessageFormatter(), 10, TimeSpan.FromHours(1), null)
+			{
+			}
+
+			public Task Emit(params string[] messages) => EmitBatchAsync(messages.Select(m => new LogEvent(DateTimeOffset.Now, LogEventLevel.Information, null, new MessageTemplateParser().Parse(m), new LogEventProperty[0])));
+		}
+
+		[Fact]
+		public void TcpSinkClosesTheConnectionOfAFailedBatch()
+		{
+			var listener = new TcpListener(IPAddress.Loopback, 0);
+			listener.Start();
+			Task batch = new BatchTcpSink(((IPEndPoint)listener.LocalEndpoint).Port).Emit("sent", "unformattable");
+
+			using (TcpClient server = listener.AcceptTcpClient())
+			{
+				// Left open, the connection would never end and the read would time out.
+				server.ReceiveTimeout = 10000;
+				Assert.Equal("sent", new StreamReader(server.GetStream()).ReadToEnd());
+			}
+
+			listener.Stop();
+			Assert.IsType<FormatException>(Assert.Throws<AggregateException>(() => batch.Wait()).InnerException);
 		}
 	}
 }
