@@ -395,14 +395,14 @@ namespace Relativity.Transfer.Http
 		/// </returns>
 		private string DetermineFileName(TransferPath path)
 		{
-			// An explicit target file name wins, then the last segment of the target path, then a
+			// An explicit target file name wins, then the source file's name, then a
 			// new GUID so a name is always returned.
 			if (!string.IsNullOrEmpty(path.TargetFileName))
 			{
 				return path.TargetFileName;
 			}
 
-			string fileName = this.fileSystemService.GetFileName(path.TargetPath);
+			string fileName = this.fileSystemService.GetFileName(path.SourcePath);
 			if (!string.IsNullOrEmpty(fileName))
 			{
 				return fileName;

@@ -143,6 +143,18 @@ namespace Backend.Tests.RelativityTransferHttp
 		}
 
 		[Fact]
+		public async Task Upload_WithoutATargetNameKeepsTheSourceFilesName()
+		{
+			var fileIo = new RecordingFileIo();
+			string source = Path.Combine(this.root, "10.bin");
+			File.WriteAllBytes(source, new byte[10]);
+
+			await this.CreateService(fileIo, 100).UploadAsync(new TransferPath(source) { TargetPath = @"\\files\share\docs" }, CancellationToken.None, null);
+
+			Assert.Equal(@"BeginFill \\files\share\docs\ 10.bin 10", fileIo.Calls.Single());
+		}
+
+		[Fact]
 		public async Task Upload_RemovesTheHalfWrittenFileWhenAChunkFails()
 		{
 			var fileIo = new RecordingFileIo { FailingFill = 2 };
