@@ -53,7 +53,7 @@ namespace Fentaza.Relativity.Client
 		int threadRetries;
 		bool patchInvalidFieldEntries;
 		Mapping mapping;
-		Settings settings;
+		Settings settings = new Settings();
 		HashSet<int> loadfileLineIdsWithErrors;
 		Dictionary<int, HashSet<int>> loadfileLineErrorColumns = new Dictionary<int, HashSet<int>>();
 		Dictionary<int, DataRow> retriableRows;

@@ -110,6 +110,14 @@ namespace Backend.Tests.RelativityClient
         }
 
         [Fact]
+        public void P4_SettingsNone_ImportsWithTheDefaultSettings()
+        {
+            Import("none", "none", Dat("DocID|Title", "B1|Plain"), "1");
+
+            Assert.Equal("Plain", (string)Doc("B1")["Fields"]["Title"]);
+        }
+
+        [Fact]
         public void P6_RejectedRows_AreReportedWrittenOutAndRetriedPatched()
         {
             Seed("A5", "Kept");
