@@ -15,7 +15,7 @@ Namespace Crypto
 
 			' Encode the password 
 			' to feed it into a stream
-			Dim bits As Byte() = Encoding.ASCII.GetBytes(password)
+			Dim bits As Byte() = e.GetBytes(password)
 
 			' Define the stream on which 
 			' the cryptography will operate

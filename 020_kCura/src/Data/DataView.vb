@@ -54,13 +54,13 @@ Namespace Data
         End Property
 
         ''' <summary>
-        ''' Renames the underlying table to "Table" and adds that same table, not a copy. ADO.NET
-        ''' refuses the Add if the table already belongs to another DataSet.
+        ''' Renames the underlying table to "Table" and adds a copy of it, since ADO.NET refuses
+        ''' to add a table that already belongs to a DataSet.
         ''' </summary>
         Public Function ToDataSet() As DataSet
             Dim Result As New DataSet
             Me.Table.TableName = "Table"
-            Result.Tables.Add(Me.Table)
+            Result.Tables.Add(Me.Table.Copy())
             Return Result
         End Function
         Public ReadOnly Property Table() As DataTable

@@ -840,12 +840,14 @@ Namespace Utility
 
 		Public Function Create(ByVal filePath As String, append As Boolean) As FileStream Implements IFileHelper.Create
 			Dim mode As FileMode = If(append, FileMode.Append, FileMode.Create)
+			' Append mode allows write access only.
+			Dim access As FileAccess = If(append, FileAccess.Write, FileAccess.ReadWrite)
 			Dim fileStream As FileStream
 			Try
 				' Opened with no sharing, and retried once with the same arguments.
-				fileStream = New FileStream(filePath, mode, FileAccess.ReadWrite, FileShare.None)
+				fileStream = New FileStream(filePath, mode, access, FileShare.None)
 			Catch ex As Exception
-				fileStream = New FileStream(filePath, mode, FileAccess.ReadWrite, FileShare.None)
+				fileStream = New FileStream(filePath, mode, access, FileShare.None)
 			End Try
 			Return fileStream
 		End Function

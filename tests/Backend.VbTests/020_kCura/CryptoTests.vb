@@ -40,6 +40,7 @@ Namespace KCuraTests
 			Dim salt As Byte() = Password.GenerateSalt()
 			Assert.Equal(Password.Encrypt("pw", salt), Password.Encrypt("pw", salt))
 			Assert.NotEqual(Password.Encrypt("pw", salt), Password.Encrypt("pw", Password.GenerateSalt()))
+			Assert.NotEqual(Password.Encrypt("pässwörd", salt), Password.Encrypt("pøsswœrd", salt))
 		End Sub
 
 	End Class

@@ -74,6 +74,10 @@ Namespace KCuraTests
 			' Reading a group's row leaves the view's own rows to Find; a value not there is not found.
 			Assert.Equal(1, view.Find("2", "Id"))
 			Assert.Equal(-1, view.Find("9", "Id"))
+			' A view made from a data set lists its rows all the same.
+			Dim data As New System.Data.DataSet()
+			data.Tables.Add(table)
+			Assert.Equal(3, New kCura.Data.DataView(data).ToDataSet().Tables(0).Rows.Count)
 		End Sub
 
 		' K2: empty cells: a multi-value field's empty group lists them, and reading or searching

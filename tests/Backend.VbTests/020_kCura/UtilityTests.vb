@@ -56,6 +56,10 @@ Namespace KCuraTests
 			Assert.Equal(New Byte() {1, 2, 3, 4, 5}, System.IO.File.ReadAllBytes(target))
 			Assert.Equal(New Byte() {3, 4}, New kCura.Utility.File.Downloader().GetChunk(target, 2, 2))
 			Assert.Equal("11966AB9C099F8FABEFAC54C08D5BE2BD8C903AF", kCura.Utility.File.Instance.GenerateHashForFile(target))
+			Using appended As FileStream = kCura.Utility.File.Instance.Create(target, True)
+				appended.WriteByte(6)
+			End Using
+			Assert.Equal(New Byte() {1, 2, 3, 4, 5, 6}, System.IO.File.ReadAllBytes(target))
 			System.IO.File.Delete(target)
 			System.IO.Directory.Delete(folder, True)
 		End Sub
